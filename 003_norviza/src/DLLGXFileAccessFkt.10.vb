@@ -1,0 +1,392 @@
+Partial Friend Module DLLGXFileAccessFkt
+
+    ''' <summary>
+    ''' Returns one entry per electronic signature, numbered from 1 while the DLL index starts at 0.
+    ''' With lhandle 0 the file is opened by name and closed before returning; otherwise the
+    ''' caller's handle is used and left open. Errors are logged and the entries read so far are
+    ''' returned.
+    ''' </summary>
+    Friend Function GXGetSignEx(ByVal lhandle As Integer, ByVal sFileName As String, Optional ByRef bDemoVersion As Boolean = True) As List(Of cls_ListSign)
+
+        Dim GetSignatureByte As Integer
+        Dim lSignatureNum As Integer
+        Dim lSignatureStatus As Integer
+        Dim SignatureUser As String
+        Dim SignatureKommentar As String
+        Dim SignatureGroup As String
+        Dim lSignatureDate As DLLGXFileAccess.GXFATime64
+        Dim lSignatureTime As Integer
+        Dim dSignatureDateTime As Date
+
+        Dim ls_SignInfo As cls_ListSign
+
+        Dim Lieseinstellung As List(Of cls_ListSign)
+        Dim sError As System.Text.StringBuilder
+        Dim z As Integer
+
+10:
+20:     Lieseinstellung = New List(Of cls_ListSign)
+30:
+40:     SignatureUser = ""
+50:     SignatureKommentar = ""
+60:     SignatureGroup = ""
+70:
+80:
+90:
+100:    sError = New System.Text.StringBuilder
+110:    sError.Append("DLLGXFileAccessFkt.GXGetSignEx").AppendLine()
+120:    sError.Append(sFileName).AppendLine()
+130:
+140:
+        ' An exception ends the loop, and the signatures read before it stay in the result.
+        Try
+150:        z = lhandle
+160:        If lhandle = 0 Then
+                ' z now holds the handle opened here, and the close after the Try uses it.
+                DLLGXFileAccess.DllGXFAOpenFile(sFileName, z)
+            Else
+            End If
+
+            ' Fills the shared dstFlag and gxTimeZone fields that the time conversion in the loop
+            ' reads, so it has to run before the loop.
+            dy_iErrStatus = DLLGXFileAccess.DllGXFAGetCommonInfo(z, DLLGXFileAccess.modeCode, DLLGXFileAccess.fileHeader, DLLGXFileAccess.dataNum, DLLGXFileAccess.scanInterval, DLLGXFileAccess.dstFlag, DLLGXFileAccess.gxTimeZone, DLLGXFileAccess.logDigit, DLLGXFileAccess.crcStatus, DLLGXFileAccess.trigIdx, DLLGXFileAccess.trigTimeSec, DLLGXFileAccess.trigTimeMsec)
+170:        DLLGXFileAccess.DllGXFAGetSignatureNum(z, lSignatureNum)
+180:        Lieseinstellung.Clear()
+190:        If lSignatureNum > 0 Then
+200:            For GetSignatureByte = 0 To lSignatureNum - 1
+210:                Call DLLGXFileAccess.DllGXFAGetSignatureInfo(z, GetSignatureByte, lSignatureStatus, SignatureUser, SignatureGroup, SignatureKommentar, lSignatureDate, lSignatureTime)
+220:                ls_SignInfo = New cls_ListSign()
+230:                ls_SignInfo.SignNo = GetSignatureByte + 1
+240:                ls_SignInfo.lSignStatus = lSignatureStatus
+250:                Select Case lSignatureStatus
+                        ' Status codes are -1 unsigned, 1 pass and 2 fail. Any other value, 0
+                        ' included, is shown as "unknown", while lSignStatus keeps the raw code.
+                        Case -1
+                            ls_SignInfo.sSignStatus = "Unsigned"
+260:
+                        Case 1
+                            ls_SignInfo.sSignStatus = "Pass"
+270:
+                        Case 2
+                            ls_SignInfo.sSignStatus = "Fail"
+280:
+                        Case Else
+                            ls_SignInfo.sSignStatus = "unknown"
+290:
+                    End Select
+300:                ls_SignInfo.sSignComment = SignatureKommentar
+310:                ls_SignInfo.sSignUser = SignatureUser
+320:
+330:                Call ConvertSmartDacRecorderTimeInSecToDateTime(lSignatureDate.low, lSignatureTime, dSignatureDateTime, DLLGXFileAccess.dstFlag, DLLGXFileAccess.gxTimeZone, ls_SignInfo.sSignDate, ls_SignInfo.sSignTimeWithMsec, ls_SignInfo.sSignTime, "", "", 0)
+
+370:
+                    ' The text is the time followed by itself padded to three digits, so 42 gives
+                    ' "42042". A negative time gives "-5-005" and a long value overflows Long; in
+                    ' either case both fields fall back to 0.
+                    Try
+380:                    ls_SignInfo.lTimeInSec = CLng(lSignatureTime.ToString & lSignatureTime.ToString("000"))
+390:                    ls_SignInfo.lTimeInMSec = CLng(lSignatureTime.ToString & lSignatureTime.ToString("000"))
+400:
+                    Catch ex As Exception
+410:                    ls_SignInfo.lTimeInSec = 0
+420:                    ls_SignInfo.lTimeInMSec = 0
+430:
+                    End Try
+440:                Lieseinstellung.Add(ls_SignInfo)
+450:
+                Next GetSignatureByte
+460:
+            End If
+470:
+        Catch ex As Exception
+480:        sError.Append("Error line: " & Err.Erl).AppendLine()
+490:        sError.Append(ex.ToString()).AppendLine()
+500:        clsLog.Eventlog(sError, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+510:
+        End Try
+
+520:    If lhandle = 0 Then
+            ' The close sits outside the Try, so a handle opened here is closed even after an
+            ' error.
+            DLLGXFileAccess.DllGXFACloseFile(z)
+        Else
+        End If
+
+530:    Return Lieseinstellung
+
+    End Function
+
+    ''' <summary>
+    ''' Reads the calibration points of the selected channels. With lhandle 0 the file is opened by
+    ''' name and closed before returning; otherwise the caller's handle is used and left open.
+    ''' Without an include or exclude list only the measurement channels are taken; with a list,
+    ''' measurement, math and communication channels are all scanned. Each calibration point becomes
+    ''' one row whose SETCount is its 0-based position, and a channel with no points adds no rows.
+    ''' Errors are logged and the rows collected so far are returned.
+    ''' </summary>
+    Public Function GXGetCC1Data(ByVal lhandle As Long, ByVal sFileName As String, Optional ByRef sIncludeChannel() As String = Nothing, Optional ByRef sExcludeChannel() As String = Nothing, Optional ByRef bDemoVersion As Boolean = True) As List(Of cls_ListCC1Data)
+
+        Dim cc1_ListRecord As cls_ListCC1Data
+        Dim lFileHandle As Integer
+        Dim lcount As Integer
+        Dim sError As System.Text.StringBuilder
+        Dim Lieseinstellung As List(Of cls_ListCC1Data)
+        Dim chIdx As Integer
+        Dim chIdx2 As Integer
+        Dim chCount As Integer
+        Dim lSurveyDataNum As Integer
+        Dim lAllCahnnelAnalogNum As Integer
+        Dim lcalibFactorCnt As Integer
+        Dim lStartMSec As Integer
+        Dim lTrueValue As Integer
+        Dim lMeasValue As Integer
+        Dim ChannelNo() As Integer
+
+10:
+20:     Lieseinstellung = New List(Of cls_ListCC1Data)
+30:
+40:
+50:
+60:     sError = New System.Text.StringBuilder
+70:     sError.Append("DLLGXFileAccessFkt.DXADVGetCC1Data").AppendLine()
+80:     sError.Append(sFileName).AppendLine()
+90:     chIdx = 0
+100:    chIdx2 = 0
+110:
+120:
+130:
+        Try
+140:        lFileHandle = lhandle
+150:        If lhandle = 0 Then
+                ' lFileHandle now holds the handle opened here, and the close after the Try uses
+                ' it.
+                dy_iErrStatus = DLLGXFileAccess.DllGXFAOpenFile(sFileName, lFileHandle)
+            Else
+            End If
+
+160:
+170:
+180:
+190:
+200:
+210:
+220:
+230:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetConnectInfo(lFileHandle, DLLGXFileAccess.fileSerial, DLLGXFileAccess.fileType, DLLGXFileAccess.guid(0), DLLGXFileAccess.fileguid(0), DLLGXFileAccess.hardwareID, DLLGXFileAccess.timeChangeFlag, DLLGXFileAccess.startSerial, DLLGXFileAccess.endSerial, DLLGXFileAccess.startTimeSec, lStartMSec, DLLGXFileAccess.endTimeSec, DLLGXFileAccess.endTimeMsec, DLLGXFileAccess.startFactor, DLLGXFileAccess.endFactor)
+240:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetCommonInfo(lFileHandle, DLLGXFileAccess.modeCode, DLLGXFileAccess.fileHeader, DLLGXFileAccess.dataNum, DLLGXFileAccess.scanInterval, DLLGXFileAccess.dstFlag, DLLGXFileAccess.gxTimeZone, DLLGXFileAccess.logDigit, DLLGXFileAccess.crcStatus, DLLGXFileAccess.trigIdx, DLLGXFileAccess.trigTimeSec, DLLGXFileAccess.trigTimeMsec)
+
+250:        Select Case DLLGXFileAccess.fileType
+                Case 1
+260:
+                Case 2
+270:
+            End Select
+280:
+            Dim ldatetime As Long = DLLGXFileAccess.scanInterval
+290:
+            Dim llateststarttime As Long = DLLGXFileAccess.startTimeSec.low
+300:
+            Dim lltatestentaimsec As Long = lStartMSec
+
+310:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelNumInfo(lFileHandle, DLLGXFileAccess.measNum, DLLGXFileAccess.mathNum, DLLGXFileAccess.commNum)
+
+320:
+            Dim MeasCount As Integer = DLLGXFileAccess.measNum
+330:
+            Dim MathCount As Integer = DLLGXFileAccess.mathNum
+340:
+            ' A negative communication count counts as 0 in the channel loop bounds.
+            Dim CommCount As Integer = IIf(DLLGXFileAccess.commNum >= 0, DLLGXFileAccess.commNum, 0)
+350:
+            Dim signalNum As Integer = DLLGXFileAccess.dataNum
+360:        lAllCahnnelAnalogNum = DLLGXFileAccess.measNum + DLLGXFileAccess.mathNum + DLLGXFileAccess.commNum
+370:
+            ' ChannelNames holds each channel's 0-based index in the file, not its name, and the
+            ' calibration loop reads it back with Val for the DLL calls. These arrays start with
+            ' one slot and index starts at -1, so the first accepted channel lands in slot 0 and
+            ' ReDim Preserve only grows them after that.
+            Dim ChannelNames(0) As String
+380:
+            Dim ChannelAccuracy(0) As Integer
+390:
+            Dim ChannelDataType(0) As Integer
+400:
+            Dim ChannelType(0) As Integer
+410:
+            Dim ChannelValue(0) As Object
+420:
+            Dim ChannelTrueValue(0) As Object
+430:
+440:
+            ' Each selection pass resets index to -1, so a later pass writes from slot 0 over what
+            ' an earlier pass stored.
+            Dim index As Integer
+450:        index = -1
+460:
+            'Alle anzeigen
+470:
+            'für die NULL Geschichte
+480:        If IsNothing(sIncludeChannel) And IsNothing(sExcludeChannel) Then
+490:            For chIdx = 0 To MeasCount - 1
+500:                chIdx2 = chIdx
+510:                dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(lFileHandle, chIdx2, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+520:
+                    ' The channel number comes from the filtered name. A "CHA" prefix adds 1000 to
+                    ' its digits and a "CHC" prefix adds 2000, so "CHA005" gives 1005 and "CHC12"
+                    ' gives 2012; any other name uses its digits alone. Val of no digits is 0, so
+                    ' a name without digits maps to 0, 1000 or 2000.
+                    Dim s_help As String
+                    s_help = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+                    Dim lChannelno As Integer
+530:                If s_help.StartsWith("CHA") Then
+540:                    lChannelno = 1000 + Val(DllDXFileAccess.fkt_StrFilter(s_help, "0123456789", True))
+550:
+                    ElseIf s_help.StartsWith("CHC") Then
+560:                    lChannelno = 2000 + Val(DllDXFileAccess.fkt_StrFilter(s_help, "0123456789", True))
+570:
+                    Else
+580:                    lChannelno = Val(DllDXFileAccess.fkt_StrFilter(s_help, "0123456789", True))
+590:
+                    End If
+
+600:                index = index + 1
+610:                ReDim Preserve ChannelNames(index)
+620:                ReDim Preserve ChannelAccuracy(index)
+630:                ReDim Preserve ChannelDataType(index)
+640:                ReDim Preserve ChannelNo(index)
+650:                ChannelNo(index) = lChannelno
+660:                ChannelNames(index) = chIdx2
+670:                ChannelDataType(index) = DLLGXFileAccess.dataType
+680:                ChannelAccuracy(index) = DLLGXFileAccess.deciPos
+690:                ReDim Preserve ChannelType(index)
+700:                ChannelType(index) = DLLGXFileAccess.chType
+710:                ReDim Preserve ChannelValue(index)
+720:                ReDim Preserve ChannelTrueValue(index)
+730:
+                Next chIdx
+740:
+            End If
+
+750:        If Not IsNothing(sIncludeChannel) Then
+760:            index = -1
+770:
+                ' Include entries are compared as text with the derived number's ToString, so
+                ' "1005" matches but "01005" or " 1005" do not.
+                Dim s_include As List(Of String) = clsConvert.ConvArray2ListObject(sIncludeChannel)
+780:            For chIdx = 1 To MathCount + MeasCount + CommCount
+790:                chIdx2 = chIdx - 1
+800:                dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(lFileHandle, chIdx2, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+810:
+                    Dim s_help As String
+                    s_help = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+                    Dim lChannelno As Integer
+820:                If s_help.StartsWith("CHA") Then
+830:                    lChannelno = 1000 + Val(DllDXFileAccess.fkt_StrFilter(s_help, "0123456789", True))
+840:
+                    ElseIf s_help.StartsWith("CHC") Then
+850:                    lChannelno = 2000 + Val(DllDXFileAccess.fkt_StrFilter(s_help, "0123456789", True))
+860:
+                    Else
+870:                    lChannelno = Val(DllDXFileAccess.fkt_StrFilter(s_help, "0123456789", True))
+880:
+                    End If
+890:                If s_include.Contains(lChannelno.ToString) Then
+900:                    index = index + 1
+910:                    ReDim Preserve ChannelNames(index)
+920:                    ReDim Preserve ChannelAccuracy(index)
+930:                    ReDim Preserve ChannelDataType(index)
+940:                    ReDim Preserve ChannelNo(index)
+950:                    ChannelNo(index) = lChannelno
+960:                    ChannelNames(index) = chIdx2
+970:                    ChannelDataType(index) = DLLGXFileAccess.dataType
+980:                    ChannelAccuracy(index) = DLLGXFileAccess.deciPos
+990:                    ReDim Preserve ChannelType(index)
+1000:                   ChannelType(index) = DLLGXFileAccess.chType
+1010:
+                    End If
+1020:
+                Next chIdx
+1030:
+            End If
+
+1040:       If Not IsNothing(sExcludeChannel) Then
+1050:           index = -1
+1060:
+                ' Matching works as in the include list; every channel whose number is not listed
+                ' is kept.
+                Dim s_exclude As List(Of String) = clsConvert.ConvArray2ListObject(sExcludeChannel)
+1070:           For chIdx = 1 To MathCount + MeasCount + CommCount
+1080:               chIdx2 = chIdx - 1
+1090:               dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(lFileHandle, chIdx2, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+1100:
+                    Dim s_help As String
+                    s_help = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+                    Dim lChannelno As Integer
+1110:               If s_help.StartsWith("CHA") Then
+1120:                   lChannelno = 1000 + Val(DllDXFileAccess.fkt_StrFilter(s_help, "0123456789", True))
+1130:
+                    ElseIf s_help.StartsWith("CHC") Then
+1140:                   lChannelno = 2000 + Val(DllDXFileAccess.fkt_StrFilter(s_help, "0123456789", True))
+1150:
+                    Else
+1160:                   lChannelno = Val(DllDXFileAccess.fkt_StrFilter(s_help, "0123456789", True))
+1170:
+                    End If
+1180:               If Not s_exclude.Contains(lChannelno.ToString) Then
+1190:                   index = index + 1
+1200:                   ReDim Preserve ChannelNames(index)
+1210:                   ReDim Preserve ChannelAccuracy(index)
+1220:                   ReDim Preserve ChannelDataType(index)
+1230:                   ReDim Preserve ChannelNo(index)
+1240:                   ChannelNo(index) = lChannelno
+1250:                   ChannelNames(index) = chIdx2
+1260:                   ChannelDataType(index) = DLLGXFileAccess.dataType
+1270:                   ChannelAccuracy(index) = DLLGXFileAccess.deciPos
+1280:                   ReDim Preserve ChannelType(index)
+1290:                   ChannelType(index) = DLLGXFileAccess.chType
+1300:
+                    End If
+1310:
+                Next chIdx
+1320:
+            End If
+
+1330:       Lieseinstellung.Clear()
+
+1340:       chCount = ChannelNames.Length
+1350:
+1360:
+            'für jeden Wert noch kalibkurve checken
+1370:       For chIdx = 0 To chCount - 1
+1380:           DLLGXFileAccess.chIdxInFile = CInt(Val(ChannelNames(chIdx)))
+1390:           DLLGXFileAccess.DllGXFAGetChannelCalibInfo(lFileHandle, DLLGXFileAccess.chIdxInFile, lSurveyDataNum, lcalibFactorCnt)
+1400:           For lcount = 0 To lcalibFactorCnt - 1
+1410:               cc1_ListRecord = New cls_ListCC1Data()
+1420:               DLLGXFileAccess.DllGXFAGetChannelCalibValue(lFileHandle, DLLGXFileAccess.chIdxInFile, lcount, lTrueValue, lMeasValue)
+1430:               cc1_ListRecord.ChannelNo = ChannelNo(chIdx)
+1440:               cc1_ListRecord.SETCount = lcount
+1450:               cc1_ListRecord.MeasuredValue = AddDecimal(lMeasValue, ChannelAccuracy(chIdx))
+1460:               cc1_ListRecord.TrueValue = AddDecimal(lTrueValue, ChannelAccuracy(chIdx))
+1470:               Lieseinstellung.Add(cc1_ListRecord)
+1480:
+                Next
+1490:
+            Next chIdx
+1500:
+        Catch ex As Exception
+1510:       sError.Append("Error line: " & Err.Erl).AppendLine()
+1520:       sError.Append(ex.ToString()).AppendLine()
+1530:       clsLog.Eventlog(sError, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+1540:
+        End Try
+
+1550:   If lhandle = 0 Then
+            ' The close sits outside the Try, so a handle opened here is closed even after an
+            ' error.
+            DLLGXFileAccess.DllGXFACloseFile(lFileHandle)
+        Else
+        End If
+
+1560:   Return Lieseinstellung
+    End Function
+
+End Module

@@ -1,0 +1,312 @@
+Imports System.Text
+
+
+Partial Module DLLGXFileAccessFkt
+    Private dy_iErrStatus As Integer
+    Private gl_lDayLightSettingFlag As Integer
+    Private i As Integer
+    Private j As Integer
+
+    Friend Sub sub_GXClearValues()
+    End Sub
+
+    ''' <summary>
+    ''' Fills the caller's arrays indexed by group and returns one entry per group index with a
+    ''' 1-based group number. Channel lists keep a trailing comma, for example "3,7,".
+    ''' </summary>
+    Friend Function GXGetGroupInfo(ByVal lhandle As Integer, ByVal sFileName As String, ByRef arGroupName() As String, ByRef arGroupChannelCount() As Integer, ByRef arGroupChannel() As String) As List(Of cls_ListGroups)
+10:
+        Dim sbLogErg As New System.Text.StringBuilder
+20:
+        sbLogErg.Append("DLLGXFileAccessFkt.GXGetGroupInfo").AppendLine()
+30:
+        sbLogErg.Append(sFileName).AppendLine()
+40:
+
+50:
+
+        Dim liGroupNo As Integer
+        Dim arLGE As List(Of cls_ListGroups)
+        arLGE = New List(Of cls_ListGroups)
+70:
+60:
+        Dim lHandleLocal As Int32
+        Try
+
+80:
+
+90:
+
+100:
+            lHandleLocal = lhandle
+110:
+            ' With a zero handle the file is opened here and the opened handle is written to
+            ' lHandleLocal.
+            If lhandle = 0 Then dy_iErrStatus = DLLGXFileAccess.DllGXFAOpenFile(sFileName, lHandleLocal)
+
+120:
+
+130:
+
+140:
+            dy_iErrStatus = DLLGXFileAccess.DllGXFAGetGroupNum(lHandleLocal, DLLGXFileAccess.groupNum)
+
+150:
+            For liGroupNo = 0 To DLLGXFileAccess.groupNum - 1
+160:
+                Dim lGE As New cls_ListGroups
+170:
+                dy_iErrStatus = DLLGXFileAccess.DllGXFAGetGroupInfo(lHandleLocal, liGroupNo, DLLGXFileAccess.grpValidFlag, DLLGXFileAccess.grpNo, DLLGXFileAccess.chNumInGrp, DLLGXFileAccess.groupName)
+
+180:
+                If Not DLLGXFileAccess.grpValidFlag = 0 Then
+190:
+                    ' The arrays grow only for valid groups, and Preserve keeps the entries of
+                    ' earlier groups.
+                    ReDim Preserve arGroupName(liGroupNo)
+200:
+                    ReDim Preserve arGroupChannelCount(liGroupNo)
+210:
+                    ReDim Preserve arGroupChannel(liGroupNo)
+220:
+
+                    arGroupName(liGroupNo) = fkt_StrFilter(DLLGXFileAccess.groupName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+
+230:
+                    arGroupChannelCount(liGroupNo) = DLLGXFileAccess.chNumInGrp
+
+240:
+                    lGE.lGroupNo = liGroupNo + 1
+250:
+                    lGE.sGroupName = arGroupName(liGroupNo)
+260:
+                    lGE.lGroupChannelCount = DLLGXFileAccess.chNumInGrp
+270:
+                End If
+
+                Dim ii As Integer
+                ii = liGroupNo
+                Dim j As Integer
+
+280:
+                For j = 0 To DLLGXFileAccess.chNumInGrp - 1
+290:
+                    Dim k As Integer
+                    k = j
+300:
+                    dy_iErrStatus = DLLGXFileAccess.DllGXFAGetGroupChInfo(lHandleLocal, ii, k, DLLGXFileAccess.chIdxInFile, DLLGXFileAccess.chShow, DLLGXFileAccess.chMin, DLLGXFileAccess.chMax, DLLGXFileAccess.zoneMin, DLLGXFileAccess.zoneMax, DLLGXFileAccess.tripShow01, DLLGXFileAccess.tripColor01, DLLGXFileAccess.tripValue01, DLLGXFileAccess.tripShow02, DLLGXFileAccess.tripColor02, DLLGXFileAccess.tripValue02, DLLGXFileAccess.tripShow03, DLLGXFileAccess.tripColor03, DLLGXFileAccess.tripValue03, DLLGXFileAccess.tripShow04, DLLGXFileAccess.tripColor04, DLLGXFileAccess.tripValue04, DLLGXFileAccess.chColor, DLLGXFileAccess.yAxisShow, DLLGXFileAccess.yAxisType)
+
+310:
+                    ' Slots with a negative file index are skipped without reading channel info.
+                    If DLLGXFileAccess.chIdxInFile >= 0 Then
+                        Dim lchIndex As Int16
+320:
+                        lchIndex = DLLGXFileAccess.chIdxInFile
+
+330:
+
+                        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(lHandleLocal, DLLGXFileAccess.chIdxInFile, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+
+340:
+                        fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+
+                        Dim vchAuswahlform As Int16
+350:
+                        vchAuswahlform = Val(fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789", True))
+
+360:
+                        ' Appends to whatever the entry already holds, so arrays passed in with
+                        ' content accumulate.
+                        arGroupChannel(liGroupNo) += vchAuswahlform & ","
+370:
+                    End If
+380:
+                Next
+390:
+                lGE.sGroupChannelList = arGroupChannel(liGroupNo)
+400:
+
+                arLGE.Add(lGE)
+410:
+            Next
+430:
+        Catch ex As Exception
+440:
+            ' Err.Erl gives the last numeric label passed, for example 300 if the group channel
+            ' query threw.
+            sbLogErg.Append("Error line: " & Err.Erl).AppendLine()
+450:
+            sbLogErg.Append(ex.ToString).AppendLine()
+460:
+            clsLog.Eventlog(sbLogErg, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+470:
+        End Try
+420:
+        ' Placed after the Try so the file opened here is closed even after a logged exception.
+        If lhandle = 0 Then DLLGXFileAccess.DllGXFACloseFile(lHandleLocal)
+
+        Return arLGE
+    End Function
+
+    ''' <summary>
+    ''' Builds one entry per group whose valid flag is positive, with the group number from the
+    ''' library and de-duplicated channel numbers and names. When bDemoVersion is set, and it is by
+    ''' default, name and lists read "DEMO" but number and count stay.
+    ''' </summary>
+    Friend Function GXGetGroupInfoEx(ByVal lhandle As Integer, ByVal sFileName As String, Optional ByRef bDemoVersion As Boolean = True) As List(Of cls_ListGroups)
+10:
+        Dim sbLogErg As New System.Text.StringBuilder
+20:
+        sbLogErg.Append("DLLGXFileAccessFkt.GXGetGroupInfoEx").AppendLine()
+30:
+        sbLogErg.Append(sFileName).AppendLine()
+40:
+
+50:
+
+        Dim arLGE As List(Of cls_ListGroups)
+        arLGE = New List(Of cls_ListGroups)
+70:
+60:
+        Dim lHandleLocal As Int32
+        Try
+
+80:
+
+90:
+
+100:
+            lHandleLocal = lhandle
+110:
+            ' A zero handle means the file is opened here and closed again below; a caller's
+            ' handle is used as given and left open.
+            If lhandle = 0 Then dy_iErrStatus = DLLGXFileAccess.DllGXFAOpenFile(sFileName, lHandleLocal)
+
+120:
+            Dim sGroupChannels As String = ""
+            Dim sGroupChannelsName As String = ""
+            Dim liGroupNo As Integer
+            Dim liGroupIdx As Integer
+            Dim arrayGroupstream As String
+            Dim lchIndex As Int16
+            Dim liChannelsInGroup As Integer
+            Dim liChannelIdx As Integer
+
+130:
+
+140:
+            dy_iErrStatus = DLLGXFileAccess.DllGXFAGetGroupNum(lHandleLocal, DLLGXFileAccess.groupNum)
+
+150:
+            For liGroupNo = 0 To DLLGXFileAccess.groupNum - 1
+                ' The library fields are shared module state, so they are reset to start each
+                ' group from zero and empty rather than from the previous group's values.
+                DLLGXFileAccess.chNumInGrp = 0
+                DLLGXFileAccess.groupName = ""
+                DLLGXFileAccess.grpNo = 0
+
+170:
+                dy_iErrStatus = DLLGXFileAccess.DllGXFAGetGroupInfo(lHandleLocal, liGroupNo, DLLGXFileAccess.grpValidFlag, DLLGXFileAccess.grpNo, DLLGXFileAccess.chNumInGrp, DLLGXFileAccess.groupName)
+
+180:
+                If DLLGXFileAccess.grpValidFlag > 0 Then
+                    ' Gruppennamen gültig ( egal ob Kanäle existieren)
+160:
+                    Dim lGE As New cls_ListGroups
+                    sGroupChannelsName = ""
+                    sGroupChannels = ""
+
+240:
+                    lGE.lGroupNo = DLLGXFileAccess.grpNo
+250:
+                    lGE.sGroupName = fkt_StrFilter(DLLGXFileAccess.groupName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+                    liGroupIdx = liGroupNo
+                    lGE.lGroupChannelCount = 0
+280:
+                    For liChannelsInGroup = 0 To DLLGXFileAccess.chNumInGrp - 1
+
+                        arrayGroupstream = ""
+                        lchIndex = 0
+290:
+                        liChannelIdx = liChannelsInGroup
+300:
+                        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetGroupChInfo(lHandleLocal, liGroupIdx, liChannelIdx, DLLGXFileAccess.chIdxInFile, DLLGXFileAccess.chShow, DLLGXFileAccess.chMin, DLLGXFileAccess.chMax, DLLGXFileAccess.zoneMin, DLLGXFileAccess.zoneMax, DLLGXFileAccess.tripShow01, DLLGXFileAccess.tripColor01, DLLGXFileAccess.tripValue01, DLLGXFileAccess.tripShow02, DLLGXFileAccess.tripColor02, DLLGXFileAccess.tripValue02, DLLGXFileAccess.tripShow03, DLLGXFileAccess.tripColor03, DLLGXFileAccess.tripValue03, DLLGXFileAccess.tripShow04, DLLGXFileAccess.tripColor04, DLLGXFileAccess.tripValue04, DLLGXFileAccess.chColor, DLLGXFileAccess.yAxisShow, DLLGXFileAccess.yAxisType)
+
+310:
+                        If DLLGXFileAccess.chIdxInFile >= 0 Then
+320:
+                            lchIndex = DLLGXFileAccess.chIdxInFile
+
+330:
+
+                            dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(lHandleLocal, DLLGXFileAccess.chIdxInFile, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+
+340:
+                            arrayGroupstream = fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+
+                            Dim vchAuswahlform As Int16
+350:
+                            ' Val returns a Double, and the conversion to Int16 throws when the
+                            ' number exceeds 32767; the exception is logged and the groups
+                            ' collected so far are returned.
+                            vchAuswahlform = Val(fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789", True))
+                            ' Val yields 0 when the filtered name has no leading number, so such
+                            ' channels are left out of both lists.
+                            If vchAuswahlform > 0 Then
+                                ' A number already in the list is not appended again, and the
+                                ' channel count grows only when a number is appended.
+                                If Not sGroupChannels.Contains(vchAuswahlform & ",") Then
+360:
+                                    sGroupChannelsName &= arrayGroupstream & ","
+361:
+                                    sGroupChannels &= vchAuswahlform & ","
+                                    lGE.lGroupChannelCount += 1
+                                End If
+
+                            End If
+370:
+                        End If
+380:
+                    Next
+381:
+                    ' Drops the trailing separator, so "3,7," becomes "3,7"; an empty list stays
+                    ' empty.
+                    sGroupChannelsName = If(sGroupChannelsName.EndsWith(","), sGroupChannelsName.Substring(0, sGroupChannelsName.Length - 1), sGroupChannelsName)
+382:
+                    sGroupChannels = If(sGroupChannels.EndsWith(","), sGroupChannels.Substring(0, sGroupChannels.Length - 1), sGroupChannels)
+390:
+                    lGE.sGroupChannelList = sGroupChannels
+391:
+                    lGE.sGroupChannelListName = sGroupChannelsName
+                    If bDemoVersion Then
+                        lGE.sGroupName = "DEMO"
+392:
+                        lGE.sGroupChannelList = "DEMO"
+393:
+                        lGE.sGroupChannelListName = "DEMO"
+                    End If
+400:
+                    arLGE.Add(lGE)
+270:
+                End If
+410:
+            Next
+420:
+            If lhandle = 0 Then DLLGXFileAccess.DllGXFACloseFile(lHandleLocal)
+430:
+        Catch ex As Exception
+            ' Closes on the failure path too, because the close at the end of the Try is skipped
+            ' once an exception is thrown.
+            If lhandle = 0 Then DLLGXFileAccess.DllGXFACloseFile(lHandleLocal)
+440:
+            sbLogErg.Append("Error line: " & Err.Erl).AppendLine()
+450:
+            sbLogErg.Append(ex.ToString).AppendLine()
+460:
+            clsLog.Eventlog(sbLogErg, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+470:
+        End Try
+        Return arLGE
+    End Function
+
+End Module

@@ -1,0 +1,17 @@
+Partial Module DllDXADVFileAccess
+
+    Public Structure DXADVInt64
+        ''' <summary>
+        ''' Signed field: treat as unsigned when combining, or bit 31 sign-extends.
+        ''' </summary>
+        Public low As Int32
+        Public high As Int32
+    End Structure
+
+    Partial Friend NotInheritable Class h
+
+        Public Shared ReadOnly ah As New h()
+
+    End Class
+
+End Module
