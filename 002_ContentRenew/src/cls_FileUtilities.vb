@@ -624,6 +624,26 @@ Public Class cls_FileUtilities
         Return Regex.Replace(sFilename, "[\\/:?*^""<>|]", sChar)
     End Function
 
+    Public Function GetFileNameOnly(ByVal mPath As String, ByVal WithExtension As Boolean) As String
+        Return FileOnly(mPath, Not WithExtension)
+    End Function
+
+    Public Function GetPathOnly(ByVal mPath As String, ByVal WithBackSlash As Boolean) As String
+        If WithBackSlash Then Return AddBackSlash(PathOnly(mPath))
+        Return PathOnly(mPath)
+    End Function
+
+    'the recorder files that the Open dialog of AdvancedContent lists
+    Public Function IsValidWelbetorFile(ByVal mPath As String) As Boolean
+        Dim sExtensions() As String = {"GSE", "GSD", "GEV", "GDS", "DSE", "DSD", "DEV", "DDS", "DAD", "DAE", "DBD", "DBE", "MXD", "MXC", "MXS", "CEV", "CDS", "WDF"}
+        Return Array.IndexOf(sExtensions, ExtOnly(mPath, True).ToUpper) >= 0
+    End Function
+
+    Public Function isAdministrator() As Boolean
+        Dim wp As New System.Security.Principal.WindowsPrincipal(System.Security.Principal.WindowsIdentity.GetCurrent())
+        Return wp.IsInRole(System.Security.Principal.WindowsBuiltInRole.Administrator)
+    End Function
+
 
 #End Region
 
@@ -678,6 +698,13 @@ Public Class cls_FileUtilities
 
     Public Function DeleteFile(ByVal source As String) As Boolean
         Return Not CBool(PerformShellAction(source, "", FO_DELETE))
+    End Function
+
+    'Direct = True deletes the file itself, without the shell
+    Public Function DeleteFile(ByVal source As String, ByVal Direct As Boolean) As Boolean
+        If Not Direct Then Return DeleteFile(source)
+        File.Delete(source)
+        Return Not File.Exists(source)
     End Function
 
     Public Function DeleteSuccess(ByRef source As String) As Boolean

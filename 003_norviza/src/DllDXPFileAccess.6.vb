@@ -8,16 +8,6 @@ Imports Microsoft.VisualBasic.Compatibility
 Partial Module DllDXPFileAccess
 
     ''' <summary>
-    ''' Declare without Ansi, Unicode or Auto marshals String parameters as ANSI.
-    ''' </summary>
-    Declare Function DllDXPopenReadFile Lib "DllDXPFileAccess" (ByVal FileName As String, ByRef fileType As Integer, ByRef handle As Integer) As Integer
-    Declare Sub DllDXPcloseReadFile Lib "DllDXPFileAccess" (ByVal handle As Integer)
-
-    Declare Function DllDXPgetCnctInfo Lib "DllDXPFileAccess" (ByVal handle As Integer, ByVal serialNo As String, ByRef startDataNo As Integer, ByRef endDataNo As Integer, ByRef startTime As Integer, ByRef start125ms As Integer, ByRef endTime As Integer, ByRef end125ms As Integer, ByRef fileType As Integer, ByRef timeChange As Integer, ByRef startFactor As Integer, ByRef endFactor As Integer, ByRef batSerial As Integer, ByRef dataSaveAbuNo As Integer, ByRef dataSaveRelaNo As Integer, ByRef convertFlag As Integer, ByRef saveType As Integer) As Integer
-
-    Declare Function DllDXPgetEachOpeLoginf Lib "DllDXPFileAccess" (ByVal handle As Integer, ByVal no As Integer, ByRef opeLogTime As Integer, ByRef opeLogTime125 As Integer, ByRef opeLogSerial As Integer, ByRef configSerial As Integer, ByRef dataNo As Integer, ByRef inputType As Integer, ByRef operateId As Integer, ByVal opeUserName As String, ByRef errorNo As Integer, ByVal FileName As String) As Integer
-
-    ''' <summary>
     ''' Reads lOpeLogNum operator log entries and fills one slot per entry in every output array.
     ''' The count comes from the caller, not from the file, so each array must already hold at least
     ''' lOpeLogNum elements. With a count of 0 the loop reads nothing.

@@ -1,0 +1,2 @@
+Public Class cls_ListCC1Data
+End Class

@@ -1,0 +1,2 @@
+Public Class cls_ListLog
+End Class
