@@ -221,6 +221,39 @@ Public Class frm_licence
 
     End Sub
 
+    ''' <summary>
+    ''' Copies the program's log and ini files (*.log, *.ini of gl_sPathAllUserApplication) into
+    ''' the folder dy_sErrorPathSubDir under dy_sErrorPath and packs that folder into a zip of the
+    ''' same name beside it. A zip of the same name is replaced.
+    ''' </summary>
+    Private Function fkt_createErrorLogZipFile() As Integer
+        Dim intRc As Integer
+        Dim sLog As System.Text.StringBuilder
+        Dim sErrorDir As String
+10:     sLog = New System.Text.StringBuilder
+20:     sLog.Append("frm_licence.fkt_createErrorLogZipFile").AppendLine()
+30:     sErrorDir = dy_sErrorPath & dy_sErrorPathSubDir
+40:     sLog.Append(sErrorDir).AppendLine()
+        Try
+50:         IO.Directory.CreateDirectory(sErrorDir)
+60:         For Each sPattern As String In New String() {"*.log", "*.ini"}
+70:             For Each sFile As String In IO.Directory.GetFiles(gl_sPathAllUserApplication, sPattern)
+80:                 IO.File.Copy(sFile, sErrorDir & "\" & IO.Path.GetFileName(sFile), True)
+                Next
+            Next
+90:         If IO.File.Exists(sErrorDir & ".zip") Then IO.File.Delete(sErrorDir & ".zip")
+100:        IO.Compression.ZipFile.CreateFromDirectory(sErrorDir, sErrorDir & ".zip")
+110:
+
+        Catch ex As Exception
+120:        sLog.Append("Error line: " & Err.Erl).AppendLine()
+130:        sLog.Append(ex.ToString).AppendLine()
+140:        clsLog.Eventlog(sLog, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+150:
+        End Try
+        Return intRc
+    End Function
+
 
     Private Sub cmd_sendto_Click(sender As Object, e As EventArgs) Handles cmd_sendto.Click
         MakeIcon(gl_sPathApplication)

@@ -179,6 +179,11 @@ Public Class frm_main
 300:                tm_autohide.Enabled = True
 310:
             End If
+312:            If AppStatus.ShowAbout Then
+314:                Call cmnu_about_Click(Me, EventArgs.Empty)
+316:                tm_autohide.Enabled = True
+318:
+            End If
 320:
         Catch ex As Exception
 330:            s_Msg.Append("Error line: " & Err.Erl).AppendLine()

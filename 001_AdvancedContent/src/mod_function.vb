@@ -369,6 +369,21 @@ Module mod_function
 
     End Function
 
+    ''' <summary>
+    ''' Raw recorder value with its decimal point applied: AddDecimal(1234, 2) gives 12.34.
+    ''' </summary>
+    Public Function AddDecimal(ByVal dValue As Double, ByVal iDecPoint As Integer) As Double
+        Return dValue / 10 ^ iDecPoint
+    End Function
+
+    ''' <summary>
+    ''' True when dDate lies between dStart and dEnd; bInclusive lets the two bounds count.
+    ''' </summary>
+    Public Function fkt_IsDateBetween(ByVal dDate As Date, ByVal dStart As Date, ByVal dEnd As Date, Optional ByVal bInclusive As Boolean = True) As Boolean
+        If bInclusive Then Return dDate >= dStart AndAlso dDate <= dEnd
+        Return dDate > dStart AndAlso dDate < dEnd
+    End Function
+
     ' **************************************************************************************
     ' *******************************  LEFT/RIGHT BUGS *************************************
     ' **************************************************************************************

@@ -29,6 +29,7 @@ Module mod_globalvariable
     ''' </summary>
     Public gl_iLicenceOptionen As Integer
     Public gl_bAdmin As Boolean
+    Public gl_bRenew As Boolean
     Public gl_bChangeSettings As Boolean
 
     Public gl_sFileExt As String
@@ -174,6 +175,8 @@ Module mod_globalvariable
     Public ti_34 As String = ""
     Public ti_35 As String = ""
     Public ti_36 As String = ""
+    Public ti_R As String = ""
+    Public gl_sLanguageFile As String = ""
 #End Region
 
 #Region "Systemeinstellungen der Regional Settings"
@@ -192,6 +195,7 @@ Module mod_globalvariable
     Public gl_sSystemThousSeparator As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyGroupSeparator
     Public gl_sSystemDateSeparator As String = System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.DateSeparator
     Public gl_sSystemTimeSeparator As String = System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.TimeSeparator
+    Public gl_CultureOriginal As System.Globalization.CultureInfo = System.Globalization.CultureInfo.CurrentCulture
 
     Public gl_sListSeparator As String = System.Globalization.CultureInfo.CurrentCulture.TextInfo.ListSeparator
     Public gl_sDecSeparator As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
@@ -229,6 +233,7 @@ Module mod_globalvariable
     Public clsFU As New cls_FileUtilities
     Public clsTAp As New cls_ThisApp
     Public clsReg As New cls_NGSRegistry
+    Public clsConvert As New yadv_basicfunctions.cls_convert
 #End Region
 
 #Region "Variable zum Kopieren"

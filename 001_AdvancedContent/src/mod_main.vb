@@ -25,6 +25,8 @@ Public Module mod_main
                         AppStatus.ShowInfoForm = True
                     Case "/ABOUT"
                         AppStatus.ShowAbout = True
+                    Case "/RENEW"
+                        gl_bRenew = True
 80:
                     Case "/FILE:"
                         ' Switches match on the first six characters after trimming and

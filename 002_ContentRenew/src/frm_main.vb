@@ -40,12 +40,12 @@ Public Class frm_main
             ' handler's CLSID, with the handler class's ProgId as its value. Explorer reads these
             ' keys to add the handler to the right-click menu. The CLSID must match the one the
             ' library registers.
-            clsReg.CreateValue(cls_NGSRegistry.ERegistryPossibleRoots.HKEY_CLASSES_ROOT, ".gse\shellex\ContextMenuHandlers\{0434497B-4399-49B7-8EBE-1205430B87CD}", "((Default))", "AdvancedContentExp.FileContextMenuExt")
-            clsReg.CreateValue(cls_NGSRegistry.ERegistryPossibleRoots.HKEY_CLASSES_ROOT, ".gsd\shellex\ContextMenuHandlers\{0434497B-4399-49B7-8EBE-1205430B87CD}", "((Default))", "AdvancedContentExp.FileContextMenuExt")
-            clsReg.CreateValue(cls_NGSRegistry.ERegistryPossibleRoots.HKEY_CLASSES_ROOT, ".gev\shellex\ContextMenuHandlers\{0434497B-4399-49B7-8EBE-1205430B87CD}", "((Default))", "AdvancedContentExp.FileContextMenuExt")
-            clsReg.CreateValue(cls_NGSRegistry.ERegistryPossibleRoots.HKEY_CLASSES_ROOT, ".gds\shellex\ContextMenuHandlers\{0434497B-4399-49B7-8EBE-1205430B87CD}", "((Default))", "AdvancedContentExp.FileContextMenuExt")
-            clsReg.CreateValue(cls_NGSRegistry.ERegistryPossibleRoots.HKEY_CLASSES_ROOT, ".dev\shellex\ContextMenuHandlers\{0434497B-4399-49B7-8EBE-1205430B87CD}", "((Default))", "AdvancedContentExp.FileContextMenuExt")
-            clsReg.CreateValue(cls_NGSRegistry.ERegistryPossibleRoots.HKEY_CLASSES_ROOT, ".dds\shellex\ContextMenuHandlers\{0434497B-4399-49B7-8EBE-1205430B87CD}", "((Default))", "AdvancedContentExp.FileContextMenuExt")
+            clsReg.CreateValue(cls_NGSRegistry.ERegistryPossibleRoots.HKEY_CLASSES_ROOT, ".gse\shellex\ContextMenuHandlers\{0434497B-4399-49B7-8EBE-1205430B87CD}", "(Default)", "AdvancedContentExp.FileContextMenuExt")
+            clsReg.CreateValue(cls_NGSRegistry.ERegistryPossibleRoots.HKEY_CLASSES_ROOT, ".gsd\shellex\ContextMenuHandlers\{0434497B-4399-49B7-8EBE-1205430B87CD}", "(Default)", "AdvancedContentExp.FileContextMenuExt")
+            clsReg.CreateValue(cls_NGSRegistry.ERegistryPossibleRoots.HKEY_CLASSES_ROOT, ".gev\shellex\ContextMenuHandlers\{0434497B-4399-49B7-8EBE-1205430B87CD}", "(Default)", "AdvancedContentExp.FileContextMenuExt")
+            clsReg.CreateValue(cls_NGSRegistry.ERegistryPossibleRoots.HKEY_CLASSES_ROOT, ".gds\shellex\ContextMenuHandlers\{0434497B-4399-49B7-8EBE-1205430B87CD}", "(Default)", "AdvancedContentExp.FileContextMenuExt")
+            clsReg.CreateValue(cls_NGSRegistry.ERegistryPossibleRoots.HKEY_CLASSES_ROOT, ".dev\shellex\ContextMenuHandlers\{0434497B-4399-49B7-8EBE-1205430B87CD}", "(Default)", "AdvancedContentExp.FileContextMenuExt")
+            clsReg.CreateValue(cls_NGSRegistry.ERegistryPossibleRoots.HKEY_CLASSES_ROOT, ".dds\shellex\ContextMenuHandlers\{0434497B-4399-49B7-8EBE-1205430B87CD}", "(Default)", "AdvancedContentExp.FileContextMenuExt")
 
             clsReg.CreateValue(cls_NGSRegistry.ERegistryPossibleRoots.HKEY_CLASSES_ROOT, ".dad\shellex\ContextMenuHandlers\{0434497B-4399-49B7-8EBE-1205430B87CD}", "(Default)", "AdvancedContentExp.FileContextMenuExt")
             clsReg.CreateValue(cls_NGSRegistry.ERegistryPossibleRoots.HKEY_CLASSES_ROOT, ".dae\shellex\ContextMenuHandlers\{0434497B-4399-49B7-8EBE-1205430B87CD}", "(Default)", "AdvancedContentExp.FileContextMenuExt")

@@ -2480,7 +2480,7 @@ Module DllDXFileAccess
         Dim chDataMin() As Integer
         Dim chDataMax() As Integer
         Dim chData() As Short
-        Dim stime() As Integer
+        Dim stimeSec() As Integer
         Dim stime125() As Integer
         Dim iChNr As Short
         Dim fileId As Byte
@@ -2526,7 +2526,7 @@ Module DllDXFileAccess
             ReDim chData(iDataNum)
             intLocalErrLine = 200
             intLocalErrLine = 210
-            ReDim stime(iDataNum)
+            ReDim stimeSec(iDataNum)
             intLocalErrLine = 220
             intLocalErrLine = 230
             ReDim stime125(iDataNum)
@@ -2626,7 +2626,7 @@ Module DllDXFileAccess
             intLocalErrLine = 680
             iValidRead = iValidNum
             intLocalErrLine = 690
-            Call DllDXgetTimesFile(handle, 0, iDataNum, stime(0), stime125(0), iValidRead)
+            Call DllDXgetTimesFile(handle, 0, iDataNum, stimeSec(0), stime125(0), iValidRead)
             intLocalErrLine = 700
             intLocalErrLine = 710
             iValidRead = iValidNum
@@ -2637,7 +2637,7 @@ Module DllDXFileAccess
             ' row iValidNum + 1.
             For j = 0 To iValidRead
                 intLocalErrLine = 740
-                Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(stime(j), stime125(j), dystartDataDateTime_Date, 0, timeAdjust, sDate(j), sTimeMsec(j), sTimeEasy(j), sTime(j), "", 0)
+                Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(stimeSec(j), stime125(j), dystartDataDateTime_Date, 0, timeAdjust, sDate(j), sTimeMsec(j), sTimeEasy(j), sTime(j), "", 0)
                 intLocalErrLine = 750
 
                 For iChN = 1 To iDataChIndx
@@ -3335,7 +3335,7 @@ Module DllDXFileAccess
         Dim chDataLongMin() As Integer
         Dim chDataLongMax() As Integer
         Dim chData() As Short
-        Dim stime() As Integer
+        Dim stimeSec() As Integer
         Dim lTimeInSec() As Integer
         Dim stime125() As Integer
         Dim sDateTime() As String
@@ -3600,7 +3600,7 @@ Module DllDXFileAccess
             ReDim chData(iValidNum)
             intLocalErrLine = 1700
             intLocalErrLine = 1710
-            ReDim stime(iValidNum)
+            ReDim stimeSec(iValidNum)
             intLocalErrLine = 1720
             intLocalErrLine = 1730
             ReDim lTimeInSec(iValidNum)
@@ -3629,12 +3629,12 @@ Module DllDXFileAccess
             iValidRead = iValidNum
             intLocalErrLine = 1880
             ' Sample times are read once and then shared by every selected channel below.
-            Call DllDXgetTimesFile(handle, 0, iValidRead, stime(0), stime125(0), iValidRead)
+            Call DllDXgetTimesFile(handle, 0, iValidRead, stimeSec(0), stime125(0), iValidRead)
             intLocalErrLine = 1890
             intLocalErrLine = 1900
             For j = 0 To iValidNum - 1
                 intLocalErrLine = 1910
-                Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(stime(j), stime125(j), dystartDataDateTime_Date, 0, timeAdjust, sDate(j), sTime(j), sTimeEasy(j), sDateTime(j), sTimeMsec(j), lTimeInSec(j))
+                Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(stimeSec(j), stime125(j), dystartDataDateTime_Date, 0, timeAdjust, sDate(j), sTime(j), sTimeEasy(j), sDateTime(j), sTimeMsec(j), lTimeInSec(j))
                 intLocalErrLine = 1920
                 stime125(j) = stime125(j)
                 intLocalErrLine = 1930

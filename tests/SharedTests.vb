@@ -1,0 +1,49 @@
+Imports Xunit
+Imports Microsoft.Win32
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' The shared classes that every part links in: log filter, registry default value, file names.
+''' </summary>
+Public Class SharedTests
+
+    <Fact>
+    Public Sub LogWritesOnlyTheListedLevels()
+        Dim sDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "logtest" & Guid.NewGuid.ToString("N")) & IO.Path.DirectorySeparatorChar
+        IO.Directory.CreateDirectory(sDir)
+        Dim objLog As New norviza.cls_LogEvents With {.PathAllUserApplication = sDir, .ApplicationName = "t", .EventlogRateBit = "0|2"}
+        objLog.Eventlog("main entry", norviza.cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+        objLog.Eventlog("proc", "level one", norviza.cls_LogEvents.EventPriority.Events1Interessting, EventLogEntryType.Information, False)
+        objLog.Eventlog(New Text.StringBuilder("level two"), norviza.cls_LogEvents.EventPriority.Events2ScanFolder, EventLogEntryType.Information, False)
+        Dim sLog As String = IO.File.ReadAllText(sDir & "t.log")
+        Assert.Contains("main entry", sLog)
+        Assert.Contains("level two", sLog)
+        Assert.DoesNotContain("level one", sLog)
+    End Sub
+
+    <Fact>
+    Public Sub CreateValueWritesTheDefaultValue()
+        Dim objReg As New norviza.cls_NGSRegistry
+        Dim sKey As String = "test" & Guid.NewGuid.ToString("N") & "\shellex"
+        Assert.True(objReg.CreateValue(norviza.cls_NGSRegistry.ERegistryPossibleRoots.HKEY_CLASSES_ROOT, sKey, "(Default)", "Handler.Class"))
+        Using rk As RegistryKey = Registry.ClassesRoot.OpenSubKey(sKey)
+            Assert.Equal("Handler.Class", rk.GetValue(""))
+            Assert.Null(rk.GetValue("(Default)"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FileNamesAndRecorderExtensions()
+        Dim objFU As New norviza.cls_FileUtilities
+        Assert.True(objFU.IsValidWelbetorFile("/data/run1.GDS"))
+        Assert.True(objFU.IsValidWelbetorFile("run1.wdf"))
+        Assert.False(objFU.IsValidWelbetorFile("/data/run1.txt"))
+        Assert.False(objFU.IsValidWelbetorFile("/data/dev"))
+        Assert.Equal("run1.dev", objFU.GetFileNameOnly("/data/run1.dev", True))
+        Assert.Equal("run1", objFU.GetFileNameOnly("/data/run1.dev", False))
+        Assert.Equal("/data\", objFU.GetPathOnly("/data/run1.dev", True))
+        Assert.Equal("/data", objFU.GetPathOnly("/data/run1.dev", False))
+    End Sub
+
+End Class
