@@ -5,7 +5,7 @@ Module RegAsm
     Sub Main(ByVal sArgs() As String)
         Dim sLine As String = String.Join(" ", sArgs)
         Console.WriteLine("RegAsm " & sLine)
-        IO.File.AppendAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "RegAsm.log"), sLine & Environment.NewLine)
+        IO.File.AppendAllText(IO.Path.Combine(IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location), "RegAsm.log"), sLine & Environment.NewLine)
     End Sub
 
 End Module
