@@ -6,8 +6,11 @@ cd "$(dirname "$0")"
 mkdir -p bin
 bash stubs/native/build.sh "$PWD/bin"
 dotnet build tests/Tests.vbproj -nologo -v:q -clp:ErrorsOnly
-[ -f example/Example.vbproj ] && dotnet build example/Example.vbproj -nologo -v:q -clp:ErrorsOnly
+if [ -f example/Example.vbproj ]; then dotnet build example/Example.vbproj -nologo -v:q -clp:ErrorsOnly; fi
 if [ "$1" = "test" ]; then
     RUNNER="$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
-    MONO_IOMAP=all xvfb-run -a mono "$RUNNER" tests/bin/Tests.dll -noshadow -parallel none
+    RC=0
+    MONO_IOMAP=all xvfb-run -a mono "$RUNNER" tests/bin/Tests.dll -noshadow -parallel none -xml tests/bin/results.xml || RC=$?
+    python3 -c "import xml.etree.ElementTree as E; a = E.parse('tests/bin/results.xml').getroot().find('assembly'); print(a.get('passed'), 'passed,', a.get('failed'), 'failed')" || true
+    exit $RC
 fi
