@@ -277,7 +277,7 @@ Partial Module DLLGXFileAccessFkt
                                                                      DllGXFileAccess.stopUser)
 
             'start user
-590:        DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.startUser, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+590:        sStartUser = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.startUser, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 
 600:
             ' Action codes follow the inline defines. An unknown code keeps its number in the
@@ -315,7 +315,7 @@ Partial Module DLLGXFileAccessFkt
 700:
             End Select
 
-710:        DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.stopUser, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+710:        sStopUser = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.stopUser, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 
 720:
             ' Same mapping as the start action.

@@ -200,9 +200,10 @@ Partial Module DLLGXFileAccessFkt
 150:
             For liGroupNo = 0 To DLLGXFileAccess.groupNum - 1
                 ' The library fields are shared module state, so they are reset to start each
-                ' group from zero and empty rather than from the previous group's values.
+                ' group from zero and blank rather than from the previous group's values. The
+                ' name buffer keeps its size, because the library writes only up to its length.
                 DLLGXFileAccess.chNumInGrp = 0
-                DLLGXFileAccess.groupName = ""
+                DLLGXFileAccess.groupName = Space(32)
                 DLLGXFileAccess.grpNo = 0
 
 170:

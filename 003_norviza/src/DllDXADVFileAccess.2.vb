@@ -333,10 +333,10 @@ Partial Module DllDXADVFileAccess
 
 210:            rcUnit.iChannelType = chType
 220:            rcUnit.iChannelDataType = dataType
-230:            rcUnit.iChannelDecPoint = deciPos
-240:            rcUnit.dChannelMin = linearMin
-250:            rcUnit.dChannelMax = linearMax
-260:            rcUnit.iChannelColor = chColor
+230:            rcUnit.iChannelDecPoint = decPnt
+240:            rcUnit.dChannelMin = min
+250:            rcUnit.dChannelMax = max
+260:            rcUnit.iChannelColor = Color
 270:            rcUnit.sChannelName = DllDXFileAccess.fkt_StrFilter(chname.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 280:            rcUnit.iChannelNo = CInt(Val(DllDXFileAccess.fkt_StrFilter(rcUnit.sChannelName, "0123456789", True)))
 290:            rcUnit.sChannelTag = DllDXFileAccess.fkt_StrFilter(tag.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)

@@ -173,8 +173,9 @@ Module DllDXFileAccess
 
     Friend Declare Function DllDXgetFileConnectInfo Lib "DllDXFileAccess32.dll" Alias "DllDXgetFileConnectInfo" (ByVal FileName As String, ByRef fileId As Byte, ByRef startDataNo As Integer, ByRef endDataNo As Integer, ByRef stratDataTime As Integer, ByRef start125ms As Integer, ByRef endDataTime As Integer, ByRef end125ms As Integer, ByRef timeChange As Integer, ByRef startFactor As Integer, ByRef endFactor As Integer) As Short
     ''' <summary>
-    ''' The handle comes back through the ByRef argument. The wrappers here ignore the return
-    ''' value, and DXcloseReadFile skips a handle of 0 or less.
+    ''' The handle comes back through the ByRef argument. fkt_ReadDXFileInfo turns a failed open
+    ''' into its error rows; the other wrappers ignore the return value, and DXcloseReadFile
+    ''' skips a handle of 0 or less.
     ''' </summary>
     Friend Declare Function DllDXopenReadFile Lib "DllDXFileAccess32.dll" Alias "DllDXopenReadFile" (ByVal FileName As String, ByRef handle As Integer) As Integer
     Friend Declare Function DllDXcloseReadFile Lib "DllDXFileAccess32.dll" Alias "DllDXcloseReadFile" (ByVal handle As Integer) As Integer
@@ -792,7 +793,7 @@ Module DllDXFileAccess
     ''' name, not from a handle. Any code without a case, including 0 and negative error codes,
     ''' gets the last-case text. Returns "" when the native call throws.
     ''' </summary>
-    Friend Function DXgetTypeFile(ByRef sFileName As String, ByVal bEventfile As Boolean) As String
+    Friend Function DXgetTypeFile(ByRef sFileName As String, ByRef bEventfile As Boolean) As String
         Dim intLocalErrLine As Integer = 10
 
         Dim iRet As Integer
@@ -2882,7 +2883,8 @@ Module DllDXFileAccess
             intLocalErrLine = 510
             ' This routine opens the file itself. A non-zero handle is handed down, so
             ' DXGetInfo neither opens nor closes the file.
-            Call DllDXopenReadFile(sFileName, iHandle)
+            Dim iRet As Integer = DllDXopenReadFile(sFileName, iHandle)
+            If iRet <> DllDX_FILE_OK Then Throw New IO.IOException("DllDXopenReadFile returned " & CStr(iRet))
 
             intLocalErrLine = 520
             Call DXGetInfo(iHandle, sFileName, crcStatus, sFileType, sDeviceType, sSerialNo, sFileMessage, lMeasChannelCount, lMathChannelCount, lExtChannelCount, lValidDataCount, sStartTime, sEndTime, SampleRate_Renamed, sTimeCorrect, sTriggerDateTime, sTriggerDate, sTriggerTime, lTriggerNo, lUserInfo, sStartUser, sStopUser, sStartedBy, sStoppedBy, sStartingCond, sDividingCond, lGroupNum, lChInGrpNum, sGroupName, lAlarmNum, lEventNum, lBlockNum, lAlarmON, lAlarmLevels, lBatchFlag, sBatchApplication, sBatchSupervisor, sBatchManager, sBatchName, lBatchNo, sBatchCommentUser, sBatchCommentTime, sBatchComment1, sBatchComment2, sBatchComment3, sStartTimeEasy, sEndTimeEasy)
@@ -3445,19 +3447,19 @@ Module DllDXFileAccess
                     intLocalErrLine = 960
                     ReDim Preserve arChannelName(iChCounter)
                     intLocalErrLine = 970
-                    arChannelName(iChCounter) = DLLGXFileAccess.channelName
+                    arChannelName(iChCounter) = sChannelName
                     intLocalErrLine = 980
                     ReDim Preserve arChannelTag(iChCounter)
                     intLocalErrLine = 990
-                    arChannelTag(iChCounter) = DLLGXFileAccess.tagNo
+                    arChannelTag(iChCounter) = fkt_StrFilter(sTagID.Value, cNumbers & cLetters & cSigns, True)
                     intLocalErrLine = 1000
                     ReDim Preserve arChannelTagComment(iChCounter)
                     intLocalErrLine = 1010
-                    arChannelTagComment(iChCounter) = DLLGXFileAccess.tagComment
+                    arChannelTagComment(iChCounter) = fkt_StrFilter(sTag.Value, cNumbers & cLetters & cSigns, True)
                     intLocalErrLine = 1020
                     ReDim Preserve arChannelUnit(iChCounter)
                     intLocalErrLine = 1030
-                    arChannelUnit(iChCounter) = DLLGXFileAccess.unit
+                    arChannelUnit(iChCounter) = fkt_StrFilter(sUnit.Value, cNumbers & cLetters & cSigns, True)
                     intLocalErrLine = 1040
                 Next
                 intLocalErrLine = 1050
@@ -3504,19 +3506,19 @@ Module DllDXFileAccess
                         intLocalErrLine = 1240
                         ReDim Preserve arChannelName(iChCounter)
                         intLocalErrLine = 1250
-                        arChannelName(iChCounter) = DLLGXFileAccess.channelName
+                        arChannelName(iChCounter) = sChannelName
                         intLocalErrLine = 1260
                         ReDim Preserve arChannelTag(iChCounter)
                         intLocalErrLine = 1270
-                        arChannelTag(iChCounter) = DLLGXFileAccess.tagNo
+                        arChannelTag(iChCounter) = fkt_StrFilter(sTagID.Value, cNumbers & cLetters & cSigns, True)
                         intLocalErrLine = 1280
                         ReDim Preserve arChannelTagComment(iChCounter)
                         intLocalErrLine = 1290
-                        arChannelTagComment(iChCounter) = DLLGXFileAccess.tagComment
+                        arChannelTagComment(iChCounter) = fkt_StrFilter(sTag.Value, cNumbers & cLetters & cSigns, True)
                         intLocalErrLine = 1300
                         ReDim Preserve arChannelUnit(iChCounter)
                         intLocalErrLine = 1310
-                        arChannelUnit(iChCounter) = DLLGXFileAccess.unit
+                        arChannelUnit(iChCounter) = fkt_StrFilter(sUnit.Value, cNumbers & cLetters & cSigns, True)
                         intLocalErrLine = 1320
                     End If
                     intLocalErrLine = 1330
@@ -3565,19 +3567,19 @@ Module DllDXFileAccess
                         intLocalErrLine = 1530
                         ReDim Preserve arChannelName(iChCounter)
                         intLocalErrLine = 1540
-                        arChannelName(iChCounter) = DLLGXFileAccess.channelName
+                        arChannelName(iChCounter) = sChannelName
                         intLocalErrLine = 1550
                         ReDim Preserve arChannelTag(iChCounter)
                         intLocalErrLine = 1560
-                        arChannelTag(iChCounter) = DLLGXFileAccess.tagNo
+                        arChannelTag(iChCounter) = fkt_StrFilter(sTagID.Value, cNumbers & cLetters & cSigns, True)
                         intLocalErrLine = 1570
                         ReDim Preserve arChannelTagComment(iChCounter)
                         intLocalErrLine = 1580
-                        arChannelTagComment(iChCounter) = DLLGXFileAccess.tagComment
+                        arChannelTagComment(iChCounter) = fkt_StrFilter(sTag.Value, cNumbers & cLetters & cSigns, True)
                         intLocalErrLine = 1590
                         ReDim Preserve arChannelUnit(iChCounter)
                         intLocalErrLine = 1600
-                        arChannelUnit(iChCounter) = DLLGXFileAccess.unit
+                        arChannelUnit(iChCounter) = fkt_StrFilter(sUnit.Value, cNumbers & cLetters & cSigns, True)
                         intLocalErrLine = 1610
                     End If
                     intLocalErrLine = 1620
@@ -3634,7 +3636,7 @@ Module DllDXFileAccess
             intLocalErrLine = 1900
             For j = 0 To iValidNum - 1
                 intLocalErrLine = 1910
-                Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(stimeSec(j), stime125(j), dystartDataDateTime_Date, 0, timeAdjust, sDate(j), sTime(j), sTimeEasy(j), sDateTime(j), sTimeMsec(j), lTimeInSec(j))
+                Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(stimeSec(j), stime125(j) * 125, dystartDataDateTime_Date, 0, timeAdjust, sDate(j), sTime(j), sTimeEasy(j), sDateTime(j), sTimeMsec(j), lTimeInSec(j))
                 intLocalErrLine = 1920
                 stime125(j) = stime125(j)
                 intLocalErrLine = 1930
@@ -3652,7 +3654,7 @@ Module DllDXFileAccess
                 intLocalErrLine = 1960
                 iChNr = arChannelNo(i)
                 intLocalErrLine = 1970
-                If iChannelIndex <= 30 Then
+                If iChNr <= 30 Then
                     intLocalErrLine = 1980
                     Call DllDXgetMeasDataFile(handle, iDataChIndx, 0, iValidNum, iStartTime, iStart125ms, chData(0), iValidRead)
                     intLocalErrLine = 1990
@@ -3683,7 +3685,7 @@ Module DllDXFileAccess
                 If Not bEventFile Then
                     iDataChIndx += 1
                     intLocalErrLine = 2110
-                    If iChannelIndex <= 30 Then
+                    If iChNr <= 30 Then
                         intLocalErrLine = 2120
                         Call DllDXgetMeasDataFile(handle, iDataChIndx, 0, iValidNum, iStartTime, iStart125ms, chData(0), iValidRead)
                         intLocalErrLine = 2130
@@ -3755,7 +3757,7 @@ Module DllDXFileAccess
                     intLocalErrLine = 2420
                     acls.sDateTime = sDateTime(j)
                     intLocalErrLine = 2430
-                    acls.dtDateTime = DateTime.Parse(sDateTime(j))
+                    acls.dtDateTime = If(sDateTime(j) = "DEMO", Now, DateTime.Parse(sDateTime(j)))
                     intLocalErrLine = 2440
                     acls.sTime = sTime(j)
                     intLocalErrLine = 2450

@@ -83,8 +83,7 @@ Partial Module DLLGXFileAccessFkt
             ' channel. Each read replaces the previous array, so its contents must be copied into
             ' the per-sample arrays before the next call.
             Dim getcollected As Array
-            ' Holds the result of DllGXFAGetShortDataEx when extended resolution is set. Otherwise
-            ' it holds the result of DllGXFAGetBoolDataEx for channel type 2. Each raw value is
+            ' Holds the result of DllGXFAGetShortDataEx for channel type 2. Each raw value is
             ' divided by dDecPoint = 10 ^ deciPos. For example, raw 12345 with deciPos 2 gives
             ' 123.45.
             Dim gliData As Array
@@ -98,7 +97,7 @@ Partial Module DLLGXFileAccessFkt
                 ' With fileType 1 the reading loops run to dataNum - 1. Boolean channels and
                 ' non-linear channels (ilinScale other than 1) are then read as pairs: min at
                 ' index 2j, max at 2j + 1. For example, sample 3 reads elements 6 and 7. Linear
-                ' channels read one value per sample, and min and max are set equal.
+                ' channels read the min of each pair (index 2j), and min and max are set equal.
                 Case 1
                     DR_datahasExtendedRes = False
 270:
@@ -461,10 +460,10 @@ Partial Module DLLGXFileAccessFkt
                         Next
 2420:
                     ElseIf gxMeasInfo.iChannelTyp = 2 Then
-2430:                   gliData = DllGXFAGetBoolDataEx(iOpen, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, DR_datahasExtendedRes)
+2430:                   gliData = DllGXFAGetShortDataEx(iOpen, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, DR_datahasExtendedRes)
 2440:                   If gxMeasInfo.ilinScale = 1 Then
 2450:                       For j = 0 To dataNum - 1
-2460:                           rMeasDatasMin(j) = Convert.ToInt32(gliData.GetValue(j)) / gxMeasInfo.dDecPoint
+2460:                           rMeasDatasMin(j) = Convert.ToInt32(gliData.GetValue(j * 2)) / gxMeasInfo.dDecPoint
 2470:                           rMeasDatasMax(j) = rMeasDatasMin(j)
 2480:                           sMeasDatasMin(j) = rMeasDatasMin(j).ToString
 2490:                           sMeasDatasMax(j) = rMeasDatasMax(j).ToString
@@ -488,7 +487,7 @@ Partial Module DLLGXFileAccessFkt
 
 2620:                   If gxMeasInfo.ilinScale = 1 Then
 2630:                       For j = 0 To dataNum - 1
-2640:                           rMeasDatasMin(j) = Convert.ToInt32(glData.GetValue(j)) / gxMeasInfo.dDecPoint
+2640:                           rMeasDatasMin(j) = Convert.ToInt32(glData.GetValue(j * 2)) / gxMeasInfo.dDecPoint
 2650:                           rMeasDatasMax(j) = rMeasDatasMin(j)
 2660:                           sMeasDatasMin(j) = rMeasDatasMin(j).ToString
 2670:                           sMeasDatasMax(j) = rMeasDatasMax(j).ToString

@@ -1,0 +1,231 @@
+/* Stand-in for the maker's DllDXPFileAccess library (DXP files DBD/DBE): the functions that
+ * norviza's fkt_ReadDXPFileInfo reaches (itself and through DXPGetFileElements and
+ * DXPGetOperatingLogInf), over a plain-text stand-in file (FORMAT.md) whose [header] has
+ * format=DXP. Arguments follow the Declare statements in 003_norviza/src/DllDXPFileAccess.vb:
+ * ByVal Integer = int32_t, ByRef Integer = int32_t *, ByVal String = an ANSI buffer the function
+ * writes into (at most the field size of the DllDXP_FNum_* constants). */
+#include <stdio.h>
+
+#include "recorderfile_common.h"
+
+/* DllDXP_FRet_* */
+#define DXP_OK 0
+#define DXP_ERROR 1
+#define DXP_NOTSUPPORT 2
+#define DXP_OPENERROR 7
+
+/* buffer sizes, as the DllDXP_FNum_* constants give them */
+#define DXP_SERIAL 16
+#define DXP_HOSTNAME 64
+#define DXP_COMMENT 32
+#define DXP_MODELNAME 8
+#define DXP_GRPNAME 16
+#define DXP_USERNAME 20
+#define DXP_LEVEL 64
+#define DXP_BATNAME 32
+#define DXP_BATCOMMENT 32
+#define DXP_OPELOGFILE 13
+
+#define H "header"
+#define SET(p, v) \
+    do {          \
+        if (p) *(p) = (v); \
+    } while (0)
+#define GETI(sec, key, def) ((int32_t)rf_geti(f, sec, key, def))
+
+static const char *const dxp_formats[] = {"DXP", NULL};
+
+static int dxp_validnum(rf_file *f) {
+    return (int)rf_geti(f, H, "validNum", rf_list_count(rf_get(f, H, "time")));
+}
+
+static int32_t dxp_time(rf_file *f, const char *key, int n) {
+    return (int32_t)rf_list_int(rf_get(f, H, key), n, 0);
+}
+
+/* channels of chType (0 measured, 1 math) among [ch1], [ch2], ... */
+static int dxp_chcount(rf_file *f, int chType) {
+    int i, n = 0, all = rf_count_sections(f, "ch");
+    for (i = 1; i <= all; i++)
+        if (rf_geti(f, rf_sec("ch", i), "chType", 0) == chType) n++;
+    return n;
+}
+
+/* section prefix<index + 1> for a 0-based API index, or NULL when the file lacks it */
+static const char *dxp_item(rf_file *f, const char *prefix, int32_t index) {
+    static char sec[64];
+    snprintf(sec, sizeof sec, "%s%d", prefix, index + 1);
+    return (f != NULL && index >= 0 && rf_has_section(f, sec)) ? sec : NULL;
+}
+
+EXPORT int DllDXPopenReadFile(const char *FileName, int32_t *fileType, int32_t *handle) {
+    int h, r = rf_open(FileName, dxp_formats, &h);
+    SET(handle, h);
+    if (r == RF_NOT_EXIST) return DXP_OPENERROR;
+    if (r == RF_UNSUPPORT) return DXP_NOTSUPPORT;
+    SET(fileType, (int32_t)rf_geti(rf_get_file(h), H, "fileType", 10));
+    return DXP_OK;
+}
+
+EXPORT void DllDXPcloseReadFile(int32_t handle) {
+    rf_close(handle);
+}
+
+EXPORT int DllDXPgetCnctInfo(int32_t handle, char *serialNo, int32_t *startDataNo, int32_t *endDataNo,
+                             int32_t *startTime, int32_t *start125ms, int32_t *endTime, int32_t *end125ms,
+                             int32_t *fileType, int32_t *timeChange, int32_t *startFactor, int32_t *endFactor,
+                             int32_t *batSerial, int32_t *dataSaveAbuNo, int32_t *dataSaveRelaNo, int32_t *convertFlag,
+                             int32_t *saveType) {
+    rf_file *f = rf_get_file(handle);
+    int last;
+    if (f == NULL) return DXP_ERROR;
+    last = dxp_validnum(f) - 1;
+    rf_copystr(serialNo, rf_get(f, H, "serialNo"), DXP_SERIAL);
+    SET(startDataNo, GETI(H, "startDataNo", 0));
+    SET(endDataNo, GETI(H, "endDataNo", last));
+    SET(startTime, GETI(H, "startTime", dxp_time(f, "time", 0)));
+    SET(start125ms, GETI(H, "start125ms", dxp_time(f, "time125ms", 0)));
+    SET(endTime, GETI(H, "endTime", dxp_time(f, "time", last)));
+    SET(end125ms, GETI(H, "end125ms", dxp_time(f, "time125ms", last)));
+    SET(fileType, GETI(H, "fileType", 10));
+    SET(timeChange, GETI(H, "timeChange", 0));
+    SET(startFactor, GETI(H, "startFactor", 0));
+    SET(endFactor, GETI(H, "endFactor", 0));
+    SET(batSerial, GETI(H, "batSerial", 0));
+    SET(dataSaveAbuNo, GETI(H, "dataSaveAbuNo", 0));
+    SET(dataSaveRelaNo, GETI(H, "dataSaveRelaNo", 0));
+    SET(convertFlag, GETI(H, "convertFlag", 0));
+    SET(saveType, GETI(H, "saveType", 0));
+    return DXP_OK;
+}
+
+EXPORT int DllDXPgetBasicInfo(int32_t handle, char *serialNo, char *hostName, int32_t *measChNum, int32_t *mathChNum,
+                              int32_t *validNum, int32_t *preLastNo, int32_t *thisLastNo, int32_t *localLastNo,
+                              int32_t *convertFlag, char *comment, int32_t *timeChange, int32_t *startFactor,
+                              int32_t *endFactor, int32_t *tagFlag, int32_t *smplRate, int32_t *smplRate125ms,
+                              int32_t *triggerNo, int32_t *triggerTime, int32_t *trgTime125ms, int32_t *alarmLevels,
+                              int32_t *alarmNum, int32_t *messageNum, int32_t *batchFlag, int32_t *userFlag,
+                              int32_t *tmPVEventNum, int32_t *ctrlModeNum, int32_t *groupNum, int32_t *chNumInGrp,
+                              int32_t *loopNum, int32_t *logDigit, int32_t *circleTime, int32_t *circleTime125ms,
+                              char *modelName, int32_t *crcStatus, int32_t *totalNum, int32_t *fdMode) {
+    rf_file *f = rf_get_file(handle);
+    int i, n, most = 0, groups;
+    if (f == NULL) return DXP_ERROR;
+    groups = rf_count_sections(f, "group");
+    for (i = 1; i <= groups; i++) {
+        n = rf_list_count(rf_get(f, rf_sec("group", i), "chIndx"));
+        if (n > most) most = n;
+    }
+    rf_copystr(serialNo, rf_get(f, H, "serialNo"), DXP_SERIAL);
+    rf_copystr(hostName, rf_get(f, H, "hostName"), DXP_HOSTNAME);
+    SET(measChNum, GETI(H, "measChNum", dxp_chcount(f, 0)));
+    SET(mathChNum, GETI(H, "mathChNum", dxp_chcount(f, 1)));
+    SET(validNum, dxp_validnum(f));
+    SET(preLastNo, GETI(H, "preLastNo", 0));
+    SET(thisLastNo, GETI(H, "thisLastNo", 0));
+    SET(localLastNo, GETI(H, "localLastNo", 0));
+    SET(convertFlag, GETI(H, "convertFlag", 0));
+    rf_copystr(comment, rf_get(f, H, "comment"), DXP_COMMENT);
+    SET(timeChange, GETI(H, "timeChange", 0));
+    SET(startFactor, GETI(H, "startFactor", 0));
+    SET(endFactor, GETI(H, "endFactor", 0));
+    SET(tagFlag, GETI(H, "tagFlag", 0));
+    SET(smplRate, GETI(H, "smplRate", 0));
+    SET(smplRate125ms, GETI(H, "smplRate125ms", 0));
+    SET(triggerNo, GETI(H, "triggerNo", 0));
+    SET(triggerTime, GETI(H, "triggerTime", 0));
+    SET(trgTime125ms, GETI(H, "trgTime125ms", 0));
+    SET(alarmLevels, GETI(H, "alarmLevels", 0));
+    SET(alarmNum, GETI(H, "alarmNum", rf_count_sections(f, "alarm")));
+    SET(messageNum, GETI(H, "messageNum", rf_count_sections(f, "message")));
+    SET(batchFlag, GETI(H, "batchFlag", 0));
+    SET(userFlag, GETI(H, "userFlag", 0));
+    SET(tmPVEventNum, GETI(H, "tmPVEventNum", 0));
+    SET(ctrlModeNum, GETI(H, "ctrlModeNum", 0));
+    SET(groupNum, GETI(H, "groupNum", groups));
+    SET(chNumInGrp, GETI(H, "chNumInGrp", most));
+    SET(loopNum, GETI(H, "loopNum", 0));
+    SET(logDigit, GETI(H, "logDigit", 0));
+    SET(circleTime, GETI(H, "circleTime", 0));
+    SET(circleTime125ms, GETI(H, "circleTime125ms", 0));
+    rf_copystr(modelName, rf_get(f, H, "modelName"), DXP_MODELNAME);
+    SET(crcStatus, GETI(H, "crcStatus", 0));
+    SET(totalNum, GETI(H, "totalNum", dxp_validnum(f)));
+    SET(fdMode, GETI(H, "fdMode", 0));
+    return DXP_OK;
+}
+
+/* groupIndx is 0-based: group 0 is [group1]; a group the file lacks gets a blank name */
+EXPORT int DllDXPgetGroupInfo(int32_t handle, int32_t groupIndx, char *groupName, int32_t *channelNum) {
+    rf_file *f = rf_get_file(handle);
+    const char *sec = dxp_item(f, "group", groupIndx);
+    if (f == NULL) return DXP_ERROR;
+    rf_copystr(groupName, sec ? rf_get(f, sec, "groupName") : "", DXP_GRPNAME);
+    if (sec == NULL) return DXP_ERROR;
+    SET(channelNum, GETI(sec, "channelNum", rf_list_count(rf_get(f, sec, "chIndx"))));
+    return DXP_OK;
+}
+
+EXPORT int DllDXPgetBatchInfo(int32_t handle, int32_t *startFlag, char *startUser, int32_t *endFlag, char *endUser,
+                              int32_t *batchFlag, char *level1, char *level2, char *level3, char *batchName,
+                              int32_t *batchNo, int32_t *commentNum) {
+    rf_file *f = rf_get_file(handle);
+    if (f == NULL) return DXP_ERROR;
+    SET(startFlag, GETI(H, "startFlag", 0));
+    rf_copystr(startUser, rf_get(f, H, "startUser"), DXP_USERNAME);
+    SET(endFlag, GETI(H, "endFlag", 0));
+    rf_copystr(endUser, rf_get(f, H, "endUser"), DXP_USERNAME);
+    SET(batchFlag, GETI(H, "batchFlag", 0));
+    rf_copystr(level1, rf_get(f, H, "level1"), DXP_LEVEL);
+    rf_copystr(level2, rf_get(f, H, "level2"), DXP_LEVEL);
+    rf_copystr(level3, rf_get(f, H, "level3"), DXP_LEVEL);
+    rf_copystr(batchName, rf_get(f, H, "batchName"), DXP_BATNAME);
+    SET(batchNo, GETI(H, "batchNo", 0));
+    SET(commentNum, GETI(H, "commentNum", rf_count_sections(f, "comment")));
+    return DXP_OK;
+}
+
+/* no is 0-based: comment 0 is [comment1] */
+EXPORT int DllDXPgetBatchComment(int32_t handle, int32_t no, char *inputUser, int32_t *time, int32_t *time125ms,
+                                 char *comment) {
+    rf_file *f = rf_get_file(handle);
+    const char *sec = dxp_item(f, "comment", no);
+    if (sec == NULL) return DXP_ERROR;
+    rf_copystr(inputUser, rf_get(f, sec, "inputUser"), DXP_USERNAME);
+    SET(time, GETI(sec, "time", 0));
+    SET(time125ms, GETI(sec, "time125ms", 0));
+    rf_copystr(comment, rf_get(f, sec, "comment"), DXP_BATCOMMENT);
+    return DXP_OK;
+}
+
+EXPORT int DllDXPgetOpeLogInf(int32_t handle, int32_t *opeLogNum) {
+    rf_file *f = rf_get_file(handle);
+    if (f == NULL) return DXP_ERROR;
+    SET(opeLogNum, GETI(H, "opeLogNum", rf_count_sections(f, "opelog")));
+    return DXP_OK;
+}
+
+/* no is 0-based: entry 0 is [opelog1] */
+EXPORT int DllDXPgetEachOpeLoginf(int32_t handle, int32_t no, int32_t *opeLogTime, int32_t *opeLogTime125,
+                                  int32_t *opeLogSerial, int32_t *configSerial, int32_t *dataNo, int32_t *inputType,
+                                  int32_t *operateId, char *opeUserName, int32_t *errorNo, char *FileName) {
+    rf_file *f = rf_get_file(handle);
+    const char *sec = dxp_item(f, "opelog", no);
+    if (sec == NULL) return DXP_ERROR;
+    SET(opeLogTime, GETI(sec, "opeLogTime", 0));
+    SET(opeLogTime125, GETI(sec, "opeLogTime125", 0));
+    SET(opeLogSerial, GETI(sec, "opeLogSerial", 0));
+    SET(configSerial, GETI(sec, "configSerial", 0));
+    SET(dataNo, GETI(sec, "dataNo", 0));
+    SET(inputType, GETI(sec, "inputType", 0));
+    SET(operateId, GETI(sec, "operateId", 0));
+    rf_copystr(opeUserName, rf_get(f, sec, "opeUserName"), DXP_USERNAME);
+    SET(errorNo, GETI(sec, "errorNo", 0));
+    rf_copystr(FileName, rf_get(f, sec, "FileName"), DXP_OPELOGFILE);
+    return DXP_OK;
+}
+
+EXPORT void DllDXPtoDateTime(int32_t time, int32_t *pYear, int32_t *pMonth, int32_t *pDay, int32_t *pHour,
+                             int32_t *pMinute, int32_t *pSecond) {
+    rf_todatetime(time, pYear, pMonth, pDay, pHour, pMinute, pSecond);
+}
