@@ -1,0 +1,113 @@
+Imports Xunit
+Imports norviza
+
+''' <summary>
+''' GX files through norviza.cls_data, as frm_main calls the readers (demo default: samples 0, 5,
+''' ... are masked), on the stand-in display file tests/data/sample.gds (recorder zone UTC+1 with
+''' daylight saving, 2 measured channels and math channel CHA001), and the rules they rest on.
+''' </summary>
+Public Class GXTests
+
+    Private ReadOnly objData As New cls_data
+
+    Private Shared Function DataFile(ByVal sName As String) As String
+        Return IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", sName)
+    End Function
+
+    Private Function ReadValues(ByVal sFile As String) As List(Of cls_ListMeasurementValues)
+        Dim sDate() As String = Nothing, sTime() As String = Nothing, sTimeEasy() As String = Nothing, sTimeMsec() As String = Nothing
+        Return objData.cGXGetMeasDataEx(0, sFile, sDate, sTime, sTimeEasy, sTimeMsec)
+    End Function
+
+    Private Shared Function Value(ByVal lstValues As List(Of cls_ListMeasurementValues), ByVal iChannel As Integer, ByVal j As Integer) As cls_ListMeasurementValues
+        Return lstValues.Single(Function(r) r.Channel = iChannel AndAlso r.MeasurementIndex = j)
+    End Function
+
+    <Fact>
+    Public Sub GXInfoRowsAndKeyValueArray()
+        Dim s_Listbox As New ListBox
+        Dim arInfo As String(,) = CType(objData.cfkt_ReadGXFileInfo(DataFile("sample.gds"), s_Listbox), String(,))
+        Dim lstRows As List(Of String) = s_Listbox.Items.Cast(Of Object).Select(Function(o) o.ToString.TrimEnd).ToList
+        For Each sRow As String In {"File Type: " & vbTab & "Display File", "Device Type: " & vbTab & "GX20", "Serial No: " & vbTab & "S5T912345",
+                                    "Meas. Ch. Count: " & vbTab & "2", "Math. Ch. Count: " & vbTab & "1", "Data Count: " & vbTab & "10",
+                                    "Time Zone: " & vbTab & "-60", "Day Light active: " & vbTab & "1", "Started by: " & vbTab & "[KEY IN]",
+                                    "Calibration Mode: " & vbTab & "ON", "Group Name: " & vbTab & "BOILER 3".PadRight(32) & " [3]",
+                                    "Batch Name: " & vbTab & "B0815", "Comment 1: " & vbTab & "Charge 12 started", "Text 1: " & vbTab & "Steam 16 bar"}
+            Assert.Contains(sRow, lstRows)
+        Next
+        Dim dicInfo = Enumerable.Range(0, arInfo.GetLength(0)).ToDictionary(Function(i) arInfo(i, 0), Function(i) arInfo(i, 1).Trim)
+        Assert.Equal("2", dicInfo("lMeasChannelCount"))
+        Assert.Equal("10", dicInfo("lValidDataCount"))
+        Assert.Equal("S5T912345", dicInfo("sSerialNo"))
+        Assert.Equal({"OPERATOR1", "OPERATOR2"}, {dicInfo("sStartUser"), dicInfo("sStopUser")})
+        ' start 08:00:00.250 UTC and 9 samples of 500 ms, shown at the recorder's UTC+1
+        Dim dtStart As New DateTime(2024, 3, 15, 9, 0, 0)
+        Assert.Equal(dtStart.ToShortDateString & " " & dtStart.ToLongTimeString, dicInfo("sStartTime"))
+        Assert.Equal(dtStart.ToShortDateString & " " & dtStart.AddSeconds(4).ToLongTimeString, dicInfo("sEndTime"))
+    End Sub
+
+    <Fact>
+    Public Sub GXMeasurementRowsFromTheMinMaxPairs()
+        Dim lstValues = ReadValues(DataFile("sample.gds"))
+        Assert.Equal(30, lstValues.Count)
+        Assert.Equal({1, 2, 1001}, lstValues.Select(Function(r) r.Channel).Distinct.ToArray)
+        ' 16-bit linear channel: the min of each pair, one decimal place; the sample time is
+        ' start 08:00:00.250 UTC + 500 ms, shown at the recorder's UTC+1
+        Dim rRow = Value(lstValues, 1, 1)
+        Assert.Equal({"0001", "TI301", "degC"}, {rRow.sChannelName.Trim, rRow.sChannelTAG.Trim, rRow.sChannelUnit.Trim})
+        Assert.Equal({215.5, 216.1}, {rRow.ValueMin, Value(lstValues, 1, 2).ValueMin})
+        Assert.Equal(New DateTime(2024, 3, 15, 9, 0, 0), rRow.dtDateTime)
+        Assert.Equal(102L, rRow.lSerial)
+        ' 16-bit log-scale channel: min and max of the pair
+        Assert.Equal({5.14, 5.16}, {Value(lstValues, 2, 1).ValueMin, Value(lstValues, 2, 1).ValueMax})
+        ' 32-bit math channel
+        Assert.Equal(12123.0, Value(lstValues, 1001, 3).ValueMin)
+        Assert.Equal("DEMO", Value(lstValues, 1001, 5).sDateTime)
+        ' the measurement read leaves the group name buffer usable for the next info read
+        Dim s_Listbox As New ListBox
+        objData.cfkt_ReadGXFileInfo(DataFile("sample.gds"), s_Listbox)
+        Assert.Contains(s_Listbox.Items.Cast(Of Object), Function(o) o.ToString.StartsWith("Group Name: " & vbTab & "BOILER 3"))
+    End Sub
+
+    <Fact>
+    Public Sub RecorderTimeZoneAndDaylightSavingWindow()
+        Dim sTZ As String = Environment.GetEnvironmentVariable("TZ")
+        Environment.SetEnvironmentVariable("TZ", "Europe/Berlin")
+        Globalization.CultureInfo.CurrentCulture.ClearCachedData()
+        Try
+            DLLGXFileAccess.gxTimeZone = -60
+            Dim dt As Date
+            ' 2024-07-01 10:00 UTC lies inside the PC's daylight-saving window: +1 h zone, +1 h
+            For Each arCase As Object() In {New Object() {1719828000, 1, 12}, New Object() {1719828000, 0, 11}, New Object() {1705312800, 1, 11}}
+                Assert.Equal(0, DLLGXFileAccessFkt.ConvertSmartDacRecorderTimeInSecToDateTime(CInt(arCase(0)), 0, dt, CInt(arCase(1)), DLLGXFileAccess.gxTimeZone))
+                Assert.Equal(CInt(arCase(2)), dt.Hour)
+            Next
+            ' under 10 seconds: test data, nothing is converted
+            Dim sDate As String = "kept"
+            Assert.Equal(1, DLLGXFileAccessFkt.ConvertSmartDacRecorderTimeInSecToDateTime(9, 0, dt, 1, DLLGXFileAccess.gxTimeZone, sDate))
+            Assert.Equal("kept", sDate)
+        Finally
+            Environment.SetEnvironmentVariable("TZ", sTZ)
+            Globalization.CultureInfo.CurrentCulture.ClearCachedData()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub IncludeAndExcludeListsChooseChannelsByNumber()
+        Dim sDate() As String = Nothing, sTime() As String = Nothing, sTimeEasy() As String = Nothing, sTimeMsec() As String = Nothing
+        Dim lstInclude = DLLGXFileAccessFkt.GXGetMeasDataEx(0, DataFile("sample.gds"), sDate, sTime, sTimeEasy, sTimeMsec, {"1001"}, Nothing)
+        Assert.Equal({1001}, lstInclude.Select(Function(r) r.Channel).Distinct.ToArray)
+        Assert.Equal(2, lstInclude(0).ChannelIndex)
+        Dim lstExclude = DLLGXFileAccessFkt.GXGetMeasDataEx(0, DataFile("sample.gds"), sDate, sTime, sTimeEasy, sTimeMsec, Nothing, {"2"})
+        Assert.Equal({1, 1001}, lstExclude.Select(Function(r) r.Channel).Distinct.ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub MissingFileGivesNoRows()
+        Dim s_Listbox As New ListBox
+        Dim arInfo As String(,) = CType(objData.cfkt_ReadGXFileInfo(DataFile("missing.gds"), s_Listbox), String(,))
+        Assert.Equal(49, arInfo.GetLength(0))
+        Assert.Empty(ReadValues(DataFile("missing.gds")))
+    End Sub
+
+End Class
