@@ -214,7 +214,7 @@ Partial Module DllDXADVFileAccess
 
 640:                    iErr = DllDXADVGetShortData(iHandle, iChNo, 0, iHoleData, iValidNum, iDataArrShort(0), iRettime, iRetmsec)
 
-650:                    If (linScl = 4) Or (linScl = 5) Then
+650:                    If (lArrayLinearScaleFlag(k) = 4) Or (lArrayLinearScaleFlag(k) = 5) Then
 
 660:
                             ' This is the same exponent conversion as for the minimum values, so

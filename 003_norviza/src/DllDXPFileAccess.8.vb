@@ -7,7 +7,7 @@ Partial Module DllDXPFileAccess
     ''' obj_lstview and returns the same values as a {name, value} array, as fkt_ReadDXFileInfo
     ''' does for DX files. The values come from DXPGetFileElements (which fills the module fields
     ''' from the basic, connection, group and batch info), the group names, the first batch
-    ''' comment and the operator log. On error, a file that cannot be opened among them, it lists
+    ''' comment and the operator log. On error (a file that cannot be opened among them) it lists
     ''' the log text line by line in the list box and returns Nothing.
     ''' </summary>
     Friend Function fkt_ReadDXPFileInfo(ByRef sFileName As String, ByRef obj_lstview As ListBox) As System.Array

@@ -137,7 +137,7 @@ EXPORT int DllDXPgetBasicInfo(int32_t handle, char *serialNo, char *hostName, in
     SET(trgTime125ms, GETI(H, "trgTime125ms", 0));
     SET(alarmLevels, GETI(H, "alarmLevels", 0));
     SET(alarmNum, GETI(H, "alarmNum", rf_count_sections(f, "alarm")));
-    SET(messageNum, GETI(H, "messageNum", rf_count_sections(f, "message")));
+    SET(messageNum, GETI(H, "messageNum", rf_count_sections(f, "event")));
     SET(batchFlag, GETI(H, "batchFlag", 0));
     SET(userFlag, GETI(H, "userFlag", 0));
     SET(tmPVEventNum, GETI(H, "tmPVEventNum", 0));
