@@ -325,6 +325,7 @@ Public Class cls_FileUtilities
         Dim fi As FileInfo
 
         fi = My.Computer.FileSystem.GetFileInfo(mPath)
+        If fi.Extension.Length = 0 Then Return ""
 
         Return fi.Extension.Substring(1, fi.Extension.Length - 1)
 
