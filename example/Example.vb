@@ -3,6 +3,7 @@
 ''' bash start.sh Example.exe file [export-name]. Prints the display rows and the {name, value}
 ''' array of the info reader for the file's extension, the row count and first rows of its
 ''' measurement reader, and for DSE/DSD with an export name the path of the exported settings.
+''' The info readers fill a ListBox, so under Mono it needs an X display (xvfb-run -a).
 ''' </summary>
 Module Example
 
