@@ -4,6 +4,7 @@
 set -e
 cd "$(dirname "$0")"
 mkdir -p bin
+install -D -m 755 stubs/opener/xdg-open bin/opener/xdg-open
 bash stubs/native/build.sh "$PWD/bin"
 dotnet build tests/Tests.vbproj -nologo -v:q -clp:ErrorsOnly
 if [ -f example/Example.vbproj ]; then dotnet build example/Example.vbproj -nologo -v:q -clp:ErrorsOnly; fi

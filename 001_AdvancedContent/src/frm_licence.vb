@@ -121,6 +121,7 @@ Public Class frm_licence
 40:         txt_LicenceName.Text = gl_sLicenceName
 50:         If gl_bDemoVersion Then
 60:             lbl_version.Text = "DEMO VERSION"
+65:             lbl_version.Visible = True
 70:
             Else
 80:             lbl_version.Text = "FULL VERSION"

@@ -41,6 +41,9 @@ Module mod_function
     'Dateiendung gefunden werden kann
     Public Function OpenDocument(ByVal DocumentFile As String, Optional ByVal ProgramFile As String = "") As Boolean
         Try
+            ' Mono's shell execute runs no opener for a document: there the desktop's opener
+            ' (xdg-open) is the program that opens the file by its extension.
+            If ProgramFile = Nothing AndAlso Environment.OSVersion.Platform = PlatformID.Unix Then ProgramFile = "xdg-open"
             ' A string equals Nothing in VB when it is empty, so the default "" also takes this
             ' branch and the shell opens the file by its extension.
             If ProgramFile = Nothing Then

@@ -65,7 +65,7 @@ Public Module mod_main
     Public Sub ShowInfoForm()
         Dim frm As New frm_info
 
-        frm.ShowDialog(frm_main)
+        frm.ShowDialog()
 
         frm = Nothing
     End Sub

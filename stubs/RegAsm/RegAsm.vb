@@ -4,8 +4,20 @@ Module RegAsm
 
     Sub Main(ByVal sArgs() As String)
         Dim sLine As String = String.Join(" ", sArgs)
+        Dim sLog As String = IO.Path.Combine(IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location), "RegAsm.log")
         Console.WriteLine("RegAsm " & sLine)
-        IO.File.AppendAllText(IO.Path.Combine(IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location), "RegAsm.log"), sLine & Environment.NewLine)
+        ' Two calls may run at once: the log is held alone while the line is written.
+        For iTry As Integer = 1 To 50
+            Try
+                Using fs As New IO.FileStream(sLog, IO.FileMode.Append, IO.FileAccess.Write, IO.FileShare.None)
+                    Dim bLine() As Byte = Text.Encoding.UTF8.GetBytes(sLine & Environment.NewLine)
+                    fs.Write(bLine, 0, bLine.Length)
+                End Using
+                Exit For
+            Catch ex As IO.IOException
+                Threading.Thread.Sleep(100)
+            End Try
+        Next
     End Sub
 
 End Module
