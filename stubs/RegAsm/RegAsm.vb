@@ -6,12 +6,12 @@ Module RegAsm
         Dim sLine As String = String.Join(" ", sArgs)
         Dim sLog As String = IO.Path.Combine(IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location), "RegAsm.log")
         Console.WriteLine("RegAsm " & sLine)
-        ' Two calls may run at once: the log is held alone while the line is written.
+        ' Two calls may run at once: a lock file, made only when it does not exist yet, lets one
+        ' write at a time.
         For iTry As Integer = 1 To 50
             Try
-                Using fs As New IO.FileStream(sLog, IO.FileMode.Append, IO.FileAccess.Write, IO.FileShare.None)
-                    Dim bLine() As Byte = Text.Encoding.UTF8.GetBytes(sLine & Environment.NewLine)
-                    fs.Write(bLine, 0, bLine.Length)
+                Using fsLock As New IO.FileStream(sLog & ".lock", IO.FileMode.CreateNew, IO.FileAccess.Write, IO.FileShare.None, 1, IO.FileOptions.DeleteOnClose)
+                    IO.File.AppendAllText(sLog, sLine & Environment.NewLine)
                 End Using
                 Exit For
             Catch ex As IO.IOException
