@@ -46,4 +46,15 @@ Public Class SharedTests
         Assert.Equal("/data", objFU.GetPathOnly("/data/run1.dev", False))
     End Sub
 
+    <Fact>
+    Public Sub PCTimeZoneDetails()
+        Dim dtUTC As DateTime, iOffset As Integer, tz As TimeZone = Nothing, bDaylightActive As Boolean, sName As String = ""
+        Dim dtStart As DateTime, dtEnd As DateTime, iDelta As Integer, bDaylightSet As Boolean
+        Call New norviza.cls_data().GetPCTimeZoneDetails(dtUTC, iOffset, tz, bDaylightActive, sName, dtStart, dtEnd, iDelta, bDaylightSet)
+        Assert.InRange((DateTime.UtcNow - dtUTC).TotalSeconds, -5, 5)
+        Assert.Equal(CInt(TimeZone.CurrentTimeZone.GetUtcOffset(Now).TotalMinutes), iOffset)
+        Assert.Equal(TimeZone.CurrentTimeZone.StandardName, sName)
+        Assert.Equal(TimeZone.CurrentTimeZone.IsDaylightSavingTime(Now), bDaylightSet)
+    End Sub
+
 End Class
