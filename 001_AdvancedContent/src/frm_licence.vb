@@ -93,14 +93,14 @@ Public Class frm_licence
 
     End Function
 
-    Private Sub txt_LicenceSerial_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub txt_LicenceSerial_KeyDown(sender As Object, e As KeyEventArgs) Handles txt_LicenceSerial1.KeyDown, txt_LicenceSerial2.KeyDown, txt_LicenceSerial3.KeyDown
         ' Enter acts like Tab and goes to the next control.
         If e.KeyCode = Keys.Enter Then
             e.SuppressKeyPress = True
             SelectNextControl(Me.ActiveControl, True, True, True, True)
         End If
     End Sub
-    Private Sub txt_LicenceSerial_KeyUp(sender As Object, e As KeyEventArgs)
+    Private Sub txt_LicenceSerial_KeyUp(sender As Object, e As KeyEventArgs) Handles txt_LicenceSerial1.KeyUp, txt_LicenceSerial2.KeyUp, txt_LicenceSerial3.KeyUp
         ' Moves on once a field is full: 10, 10 and 11 characters.
         If sender.text.length >= sender.MaxLength Then
             e.SuppressKeyPress = True
