@@ -16,12 +16,6 @@
 #define DL850_HARDNAME 32
 #define DL850_SERIAL 16
 
-#define H "header"
-#define SET(p, v) \
-    do {          \
-        if (p) *(p) = (v); \
-    } while (0)
-
 static const char *const dl850_formats[] = {"DL850", NULL};
 
 EXPORT int DllDL850openReadFile(const char *FileName, int32_t *handle) {

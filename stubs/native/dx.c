@@ -25,12 +25,6 @@
 #define DX_UNIT 8
 #define DX_GRPNAME 16
 
-#define H "header"
-#define SET(p, v) \
-    do {          \
-        if (p) *(p) = (v); \
-    } while (0)
-
 static const char *const dx_formats[] = {"DX", "CX", NULL};
 
 /* text as the DLL writes it: a C string, and the rest of the caller's buffer cleared like the
@@ -52,18 +46,6 @@ static int dx_filetype(rf_file *f) {
 
 static int dx_validnum(rf_file *f) {
     return (int)rf_geti(f, H, "validNum", rf_list_count(rf_get(f, H, "time")));
-}
-
-static int32_t dx_time(rf_file *f, const char *key, int n) {
-    return (int32_t)rf_list_int(rf_get(f, H, key), n, 0);
-}
-
-/* channels of chType (0 measured, 1 math) among [ch1], [ch2], ... */
-static int dx_chcount(rf_file *f, int chType) {
-    int i, n = 0, all = rf_count_sections(f, "ch");
-    for (i = 1; i <= all; i++)
-        if (rf_geti(f, rf_sec("ch", i), "chType", 0) == chType) n++;
-    return n;
 }
 
 EXPORT int DllDXopenReadFile(const char *FileName, int32_t *handle) {
@@ -93,10 +75,10 @@ EXPORT int16_t DllDXgetFileCnctInfoHandle(int32_t handle, uint8_t *fileId, int32
     SET(fileId, (uint8_t)rf_geti(f, H, "fileId", 0));
     SET(startDataNo, (int32_t)rf_geti(f, H, "startDataNo", 0));
     SET(endDataNo, (int32_t)rf_geti(f, H, "endDataNo", last));
-    SET(startDataTime, (int32_t)rf_geti(f, H, "startDataTime", dx_time(f, "time", 0)));
-    SET(start125ms, (int32_t)rf_geti(f, H, "start125ms", dx_time(f, "time125ms", 0)));
-    SET(endDataTime, (int32_t)rf_geti(f, H, "endDataTime", dx_time(f, "time", last)));
-    SET(end125ms, (int32_t)rf_geti(f, H, "end125ms", dx_time(f, "time125ms", last)));
+    SET(startDataTime, (int32_t)rf_geti(f, H, "startDataTime", rf_header_item(f, "time", 0)));
+    SET(start125ms, (int32_t)rf_geti(f, H, "start125ms", rf_header_item(f, "time125ms", 0)));
+    SET(endDataTime, (int32_t)rf_geti(f, H, "endDataTime", rf_header_item(f, "time", last)));
+    SET(end125ms, (int32_t)rf_geti(f, H, "end125ms", rf_header_item(f, "time125ms", last)));
     SET(timeChange, (int32_t)rf_geti(f, H, "timeChange", 0));
     SET(startFactor, (int32_t)rf_geti(f, H, "startFactor", 0));
     SET(endFactor, (int32_t)rf_geti(f, H, "endFactor", 0));
@@ -109,8 +91,8 @@ EXPORT int DllDXgetInfoFile(int32_t handle, int32_t *measChNum, int32_t *mathChN
                             char *hardName, int32_t *crcStatus, int32_t *alarmNum, int32_t *extChNum) {
     rf_file *f = rf_get_file(handle);
     if (f == NULL) return DX_ERROR;
-    SET(measChNum, (int32_t)rf_geti(f, H, "measChNum", dx_chcount(f, 0)));
-    SET(mathChNum, (int32_t)rf_geti(f, H, "mathChNum", dx_chcount(f, 1)));
+    SET(measChNum, (int32_t)rf_geti(f, H, "measChNum", rf_count_channels(f, 0, 0)));
+    SET(mathChNum, (int32_t)rf_geti(f, H, "mathChNum", rf_count_channels(f, 1, 0)));
     SET(validNum, dx_validnum(f));
     SET(blockNum, (int32_t)rf_geti(f, H, "blockNum", 1));
     SET(rate, (int32_t)rf_geti(f, H, "rate", 0));
@@ -240,8 +222,8 @@ static int dx_data(int32_t handle, int32_t chIndx, int32_t startNo, int32_t data
             ((int32_t *)Data)[i] = (int32_t)v[i];
     }
     free(v);
-    SET(startTime, dx_time(f, "time", startNo));
-    SET(start125ms, dx_time(f, "time125ms", startNo));
+    SET(startTime, rf_header_item(f, "time", startNo));
+    SET(start125ms, rf_header_item(f, "time125ms", startNo));
     SET(validNum, n);
     return DX_OK;
 }

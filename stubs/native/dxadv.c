@@ -34,12 +34,6 @@
 #define ADV_SIGNCOMMENT 40
 #define ADV_OUTFILE 256
 
-#define H "header"
-#define SET(p, v) \
-    do {          \
-        if (p) *(p) = (v); \
-    } while (0)
-
 typedef struct {
     int32_t low, high;
 } adv_int64;
@@ -74,24 +68,6 @@ static int adv_datanum(rf_file *f) {
     return (int)rf_geti(f, H, "dataNum", rf_list_count(rf_get(f, H, "dataTime")));
 }
 
-static int32_t adv_time(rf_file *f, const char *key, int n) {
-    return (int32_t)rf_list_int(rf_get(f, H, key), n, 0);
-}
-
-/* channels of chType (0 measured, 1 math, 2 external) among [ch1], [ch2], ... */
-static int adv_chcount(rf_file *f, int chType) {
-    int i, n = 0, all = rf_count_sections(f, "ch");
-    for (i = 1; i <= all; i++)
-        if (rf_geti(f, rf_sec("ch", i), "chType", 0) == chType) n++;
-    return n;
-}
-
-/* the section of a 0-based index, or NULL when it does not exist */
-static const char *adv_item(rf_file *f, const char *prefix, int idx, char *sec, int size) {
-    snprintf(sec, size, "%s%d", prefix, idx + 1);
-    return (f != NULL && idx >= 0 && rf_has_section(f, sec)) ? sec : NULL;
-}
-
 EXPORT int DllDXADVOpenReadFile(const char *Filename, int32_t *Handle) {
     return adv_code(rf_open(Filename, adv_formats, Handle));
 }
@@ -118,10 +94,10 @@ EXPORT int DllDXADVGetCnctInfo(int32_t Handle, char *serialNo, adv_int64 *startD
         endDataNo->low = (int32_t)rf_geti(f, H, "endDataNo", last);
         endDataNo->high = 0;
     }
-    SET(startTime, (int32_t)rf_geti(f, H, "startTime", adv_time(f, "dataTime", 0)));
-    SET(startmsec, (int32_t)rf_geti(f, H, "startmsec", adv_time(f, "datamsec", 0)));
-    SET(endTime, (int32_t)rf_geti(f, H, "endTime", adv_time(f, "dataTime", last)));
-    SET(endmsec, (int32_t)rf_geti(f, H, "endmsec", adv_time(f, "datamsec", last)));
+    SET(startTime, (int32_t)rf_geti(f, H, "startTime", rf_header_item(f, "dataTime", 0)));
+    SET(startmsec, (int32_t)rf_geti(f, H, "startmsec", rf_header_item(f, "datamsec", 0)));
+    SET(endTime, (int32_t)rf_geti(f, H, "endTime", rf_header_item(f, "dataTime", last)));
+    SET(endmsec, (int32_t)rf_geti(f, H, "endmsec", rf_header_item(f, "datamsec", last)));
     SET(fileType, adv_filetype(f));
     SET(timeChangeCnt, (int32_t)rf_geti(f, H, "timeChangeCnt", 0));
     SET(startFactor, (int32_t)rf_geti(f, H, "startFactor", 0));
@@ -180,8 +156,7 @@ EXPORT int DllDXADVGetGroupNumInfo(int32_t Handle, int32_t *groupNum, int32_t *c
 EXPORT int DllDXADVGetGroupInfo(int32_t Handle, int32_t groupIdx, char *name, int32_t *channelNum, int32_t *groupNo,
                                 int32_t *validFlag) {
     rf_file *f = rf_get_file(Handle);
-    char buf[64];
-    const char *sec = adv_item(f, "group", groupIdx, buf, sizeof buf);
+    const char *sec = rf_item_sec(f, "group", groupIdx);
     if (sec == NULL) return ADV_ERROR;
     adv_copystr(name, rf_get(f, sec, "name"), ADV_GRPNAME);
     SET(channelNum, (int32_t)rf_geti(f, sec, "channelNum", 0));
@@ -202,9 +177,9 @@ EXPORT int DllDXADVGetChannelNumInfo(int32_t Handle, int32_t *totalNum, int32_t 
     rf_file *f = rf_get_file(Handle);
     if (f == NULL) return ADV_ERROR;
     SET(totalNum, (int32_t)rf_geti(f, H, "totalNum", rf_count_sections(f, "ch")));
-    SET(measChNum, (int32_t)rf_geti(f, H, "measChNum", adv_chcount(f, 0)));
-    SET(mathChNum, (int32_t)rf_geti(f, H, "mathChNum", adv_chcount(f, 1)));
-    SET(extChNum, (int32_t)rf_geti(f, H, "extChNum", adv_chcount(f, 2)));
+    SET(measChNum, (int32_t)rf_geti(f, H, "measChNum", rf_count_channels(f, 0, 0)));
+    SET(mathChNum, (int32_t)rf_geti(f, H, "mathChNum", rf_count_channels(f, 1, 0)));
+    SET(extChNum, (int32_t)rf_geti(f, H, "extChNum", rf_count_channels(f, 2, 0)));
     return ADV_OK;
 }
 
@@ -225,8 +200,7 @@ EXPORT int DllDXADVGetSignatureNum(int32_t Handle, int32_t *signatureNum) {
 EXPORT int DllDXADVGetSignatureInfo(int32_t Handle, int32_t Index, int32_t *status, char *userName, char *comment,
                                     int32_t *signTime, int32_t *signmsec) {
     rf_file *f = rf_get_file(Handle);
-    char buf[64];
-    const char *sec = adv_item(f, "signature", Index, buf, sizeof buf);
+    const char *sec = rf_item_sec(f, "signature", Index);
     if (sec == NULL) return ADV_ERROR;
     SET(status, (int32_t)rf_geti(f, sec, "status", -1));
     adv_copystr(userName, rf_get(f, sec, "userName"), ADV_SIGNUSER);
@@ -280,8 +254,7 @@ EXPORT int DllDXADVGetBatchDescriptionNum(int32_t Handle) {
 
 EXPORT int DllDXADVGetBatchDescription(int32_t Handle, int32_t textIdx, char *title, char *text) {
     rf_file *f = rf_get_file(Handle);
-    char buf[64];
-    const char *sec = adv_item(f, "batchDescription", textIdx, buf, sizeof buf);
+    const char *sec = rf_item_sec(f, "batchDescription", textIdx);
     if (sec == NULL) return ADV_ERROR;
     adv_copystr(title, rf_get(f, sec, "title"), ADV_TITLE);
     adv_copystr(text, rf_get(f, sec, "text"), ADV_TEXT);
@@ -293,8 +266,7 @@ EXPORT int DllDXADVGetChannelInfo(int32_t Handle, int32_t chIdx, int32_t *chType
                                   char *tag, char *unit, int32_t *decPnt, double *min, double *max, int32_t *color,
                                   int32_t *yAxis, int32_t *linScl, int32_t *logMin, int32_t *logMax) {
     rf_file *f = rf_get_file(Handle);
-    char buf[64];
-    const char *sec = adv_item(f, "ch", chIdx, buf, sizeof buf);
+    const char *sec = rf_item_sec(f, "ch", chIdx);
     if (sec == NULL) return ADV_ERROR;
     SET(chType, (int32_t)rf_geti(f, sec, "chType", 0));
     SET(dataType, (int32_t)rf_geti(f, sec, "dataType", 0));
@@ -318,8 +290,7 @@ EXPORT int DllDXADVGetChannelInfo(int32_t Handle, int32_t chIdx, int32_t *chType
 static int adv_data(int32_t Handle, int32_t chIdx, int32_t startIdx, int32_t holdData, int32_t dataNum, void *data,
                     int width, int32_t *dataTime, int32_t *datamsec) {
     rf_file *f = rf_get_file(Handle);
-    char buf[64];
-    const char *sec = adv_item(f, "ch", chIdx, buf, sizeof buf), *list = NULL;
+    const char *sec = rf_item_sec(f, "ch", chIdx), *list = NULL;
     int64_t *v;
     int i, n;
     if (sec == NULL || startIdx < 0) return ADV_ERROR;
@@ -336,8 +307,8 @@ static int adv_data(int32_t Handle, int32_t chIdx, int32_t startIdx, int32_t hol
             ((int32_t *)data)[i] = (int32_t)v[i];
     }
     free(v);
-    SET(dataTime, adv_time(f, "dataTime", startIdx));
-    SET(datamsec, adv_time(f, "datamsec", startIdx));
+    SET(dataTime, rf_header_item(f, "dataTime", startIdx));
+    SET(datamsec, rf_header_item(f, "datamsec", startIdx));
     return ADV_OK;
 }
 
@@ -354,8 +325,7 @@ EXPORT int DllDXADVGetLongData(int32_t Handle, int32_t chIdx, int32_t startIdx, 
 /* one status byte per sample from the channel's "alarm" list (missing: 0) */
 EXPORT int DllDXADVGetAlarmData(int32_t Handle, int32_t chIdx, int32_t startIdx, int32_t dataNum, uint8_t *alarm) {
     rf_file *f = rf_get_file(Handle);
-    char buf[64];
-    const char *sec = adv_item(f, "ch", chIdx, buf, sizeof buf);
+    const char *sec = rf_item_sec(f, "ch", chIdx);
     int i;
     if (sec == NULL || startIdx < 0) return ADV_ERROR;
     for (i = 0; alarm != NULL && i < dataNum; i++)

@@ -26,36 +26,12 @@
 #define DXP_BATCOMMENT 32
 #define DXP_OPELOGFILE 13
 
-#define H "header"
-#define SET(p, v) \
-    do {          \
-        if (p) *(p) = (v); \
-    } while (0)
 #define GETI(sec, key, def) ((int32_t)rf_geti(f, sec, key, def))
 
 static const char *const dxp_formats[] = {"DXP", NULL};
 
 static int dxp_validnum(rf_file *f) {
     return (int)rf_geti(f, H, "validNum", rf_list_count(rf_get(f, H, "time")));
-}
-
-static int32_t dxp_time(rf_file *f, const char *key, int n) {
-    return (int32_t)rf_list_int(rf_get(f, H, key), n, 0);
-}
-
-/* channels of chType (0 measured, 1 math) among [ch1], [ch2], ... */
-static int dxp_chcount(rf_file *f, int chType) {
-    int i, n = 0, all = rf_count_sections(f, "ch");
-    for (i = 1; i <= all; i++)
-        if (rf_geti(f, rf_sec("ch", i), "chType", 0) == chType) n++;
-    return n;
-}
-
-/* section prefix<index + 1> for a 0-based API index, or NULL when the file lacks it */
-static const char *dxp_item(rf_file *f, const char *prefix, int32_t index) {
-    static char sec[64];
-    snprintf(sec, sizeof sec, "%s%d", prefix, index + 1);
-    return (f != NULL && index >= 0 && rf_has_section(f, sec)) ? sec : NULL;
 }
 
 EXPORT int DllDXPopenReadFile(const char *FileName, int32_t *fileType, int32_t *handle) {
@@ -83,10 +59,10 @@ EXPORT int DllDXPgetCnctInfo(int32_t handle, char *serialNo, int32_t *startDataN
     rf_copystr(serialNo, rf_get(f, H, "serialNo"), DXP_SERIAL);
     SET(startDataNo, GETI(H, "startDataNo", 0));
     SET(endDataNo, GETI(H, "endDataNo", last));
-    SET(startTime, GETI(H, "startTime", dxp_time(f, "time", 0)));
-    SET(start125ms, GETI(H, "start125ms", dxp_time(f, "time125ms", 0)));
-    SET(endTime, GETI(H, "endTime", dxp_time(f, "time", last)));
-    SET(end125ms, GETI(H, "end125ms", dxp_time(f, "time125ms", last)));
+    SET(startTime, GETI(H, "startTime", rf_header_item(f, "time", 0)));
+    SET(start125ms, GETI(H, "start125ms", rf_header_item(f, "time125ms", 0)));
+    SET(endTime, GETI(H, "endTime", rf_header_item(f, "time", last)));
+    SET(end125ms, GETI(H, "end125ms", rf_header_item(f, "time125ms", last)));
     SET(fileType, GETI(H, "fileType", 10));
     SET(timeChange, GETI(H, "timeChange", 0));
     SET(startFactor, GETI(H, "startFactor", 0));
@@ -118,8 +94,8 @@ EXPORT int DllDXPgetBasicInfo(int32_t handle, char *serialNo, char *hostName, in
     }
     rf_copystr(serialNo, rf_get(f, H, "serialNo"), DXP_SERIAL);
     rf_copystr(hostName, rf_get(f, H, "hostName"), DXP_HOSTNAME);
-    SET(measChNum, GETI(H, "measChNum", dxp_chcount(f, 0)));
-    SET(mathChNum, GETI(H, "mathChNum", dxp_chcount(f, 1)));
+    SET(measChNum, GETI(H, "measChNum", rf_count_channels(f, 0, 0)));
+    SET(mathChNum, GETI(H, "mathChNum", rf_count_channels(f, 1, 0)));
     SET(validNum, dxp_validnum(f));
     SET(preLastNo, GETI(H, "preLastNo", 0));
     SET(thisLastNo, GETI(H, "thisLastNo", 0));
@@ -158,7 +134,7 @@ EXPORT int DllDXPgetBasicInfo(int32_t handle, char *serialNo, char *hostName, in
 /* groupIndx is 0-based: group 0 is [group1]; a group the file lacks gets a blank name */
 EXPORT int DllDXPgetGroupInfo(int32_t handle, int32_t groupIndx, char *groupName, int32_t *channelNum) {
     rf_file *f = rf_get_file(handle);
-    const char *sec = dxp_item(f, "group", groupIndx);
+    const char *sec = rf_item_sec(f, "group", groupIndx);
     if (f == NULL) return DXP_ERROR;
     rf_copystr(groupName, sec ? rf_get(f, sec, "groupName") : "", DXP_GRPNAME);
     if (sec == NULL) return DXP_ERROR;
@@ -189,7 +165,7 @@ EXPORT int DllDXPgetBatchInfo(int32_t handle, int32_t *startFlag, char *startUse
 EXPORT int DllDXPgetBatchComment(int32_t handle, int32_t no, char *inputUser, int32_t *time, int32_t *time125ms,
                                  char *comment) {
     rf_file *f = rf_get_file(handle);
-    const char *sec = dxp_item(f, "comment", no);
+    const char *sec = rf_item_sec(f, "comment", no);
     if (sec == NULL) return DXP_ERROR;
     rf_copystr(inputUser, rf_get(f, sec, "inputUser"), DXP_USERNAME);
     SET(time, GETI(sec, "time", 0));
@@ -210,7 +186,7 @@ EXPORT int DllDXPgetEachOpeLoginf(int32_t handle, int32_t no, int32_t *opeLogTim
                                   int32_t *opeLogSerial, int32_t *configSerial, int32_t *dataNo, int32_t *inputType,
                                   int32_t *operateId, char *opeUserName, int32_t *errorNo, char *FileName) {
     rf_file *f = rf_get_file(handle);
-    const char *sec = dxp_item(f, "opelog", no);
+    const char *sec = rf_item_sec(f, "opelog", no);
     if (sec == NULL) return DXP_ERROR;
     SET(opeLogTime, GETI(sec, "opeLogTime", 0));
     SET(opeLogTime125, GETI(sec, "opeLogTime125", 0));

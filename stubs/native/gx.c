@@ -15,12 +15,6 @@
 #define GX_ERROR (-2)
 #define GX_UNSUPPORT (-4)
 
-#define H "header"
-#define SET(p, v) \
-    do {          \
-        if (p) *(p) = (v); \
-    } while (0)
-
 typedef struct {
     int32_t low;
     int32_t high;
@@ -60,22 +54,6 @@ static int gx_filetype(rf_file *f) {
 
 static int64_t gx_scan(rf_file *f) {
     return rf_geti(f, H, "scanInterval", 1000);
-}
-
-/* channels of chType (1 measured, 2 math, 3 communication; default 1) among [ch1], [ch2], ... */
-static int gx_chcount(rf_file *f, int chType) {
-    int i, n = 0, all = rf_count_sections(f, "ch");
-    for (i = 1; i <= all; i++)
-        if (rf_geti(f, rf_sec("ch", i), "chType", 1) == chType) n++;
-    return n;
-}
-
-/* section name of item idx (0-based) of a numbered kind, or NULL when it does not exist */
-static const char *gx_item(rf_file *f, const char *prefix, int idx) {
-    static char sec[64];
-    if (f == NULL || idx < 0) return NULL;
-    snprintf(sec, sizeof sec, "%s%d", prefix, idx + 1);
-    return rf_has_section(f, sec) ? sec : NULL;
 }
 
 EXPORT int32_t DllGXFAOpenFile(const char *fileName, int32_t *handle) {
@@ -147,9 +125,9 @@ EXPORT int32_t DllGXFAGetUserActionInfo(int32_t handle, int32_t *startAction, in
 EXPORT int32_t DllGXFAGetChannelNumInfo(int32_t handle, int32_t *measNum, int32_t *mathNum, int32_t *commNum) {
     rf_file *f = rf_get_file(handle);
     if (f == NULL) return GX_ERROR;
-    SET(measNum, (int32_t)rf_geti(f, H, "measNum", gx_chcount(f, 1)));
-    SET(mathNum, (int32_t)rf_geti(f, H, "mathNum", gx_chcount(f, 2)));
-    SET(commNum, (int32_t)rf_geti(f, H, "commNum", gx_chcount(f, 3)));
+    SET(measNum, (int32_t)rf_geti(f, H, "measNum", rf_count_channels(f, 1, 1)));
+    SET(mathNum, (int32_t)rf_geti(f, H, "mathNum", rf_count_channels(f, 2, 1)));
+    SET(commNum, (int32_t)rf_geti(f, H, "commNum", rf_count_channels(f, 3, 1)));
     return GX_OK;
 }
 
@@ -159,7 +137,7 @@ EXPORT int32_t DllGXFAGetChannelInfo(int32_t handle, int32_t chIdx, int32_t *chT
                                      int32_t *logMax, int32_t *chColor, char *channelName, char *tagNo, char *tagComment,
                                      char *unit, int32_t *low, int32_t *high) {
     rf_file *f = rf_get_file(handle);
-    const char *sec = gx_item(f, "ch", chIdx);
+    const char *sec = rf_item_sec(f, "ch", chIdx);
     if (sec == NULL) return GX_ERROR;
     SET(chType, (int32_t)rf_geti(f, sec, "chType", 1));
     SET(dataType, (int32_t)rf_geti(f, sec, "dataType", 0));
@@ -181,7 +159,7 @@ EXPORT int32_t DllGXFAGetChannelInfo(int32_t handle, int32_t chIdx, int32_t *chT
 
 EXPORT int32_t DllGXFAGetChannelCalibInfo(int32_t handle, int32_t chIdx, int32_t *validFlag, int32_t *elementNum) {
     rf_file *f = rf_get_file(handle);
-    const char *sec = gx_item(f, "ch", chIdx);
+    const char *sec = rf_item_sec(f, "ch", chIdx);
     if (sec == NULL) return GX_ERROR;
     SET(validFlag, (int32_t)rf_geti(f, sec, "validFlag", 0));
     SET(elementNum, (int32_t)rf_geti(f, sec, "elementNum", 0));
@@ -236,7 +214,7 @@ EXPORT int32_t DllGXFAGetBatchTextNum(int32_t handle, int32_t *batchTextNum) {
 EXPORT int32_t DllGXFAGetGroupInfo(int32_t handle, int32_t groupIdx, int32_t *grpValidFlag, int32_t *grpNo,
                                    int32_t *chNumInGrp, char *groupName) {
     rf_file *f = rf_get_file(handle);
-    const char *sec = gx_item(f, "group", groupIdx);
+    const char *sec = rf_item_sec(f, "group", groupIdx);
     if (sec == NULL) return GX_ERROR;
     SET(grpValidFlag, (int32_t)rf_geti(f, sec, "grpValidFlag", 1));
     SET(grpNo, (int32_t)rf_geti(f, sec, "grpNo", groupIdx + 1));
@@ -254,7 +232,7 @@ EXPORT int32_t DllGXFAGetGroupChInfo(int32_t handle, int32_t groupIdx, int32_t c
                                      int32_t *tripValue03, int32_t *tripShow04, int32_t *tripColor04, int32_t *tripValue04,
                                      int32_t *chColor, int32_t *yAxisShow, int32_t *yAxisType) {
     rf_file *f = rf_get_file(handle);
-    const char *sec = gx_item(f, "group", groupIdx);
+    const char *sec = rf_item_sec(f, "group", groupIdx);
     int32_t *zero[] = {chShow, chMin, chMax, zoneMin, zoneMax, tripShow01, tripColor01, tripValue01, tripShow02,
                        tripColor02, tripValue02, tripShow03, tripColor03, tripValue03, tripShow04, tripColor04,
                        tripValue04, chColor, yAxisShow, yAxisType};
@@ -271,7 +249,7 @@ EXPORT int32_t DllGXFAGetMessageInfo(int32_t handle, int32_t msgIdx, int32_t *ms
                                      GXFATime64 *dataTimeSec, int32_t *dataTimeMsec, char *messageUser, char *message,
                                      int32_t reserved) {
     rf_file *f = rf_get_file(handle);
-    const char *sec = gx_item(f, "event", msgIdx);
+    const char *sec = rf_item_sec(f, "event", msgIdx);
     (void)reserved;
     if (sec == NULL) return GX_ERROR;
     SET(msgNo, (int32_t)rf_geti(f, sec, "msgNo", 0));
@@ -302,7 +280,7 @@ EXPORT int32_t DllGXFAGetBatchInfo(int32_t handle, int32_t *batchUsedFlag, char 
 EXPORT int32_t DllGXFAGetBatchComment(int32_t handle, int32_t commentIdx, GXFATime64 *batchTimeSec, int32_t *batchTimeMsec,
                                       char *batchUser, char *batchComment) {
     rf_file *f = rf_get_file(handle);
-    const char *sec = gx_item(f, "batchComment", commentIdx);
+    const char *sec = rf_item_sec(f, "batchComment", commentIdx);
     if (sec == NULL) return GX_ERROR;
     gx_time(batchTimeSec, rf_geti(f, sec, "batchTimeSec", 0));
     SET(batchTimeMsec, (int32_t)rf_geti(f, sec, "batchTimeMsec", 0));
@@ -314,7 +292,7 @@ EXPORT int32_t DllGXFAGetBatchComment(int32_t handle, int32_t commentIdx, GXFATi
 /* textIdx is 0-based: text 0 is [batchText1] */
 EXPORT int32_t DllGXFAGetBatchText(int32_t handle, int32_t textIdx, char *batchTitle, char *batchText) {
     rf_file *f = rf_get_file(handle);
-    const char *sec = gx_item(f, "batchText", textIdx);
+    const char *sec = rf_item_sec(f, "batchText", textIdx);
     if (sec == NULL) return GX_ERROR;
     gx_text(batchTitle, rf_get(f, sec, "batchTitle"));
     gx_text(batchText, rf_get(f, sec, "batchText"));
@@ -327,7 +305,7 @@ EXPORT int32_t DllGXFAGetBatchText(int32_t handle, int32_t textIdx, char *batchT
 static int32_t gx_read(int32_t handle, int32_t chIdx, int32_t beginIdx, int32_t num, const char *keyMin, const char *keyMax,
                        int zeroOk, int32_t *out32, uint8_t *out8, int32_t *realNum) {
     rf_file *f = rf_get_file(handle);
-    const char *sec = gx_item(f, "ch", chIdx);
+    const char *sec = rf_item_sec(f, "ch", chIdx);
     const char *lmin, *lmax;
     int i, n, rng, w = 0;
     int64_t v;

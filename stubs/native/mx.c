@@ -20,28 +20,10 @@
 #define MX_TAG 16
 #define MX_UNIT 8
 
-#define H "header"
-#define SET(p, v) \
-    do {          \
-        if (p) *(p) = (v); \
-    } while (0)
-
 static const char *const mx_formats[] = {"MX", NULL};
 
 static int mx_code(int r) {
     return r == RF_NOT_EXIST ? MX_NOT_EXIST : r == RF_UNSUPPORT ? MX_UNSUPPORT : MX_OK;
-}
-
-static int32_t mx_time(rf_file *f, const char *key, int n) {
-    return (int32_t)rf_list_int(rf_get(f, H, key), n, 0);
-}
-
-/* channels of chType (0 measured, 1 math) among [ch1], [ch2], ... */
-static int mx_chcount(rf_file *f, int chType) {
-    int i, n = 0, all = rf_count_sections(f, "ch");
-    for (i = 1; i <= all; i++)
-        if (rf_geti(f, rf_sec("ch", i), "chType", 0) == chType) n++;
-    return n;
 }
 
 EXPORT int DllMXopenReadFile(const char *FileName, int32_t *handle) {
@@ -61,14 +43,14 @@ EXPORT int DllMXgetInfoFile(int32_t handle, char *hardName, char *serialNo, int3
     n = (int)rf_geti(f, H, "validNum", rf_list_count(rf_get(f, H, "time")));
     rf_copystr(hardName, rf_get(f, H, "hardName"), MX_HARDNAME);
     rf_copystr(serialNo, rf_get(f, H, "serialNo"), MX_SERIAL);
-    SET(measChNum, (int32_t)rf_geti(f, H, "measChNum", mx_chcount(f, 0)));
-    SET(mathChNum, (int32_t)rf_geti(f, H, "mathChNum", mx_chcount(f, 1)));
+    SET(measChNum, (int32_t)rf_geti(f, H, "measChNum", rf_count_channels(f, 0, 0)));
+    SET(mathChNum, (int32_t)rf_geti(f, H, "mathChNum", rf_count_channels(f, 1, 0)));
     SET(validNum, n);
     SET(scanInterval, (int32_t)rf_geti(f, H, "scanInterval", 0));
-    SET(startTime, (int32_t)rf_geti(f, H, "startTime", mx_time(f, "time", 0)));
-    SET(startMsec, (int32_t)rf_geti(f, H, "startMsec", mx_time(f, "timeMsec", 0)));
-    SET(endTime, (int32_t)rf_geti(f, H, "endTime", mx_time(f, "time", n - 1)));
-    SET(endMsec, (int32_t)rf_geti(f, H, "endMsec", mx_time(f, "timeMsec", n - 1)));
+    SET(startTime, (int32_t)rf_geti(f, H, "startTime", rf_header_item(f, "time", 0)));
+    SET(startMsec, (int32_t)rf_geti(f, H, "startMsec", rf_header_item(f, "timeMsec", 0)));
+    SET(endTime, (int32_t)rf_geti(f, H, "endTime", rf_header_item(f, "time", n - 1)));
+    SET(endMsec, (int32_t)rf_geti(f, H, "endMsec", rf_header_item(f, "timeMsec", n - 1)));
     return MX_OK;
 }
 

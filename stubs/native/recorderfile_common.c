@@ -163,6 +163,24 @@ int rf_count_sections(rf_file *f, const char *prefix) {
     return n;
 }
 
+const char *rf_item_sec(rf_file *f, const char *prefix, int idx) {
+    static char buf[64];
+    if (f == NULL || idx < 0) return NULL;
+    snprintf(buf, sizeof buf, "%s%d", prefix, idx + 1);
+    return rf_has_section(f, buf) ? buf : NULL;
+}
+
+int rf_count_channels(rf_file *f, int chType, int def) {
+    int i, n = 0, all = rf_count_sections(f, "ch");
+    for (i = 1; i <= all; i++)
+        if (rf_geti(f, rf_sec("ch", i), "chType", def) == chType) n++;
+    return n;
+}
+
+int32_t rf_header_item(rf_file *f, const char *key, int n) {
+    return (int32_t)rf_list_int(rf_get(f, H, key), n, 0);
+}
+
 int rf_list_count(const char *list) {
     int n = 1;
     if (list == NULL || *list == 0) return 0;

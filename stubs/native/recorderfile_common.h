@@ -9,6 +9,13 @@
 
 #define EXPORT __attribute__((visibility("default")))
 
+/* the file-level section, and an output set only where the caller passed one */
+#define H "header"
+#define SET(p, v) \
+    do {          \
+        if (p) *(p) = (v); \
+    } while (0)
+
 /* results of rf_open; each API maps them to its own error codes */
 #define RF_OK 0
 #define RF_NOT_EXIST 1
@@ -42,6 +49,13 @@ int rf_has_section(rf_file *f, const char *sec);
 const char *rf_sec(const char *prefix, int n);
 /* number of sections prefix1, prefix2, ... (stops at the first gap) */
 int rf_count_sections(rf_file *f, const char *prefix);
+/* the section of the API's 0-based item idx (prefix1 for 0), in a static buffer of its own,
+ * or NULL when the file has no such section */
+const char *rf_item_sec(rf_file *f, const char *prefix, int idx);
+/* number of [chN] sections whose chType is chType (def where a section has no chType) */
+int rf_count_channels(rf_file *f, int chType, int def);
+/* item n of the header's comma list key, 0 where it has none */
+int32_t rf_header_item(rf_file *f, const char *key, int n);
 
 /* comma lists: item count, the n-th (0-based) item as a number, and a run of items */
 int rf_list_count(const char *list);
