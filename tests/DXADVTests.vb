@@ -30,9 +30,13 @@ Public Class DXADVTests
         Assert.Equal("2", Row(sInfo, "lMeasChannelCount"))
         Assert.Equal("10", Row(sInfo, "lValidDataCount"))
         Assert.Equal("S5A812345", Row(sInfo, "sSerialNo"))
+        Assert.Equal({"Miller", "Smith"}, {Row(sInfo, "sStartUser"), Row(sInfo, "sStopUser")})
         Assert.Contains("Device Type: " & vbTab & "DX1006", lst.Items.Cast(Of String))
         Assert.Contains("Batch Name: " & vbTab & "BATCH-7", lst.Items.Cast(Of String))
         Assert.Contains("Signature 1: " & vbTab & "Pass", lst.Items.Cast(Of String))
+        ' The second text and signature comment are shorter than the first: nothing of the first stays.
+        Assert.Contains("Text 2: " & vbTab & "Night", lst.Items.Cast(Of String))
+        Assert.Contains("Signature 2: " & vbTab & "open", lst.Items.Cast(Of String))
     End Sub
 
     <Fact>
@@ -41,11 +45,12 @@ Public Class DXADVTests
         Dim lstRows = objData.cDXADVGetMeasDataEx(0, sFile, sDate, sTime, sTimeEasy, sTimeMsec)
         Assert.Equal(30, lstRows.Count)
         ' Sample 1 of each channel: linear with one decimal, log scale (10 ^ (raw / 1000)), math.
-        Dim r1 = lstRows.Find(Function(y) y.Channel = 1 AndAlso y.MeasurementIndex = 1)
+        Dim r1 = lstRows.Find(Function(y) y.Channel = 12 AndAlso y.MeasurementIndex = 1)
         Assert.Equal({21.7, 21.9}, {r1.ValueMin, r1.ValueMax})
         Assert.Equal("08:00:01.500", r1.sTime)
         Assert.Equal(1710489601, r1.lTimeInSec)
-        Dim r2 = lstRows.Find(Function(y) y.Channel = 2 AndAlso y.MeasurementIndex = 1)
+        Dim r2 = lstRows.Find(Function(y) y.Channel = 7 AndAlso y.MeasurementIndex = 1)
+        Assert.Equal("7", r2.sChannelName)
         Assert.Equal(0.01, r2.ValueMin, 6)
         Assert.Equal(0.1, r2.ValueMax, 6)
         Dim r3 = lstRows.Find(Function(y) y.Channel = 101 AndAlso y.MeasurementIndex = 1)

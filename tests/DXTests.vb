@@ -39,7 +39,7 @@ Public Class DXTests
                                     "Batch Name: " & vbTab & "BATCH-7"}
             Assert.Contains(sRow, lstRows)
         Next
-        Assert.StartsWith("Group Name: " & vbTab & "GROUP 1", lstRows.Single(Function(s) s.StartsWith("Group Name")))
+        Assert.Contains("Group Name: " & vbTab & "HEATERS [ENERGY] ", lstRows)
         Dim dicInfo = Enumerable.Range(0, arInfo.GetLength(0)).ToDictionary(Function(i) arInfo(i, 0), Function(i) arInfo(i, 1))
         Assert.Equal("2", dicInfo("lMeasChannelCount"))
         Assert.Equal("10", dicInfo("lValidDataCount"))

@@ -373,7 +373,7 @@ Partial Module DllDXADVFileAccess
 410:
             DllDXADVGetBatchInfo(lFileHandle, startAction, stopAction, startUser.Value, stopUser.Value, batchValidFlag)
 420:
-            DllDXFileAccess.fkt_StrFilter(startUser.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+            sStartUser = DllDXFileAccess.fkt_StrFilter(startUser.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 430:
             Select Case startAction
                 Case 0
@@ -400,7 +400,7 @@ Partial Module DllDXADVFileAccess
 500:
             End Select
 510:
-            DllDXFileAccess.fkt_StrFilter(stopUser.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+            sStopUser = DllDXFileAccess.fkt_StrFilter(stopUser.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 520:
             Select Case stopAction
                 Case 0

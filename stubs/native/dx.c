@@ -27,14 +27,6 @@
 
 static const char *const dx_formats[] = {"DX", "CX", NULL};
 
-/* text as the DLL writes it: a C string, and the rest of the caller's buffer cleared like the
- * NULs of a new FixedLengthString (fkt_StrFilter drops NULs but keeps blanks, and the channel
- * number is read from the last two characters of the filtered ChId) */
-static void dx_copystr(char *dst, const char *src, int size) {
-    rf_copystr(dst, src, size);
-    while (dst != NULL && size > 0 && dst[size - 1] == ' ') dst[--size] = '\0';
-}
-
 static int dx_code(int r) {
     return r == RF_NOT_EXIST ? DX_NOT_EXIST : r == RF_UNSUPPORT ? DX_UNSUPPORT : DX_OK;
 }
@@ -103,7 +95,7 @@ EXPORT int DllDXgetInfoFile(int32_t handle, int32_t *measChNum, int32_t *mathChN
     SET(alarmON, (int32_t)rf_geti(f, H, "alarmON", 0));
     SET(alarmLevels, (int32_t)rf_geti(f, H, "alarmLevels", 0));
     SET(eventNum, (int32_t)rf_geti(f, H, "eventNum", rf_count_sections(f, "event")));
-    dx_copystr(hardName, rf_get(f, H, "hardName"), DX_HARDNAME);
+    rf_copycstr(hardName, rf_get(f, H, "hardName"), DX_HARDNAME);
     SET(crcStatus, (int32_t)rf_geti(f, H, "crcStatus", 0));
     SET(alarmNum, (int32_t)rf_geti(f, H, "alarmNum", rf_count_sections(f, "alarm")));
     SET(extChNum, (int32_t)rf_geti(f, H, "extChNum", 0));
@@ -121,32 +113,32 @@ EXPORT int DllDXgetInfo2File(int32_t handle, int16_t *fileType, char *serialNo, 
     rf_file *f = rf_get_file(handle);
     if (f == NULL) return DX_ERROR;
     SET(fileType, (int16_t)dx_filetype(f));
-    dx_copystr(serialNo, rf_get(f, H, "serialNo"), DX_SERIAL);
+    rf_copycstr(serialNo, rf_get(f, H, "serialNo"), DX_SERIAL);
     SET(preLastNo, (int32_t)rf_geti(f, H, "preLastNo", 0));
     SET(thisLastNo, (int32_t)rf_geti(f, H, "thisLastNo", 0));
     SET(localLastNo, (int32_t)rf_geti(f, H, "localLastNo", 0));
     SET(convertFlag, (int32_t)rf_geti(f, H, "convertFlag", 0));
-    dx_copystr(comment, rf_get(f, H, "comment"), DX_COMMENT);
+    rf_copycstr(comment, rf_get(f, H, "comment"), DX_COMMENT);
     SET(timeChange, (int32_t)rf_geti(f, H, "timeChange", 0));
     SET(startFactor, (int32_t)rf_geti(f, H, "startFactor", 0));
     SET(stopFactor, (int32_t)rf_geti(f, H, "stopFactor", 0));
     SET(userInfo, (int32_t)rf_geti(f, H, "userInfo", 0));
     SET(startFlag, (int32_t)rf_geti(f, H, "startFlag", 0));
-    dx_copystr(startUser, rf_get(f, H, "startUser"), DX_NAME);
+    rf_copycstr(startUser, rf_get(f, H, "startUser"), DX_NAME);
     SET(stopFlag, (int32_t)rf_geti(f, H, "stopFlag", 0));
-    dx_copystr(stopUser, rf_get(f, H, "stopUser"), DX_NAME);
+    rf_copycstr(stopUser, rf_get(f, H, "stopUser"), DX_NAME);
     SET(batchFlag, (int32_t)rf_geti(f, H, "batchFlag", 0));
-    dx_copystr(application, rf_get(f, H, "application"), DX_NAME);
-    dx_copystr(supervisor, rf_get(f, H, "supervisor"), DX_NAME);
-    dx_copystr(manager, rf_get(f, H, "manager"), DX_NAME);
-    dx_copystr(batchName, rf_get(f, H, "batchName"), DX_NAME);
+    rf_copycstr(application, rf_get(f, H, "application"), DX_NAME);
+    rf_copycstr(supervisor, rf_get(f, H, "supervisor"), DX_NAME);
+    rf_copycstr(manager, rf_get(f, H, "manager"), DX_NAME);
+    rf_copycstr(batchName, rf_get(f, H, "batchName"), DX_NAME);
     SET(batchNo, (int32_t)rf_geti(f, H, "batchNo", 0));
-    dx_copystr(btCmmntUser, rf_get(f, H, "btCmmntUser"), DX_NAME);
+    rf_copycstr(btCmmntUser, rf_get(f, H, "btCmmntUser"), DX_NAME);
     SET(btCmmntTime, (int32_t)rf_geti(f, H, "btCmmntTime", 0));
     SET(btCmmntTime125ms, (int32_t)rf_geti(f, H, "btCmmntTime125ms", 0));
-    dx_copystr(btComment1, rf_get(f, H, "btComment1"), DX_COMMENT);
-    dx_copystr(btComment2, rf_get(f, H, "btComment2"), DX_COMMENT);
-    dx_copystr(btComment3, rf_get(f, H, "btComment3"), DX_COMMENT);
+    rf_copycstr(btComment1, rf_get(f, H, "btComment1"), DX_COMMENT);
+    rf_copycstr(btComment2, rf_get(f, H, "btComment2"), DX_COMMENT);
+    rf_copycstr(btComment3, rf_get(f, H, "btComment3"), DX_COMMENT);
     SET(tagFlag, (int32_t)rf_geti(f, H, "tagFlag", 0));
     SET(logDigit, (int32_t)rf_geti(f, H, "logDigit", 0));
     SET(circleTime, (int32_t)rf_geti(f, H, "circleTime", 0));
@@ -163,10 +155,10 @@ EXPORT int DllDXgetChDataInfoFile(int32_t handle, int32_t chIndx, int32_t *chTyp
     if (f == NULL || chIndx < 0 || !rf_has_section(f, sec)) return DX_ERROR;
     SET(chType, (int32_t)rf_geti(f, sec, "chType", 0));
     SET(dataType, (int32_t)rf_geti(f, sec, "dataType", 0));
-    dx_copystr(ChId, rf_get(f, sec, "ChId"), DX_CHID);
-    dx_copystr(tag, rf_get(f, sec, "tag"), DX_TAG);
-    dx_copystr(TagID, rf_get(f, sec, "TagID"), DX_TAGID);
-    dx_copystr(Unit, rf_get(f, sec, "Unit"), DX_UNIT);
+    rf_copycstr(ChId, rf_get(f, sec, "ChId"), DX_CHID);
+    rf_copycstr(tag, rf_get(f, sec, "tag"), DX_TAG);
+    rf_copycstr(TagID, rf_get(f, sec, "TagID"), DX_TAGID);
+    rf_copycstr(Unit, rf_get(f, sec, "Unit"), DX_UNIT);
     SET(decPnt, (int32_t)rf_geti(f, sec, "decPnt", 0));
     return DX_OK;
 }
@@ -258,7 +250,7 @@ EXPORT int DllDXgetGroupInfoFile(int32_t handle, int32_t groupIndx, char *groupN
     char sec[64];
     snprintf(sec, sizeof sec, "group%d", groupIndx + 1);
     if (f == NULL || groupIndx < 0 || !rf_has_section(f, sec)) return DX_ERROR;
-    dx_copystr(groupName, rf_get(f, sec, "groupName"), DX_GRPNAME);
+    rf_copystr(groupName, rf_get(f, sec, "groupName"), DX_GRPNAME);
     SET(channelNum, (int32_t)rf_geti(f, sec, "channelNum", rf_list_count(rf_get(f, sec, "chIndx"))));
     return DX_OK;
 }

@@ -40,21 +40,6 @@ typedef struct {
 
 static const char *const adv_formats[] = {"DXADV", NULL};
 
-/* text into the caller's buffer of size bytes as the DLL writes it: at most size - 1 bytes (never
- * inside a UTF-8 character) and a NUL; the rest of the buffer keeps what the caller put there */
-static void adv_copystr(char *dst, const char *src, int size) {
-    int n;
-    if (dst == NULL || size < 1) return;
-    if (src == NULL) src = "";
-    n = (int)strlen(src);
-    if (n > size - 1) {
-        n = size - 1;
-        while (n > 0 && ((unsigned char)src[n] & 0xC0) == 0x80) n--;
-    }
-    memcpy(dst, src, n);
-    dst[n] = 0;
-}
-
 static int adv_code(int r) {
     return r == RF_NOT_EXIST ? ADV_NOT_EXIST : r == RF_UNSUPPORT ? ADV_UNSUPPORT : ADV_OK;
 }
@@ -85,7 +70,7 @@ EXPORT int DllDXADVGetCnctInfo(int32_t Handle, char *serialNo, adv_int64 *startD
     int last;
     if (f == NULL) return ADV_ERROR;
     last = adv_datanum(f) - 1;
-    adv_copystr(serialNo, rf_get(f, H, "serialNo"), ADV_SERIAL);
+    rf_copycstr(serialNo, rf_get(f, H, "serialNo"), ADV_SERIAL);
     if (startDataNo) {
         startDataNo->low = (int32_t)rf_geti(f, H, "startDataNo", 0);
         startDataNo->high = 0;
@@ -112,12 +97,12 @@ EXPORT int DllDXADVGetCommonInfo(int32_t Handle, char *hardName, int32_t *dstFla
                                  int32_t *crcStatus) {
     rf_file *f = rf_get_file(Handle);
     if (f == NULL) return ADV_ERROR;
-    adv_copystr(hardName, rf_get(f, H, "hardName"), ADV_HARDNAME);
+    rf_copycstr(hardName, rf_get(f, H, "hardName"), ADV_HARDNAME);
     SET(dstFlag, (int32_t)rf_geti(f, H, "dstFlag", 0));
     SET(timeZone, (int32_t)rf_geti(f, H, "timeZone", 0));
     SET(tagChannel, (int32_t)rf_geti(f, H, "tagChannel", 0));
     SET(logDigit, (int32_t)rf_geti(f, H, "logDigit", 0));
-    adv_copystr(fileText, rf_get(f, H, "fileText"), ADV_FILETEXT);
+    rf_copycstr(fileText, rf_get(f, H, "fileText"), ADV_FILETEXT);
     SET(langCode, (int32_t)rf_geti(f, H, "langCode", 0));
     SET(crcStatus, (int32_t)rf_geti(f, H, "crcStatus", 0));
     return ADV_OK;
@@ -158,7 +143,7 @@ EXPORT int DllDXADVGetGroupInfo(int32_t Handle, int32_t groupIdx, char *name, in
     rf_file *f = rf_get_file(Handle);
     const char *sec = rf_item_sec(f, "group", groupIdx);
     if (sec == NULL) return ADV_ERROR;
-    adv_copystr(name, rf_get(f, sec, "name"), ADV_GRPNAME);
+    rf_copycstr(name, rf_get(f, sec, "name"), ADV_GRPNAME);
     SET(channelNum, (int32_t)rf_geti(f, sec, "channelNum", 0));
     SET(groupNo, (int32_t)rf_geti(f, sec, "groupNo", groupIdx + 1));
     SET(validFlag, (int32_t)rf_geti(f, sec, "validFlag", 1));
@@ -203,8 +188,8 @@ EXPORT int DllDXADVGetSignatureInfo(int32_t Handle, int32_t Index, int32_t *stat
     const char *sec = rf_item_sec(f, "signature", Index);
     if (sec == NULL) return ADV_ERROR;
     SET(status, (int32_t)rf_geti(f, sec, "status", -1));
-    adv_copystr(userName, rf_get(f, sec, "userName"), ADV_SIGNUSER);
-    adv_copystr(comment, rf_get(f, sec, "comment"), ADV_SIGNCOMMENT);
+    rf_copycstr(userName, rf_get(f, sec, "userName"), ADV_SIGNUSER);
+    rf_copycstr(comment, rf_get(f, sec, "comment"), ADV_SIGNCOMMENT);
     SET(signTime, (int32_t)rf_geti(f, sec, "signTime", 0));
     SET(signmsec, (int32_t)rf_geti(f, sec, "signmsec", 0));
     return ADV_OK;
@@ -216,8 +201,8 @@ EXPORT int DllDXADVGetBatchInfo(int32_t Handle, int32_t *startAction, int32_t *s
     if (f == NULL) return ADV_ERROR;
     SET(startAction, (int32_t)rf_geti(f, H, "startAction", 0));
     SET(stopAction, (int32_t)rf_geti(f, H, "stopAction", 0));
-    adv_copystr(startUser, rf_get(f, H, "startUser"), ADV_USER);
-    adv_copystr(stopUser, rf_get(f, H, "stopUser"), ADV_USER);
+    rf_copycstr(startUser, rf_get(f, H, "startUser"), ADV_USER);
+    rf_copycstr(stopUser, rf_get(f, H, "stopUser"), ADV_USER);
     SET(batchValidFlag, (int32_t)rf_geti(f, H, "batchValidFlag", 0));
     return ADV_OK;
 }
@@ -225,7 +210,7 @@ EXPORT int DllDXADVGetBatchInfo(int32_t Handle, int32_t *startAction, int32_t *s
 EXPORT int DllDXADVGetBatchNames(int32_t Handle, char *batchName, int32_t *batchLotNo, int32_t *batchLotNoDigit) {
     rf_file *f = rf_get_file(Handle);
     if (f == NULL) return ADV_ERROR;
-    adv_copystr(batchName, rf_get(f, H, "batchName"), ADV_BATCHNAME);
+    rf_copycstr(batchName, rf_get(f, H, "batchName"), ADV_BATCHNAME);
     SET(batchLotNo, (int32_t)rf_geti(f, H, "batchLotNo", 0));
     SET(batchLotNoDigit, (int32_t)rf_geti(f, H, "batchLotNoDigit", 0));
     return ADV_OK;
@@ -240,8 +225,8 @@ EXPORT int DllDXADVGetBatchComment(int32_t Handle, int32_t commentNo, int32_t *c
     snprintf(sec, sizeof sec, "batchComment%d", commentNo + 1);
     SET(cmtTime, (int32_t)rf_geti(f, sec, "cmtTime", 0));
     SET(cmtmsec, (int32_t)rf_geti(f, sec, "cmtmsec", 0));
-    adv_copystr(userName, rf_get(f, sec, "userName"), ADV_USER);
-    adv_copystr(comment, rf_get(f, sec, "comment"), ADV_COMMENT);
+    rf_copycstr(userName, rf_get(f, sec, "userName"), ADV_USER);
+    rf_copycstr(comment, rf_get(f, sec, "comment"), ADV_COMMENT);
     return ADV_OK;
 }
 
@@ -256,8 +241,8 @@ EXPORT int DllDXADVGetBatchDescription(int32_t Handle, int32_t textIdx, char *ti
     rf_file *f = rf_get_file(Handle);
     const char *sec = rf_item_sec(f, "batchDescription", textIdx);
     if (sec == NULL) return ADV_ERROR;
-    adv_copystr(title, rf_get(f, sec, "title"), ADV_TITLE);
-    adv_copystr(text, rf_get(f, sec, "text"), ADV_TEXT);
+    rf_copycstr(title, rf_get(f, sec, "title"), ADV_TITLE);
+    rf_copycstr(text, rf_get(f, sec, "text"), ADV_TEXT);
     return ADV_OK;
 }
 
@@ -270,9 +255,9 @@ EXPORT int DllDXADVGetChannelInfo(int32_t Handle, int32_t chIdx, int32_t *chType
     if (sec == NULL) return ADV_ERROR;
     SET(chType, (int32_t)rf_geti(f, sec, "chType", 0));
     SET(dataType, (int32_t)rf_geti(f, sec, "dataType", 0));
-    adv_copystr(name, rf_get(f, sec, "name"), ADV_CHNAME);
-    adv_copystr(tag, rf_get(f, sec, "tag"), ADV_TAG);
-    adv_copystr(unit, rf_get(f, sec, "unit"), ADV_UNIT);
+    rf_copycstr(name, rf_get(f, sec, "name"), ADV_CHNAME);
+    rf_copycstr(tag, rf_get(f, sec, "tag"), ADV_TAG);
+    rf_copycstr(unit, rf_get(f, sec, "unit"), ADV_UNIT);
     SET(decPnt, (int32_t)rf_geti(f, sec, "decPnt", 0));
     SET(min, rf_getd(f, sec, "min", 0));
     SET(max, rf_getd(f, sec, "max", 0));

@@ -222,6 +222,19 @@ void rf_copystr(char *dst, const char *src, int size) {
     memset(dst + n, ' ', size - n);
 }
 
+void rf_copycstr(char *dst, const char *src, int size) {
+    int n;
+    if (dst == NULL || size < 1) return;
+    if (src == NULL) src = "";
+    n = (int)strlen(src);
+    if (n > size - 1) {
+        n = size - 1;
+        while (n > 0 && ((unsigned char)src[n] & 0xC0) == 0x80) n--;
+    }
+    memcpy(dst, src, n);
+    memset(dst + n, 0, size - n);
+}
+
 void rf_todatetime(int32_t t, int32_t *y, int32_t *mo, int32_t *d, int32_t *h, int32_t *mi, int32_t *s) {
     time_t tt = (time_t)t;
     struct tm tmv;

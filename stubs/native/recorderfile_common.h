@@ -68,6 +68,10 @@ int rf_list_ints(const char *list, int start, int num, int64_t *out);
  * no NUL (the caller's string keeps its own end); nothing when dst is NULL or size < 1 */
 void rf_copystr(char *dst, const char *src, int size);
 
+/* text as the DLLs write it, a C string: at most size - 1 bytes (never inside a UTF-8 character),
+ * then NULs to the end of the caller's buffer, so no text of an earlier call stays behind */
+void rf_copycstr(char *dst, const char *src, int size);
+
 /* seconds since 1970 into calendar fields, without any time-zone shift */
 void rf_todatetime(int32_t t, int32_t *y, int32_t *mo, int32_t *d, int32_t *h, int32_t *mi, int32_t *s);
 
