@@ -85,6 +85,38 @@ Public Class AdvancedContentTests
         Return If(IO.File.Exists(sLog), IO.File.ReadAllText(sLog), "")
     End Function
 
+    ''' <summary>
+    ''' Pumps the messages (the worker threads hand their rows and chart over by Invoke) until
+    ''' bDone holds, for at most 20 s.
+    ''' </summary>
+    Private Shared Sub WaitFor(ByVal bDone As Func(Of Boolean))
+        Dim sw As Stopwatch = Stopwatch.StartNew
+        Do Until bDone() OrElse sw.ElapsedMilliseconds > 20000
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
+
+    ''' <summary>
+    ''' Runs act with the README's opener stand-in (bin/opener/xdg-open) on PATH and returns the
+    ''' lines that it logged, once there are iCount of them.
+    ''' </summary>
+    Private Shared Function Opened(ByVal iCount As Integer, ByVal act As Action) As String()
+        Dim sOpener As String = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "bin", "opener"))
+        Dim sLog As String = IO.Path.Combine(sOpener, "opener.log")
+        Dim sOldPath As String = Environment.GetEnvironmentVariable("PATH")
+        Dim iLogLength As Integer = If(IO.File.Exists(sLog), IO.File.ReadAllText(sLog).Length, 0)
+        Dim asNew() As String = {}
+        Environment.SetEnvironmentVariable("PATH", sOpener & IO.Path.PathSeparator & sOldPath)
+        act()
+        WaitFor(Function()
+                    asNew = If(IO.File.Exists(sLog), IO.File.ReadAllText(sLog).Substring(iLogLength).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries), {})
+                    Return asNew.Length >= iCount
+                End Function)
+        Environment.SetEnvironmentVariable("PATH", sOldPath)
+        Return asNew
+    End Function
+
     <Fact>
     Public Sub LicenceTabRefusesTheKey()
         Dim frm As frm_main = NewMainForm()
@@ -286,29 +318,39 @@ Public Class AdvancedContentTests
     End Sub
 
     ''' <summary>
-    ''' Only file drops are taken; dropped files are opened one after the other, the last one
-    ''' staying the current file.
+    ''' Only file drops are taken. A dropped file shows its rows (demo version) and the trend
+    ''' chart of its first channel as the reader returns it (demo zeros included); the channel
+    ''' list holds the file's channels, and picking one redraws the chart with its values.
     ''' </summary>
     <Fact>
-    Public Sub DroppedFilesOpenOneAfterTheOther()
+    Public Sub DroppedFileShowsRowsChartAndChannelList()
         Dim frm As frm_main = NewMainForm()
         Dim sDev As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "sample.dev")
-        Dim sCds As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "sample.cds")
+        Dim sDate() As String = Nothing, sTime() As String = Nothing, sTimeEasy() As String = Nothing, sTimeMsec() As String = Nothing
+        Dim lstValues = New norviza.cls_data().cDXGetMeasDataEx(0, sDev, sDate, sTime, sTimeEasy, sTimeMsec)
+        ' As LoadDialog does at the start: the form and its controls get their windows before any file.
+        frm.Show() : frm.Hide()
         Dim eText As New DragEventArgs(New DataObject(DataFormats.Text, "x"), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None)
         Run(frm, "lst_fileinfo_DragEnter", eText)
         Assert.Equal(DragDropEffects.None, eText.Effect)
-        Dim eFiles As New DragEventArgs(New DataObject(DataFormats.FileDrop, {sDev, sCds}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None)
+        Dim eFiles As New DragEventArgs(New DataObject(DataFormats.FileDrop, {sDev}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None)
         Run(frm, "lst_fileinfo_DragEnter", eFiles)
         Assert.Equal(DragDropEffects.Copy, eFiles.Effect)
         Run(frm, "lst_fileinfo_DragDrop", eFiles)
-        Assert.Equal(sCds, gl_sFilename)
-        Assert.True(frm.Visible)
+        WaitFor(Function() frm.lst_fileinfo.Items.Count > 0 AndAlso frm.cmb_channellist.Items.Count > 0 AndAlso gl_iStatus = 0)
+        Assert.Equal({"File name:" & vbTab & "sample.dev", "DEMOVERSION", "DEMOVERSION", "DEMOVERSION", "", "PLEASE CHECK YOUR LICENSE NO!"}, frm.lst_fileinfo.Items.Cast(Of String).ToArray)
+        Assert.Equal({"1", "2", "31"}, frm.cmb_channellist.Items.Cast(Of String).ToArray)
+        Dim lY = Function() CType(Field(frm.cht_trend.Series("Series1").Points, "m_lY"), List(Of Double)).ToArray
+        Assert.Equal(lstValues.Where(Function(r) r.ChannelIndex = 0).Select(Function(r) r.ValueMin).ToArray, lY())
+        Assert.Contains(0.0, lY())
+        frm.cmb_channellist.SelectedIndex = 1
+        Assert.Equal(lstValues.Where(Function(r) r.Channel = 2).Select(Function(r) r.ValueMin).ToArray, lY())
         frm.Dispose()
     End Sub
 
     ''' <summary>
     ''' The export adds ".PNL" to a name that does not end in PNL in any case. The file dialog
-    ''' (All files) is answered with a full path, then the message of the opening is closed.
+    ''' (All files) is answered with a full path; the exported file is then opened.
     ''' </summary>
     <Fact>
     Public Sub ExportNameGetsPnlUnlessItEndsInPnl()
@@ -316,19 +358,56 @@ Public Class AdvancedContentTests
         Dim sDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "pnl" & Guid.NewGuid.ToString("N"))
         IO.Directory.CreateDirectory(sDir)
         gl_sFilename = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "sample.dsd")
-        For Each sName As String In {"abc", "set.pNl"}
-            OnForm(Function(f) TypeOf FileDialogOf(f) Is SaveFileDialog, Sub(f)
-                                                                             Dim dlg As SaveFileDialog = FileDialogOf(f)
-                                                                             CType(Field(dlg, "fileTypeComboBox"), ComboBox).SelectedIndex = 1
-                                                                             CType(Field(dlg, "fileNameComboBox"), ComboBox).Text = IO.Path.Combine(sDir, sName)
-                                                                             CType(Field(dlg, "openSaveButton"), Button).PerformClick()
-                                                                             OnForm(Function(m) m.GetType.Name = "MessageBoxForm", Sub(m) Return)
-                                                                         End Sub)
-            Run(frm, "ExportProjectConfigurationToolStripMenuItem_Click")
-        Next
-        DialogFault()
+        Dim asOpened() As String = Opened(2, Sub()
+                                                 For Each sName As String In {"abc", "set.pNl"}
+                                                     OnForm(Function(f) TypeOf FileDialogOf(f) Is SaveFileDialog, Sub(f)
+                                                                                                                      Dim dlg As SaveFileDialog = FileDialogOf(f)
+                                                                                                                      CType(Field(dlg, "fileTypeComboBox"), ComboBox).SelectedIndex = 1
+                                                                                                                      CType(Field(dlg, "fileNameComboBox"), ComboBox).Text = IO.Path.Combine(sDir, sName)
+                                                                                                                      CType(Field(dlg, "openSaveButton"), Button).PerformClick()
+                                                                                                                  End Sub)
+                                                     Run(frm, "ExportProjectConfigurationToolStripMenuItem_Click")
+                                                     DialogFault()
+                                                 Next
+                                             End Sub)
         Assert.Equal({"abc.PNL", "set.pNl"}, IO.Directory.GetFiles(sDir).Select(Function(f) IO.Path.GetFileName(f)).OrderBy(Function(f) f).ToArray)
+        Assert.Equal({IO.Path.Combine(sDir, "abc.PNL"), IO.Path.Combine(sDir, "set.pNl")}, asOpened)
         IO.Directory.Delete(sDir, True)
+        frm.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ShowOpensTheCurrentFile()
+        Dim frm As frm_main = NewMainForm()
+        gl_sFilename = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "sample.dev")
+        Assert.Equal({gl_sFilename}, Opened(1, Sub() Run(frm, "ToolStripMenuItem2_Click")))
+        frm.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub FileOpenInTheDemoVersionShowsTheDemoRows()
+        Dim frm As frm_main = NewMainForm()
+        Run(frm, "OpenToolStripMenuItem_Click")
+        Assert.Equal({"DEMOVERSION", "", "PLEASE CHECK YOUR LICENCE NO!"}, frm.lst_fileinfo.Items.Cast(Of String).ToArray)
+        frm.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' A file name sent as WM_USER messages (&amp;H400), one character code a message and 0 at
+    ''' the end, is opened like a dropped file.
+    ''' </summary>
+    <Fact>
+    Public Sub FileNameSentAsWmUserMessagesIsOpened()
+        Dim frm As frm_main = NewMainForm()
+        Dim sCds As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "sample.cds")
+        Dim miWndProc = GetType(frm_main).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        frm.Show() : frm.Hide()
+        For Each c As Char In sCds & ChrW(0)
+            miWndProc.Invoke(frm, {Message.Create(frm.Handle, &H400, IntPtr.Zero, New IntPtr(AscW(c)))})
+        Next
+        WaitFor(Function() frm.lst_fileinfo.Items.Count > 0 AndAlso frm.cmb_channellist.Items.Count > 0 AndAlso gl_iStatus = 0)
+        Assert.Equal(sCds, gl_sFilename)
+        Assert.Equal("File name:" & vbTab & "sample.cds", frm.lst_fileinfo.Items(0))
         frm.Dispose()
     End Sub
 

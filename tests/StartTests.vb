@@ -2,7 +2,7 @@ Imports Xunit
 Imports AdvancedContent
 
 ''' <summary>
-''' AdvancedContent's start path: settings, command line, and the WM_USER file name.
+''' AdvancedContent's start path: settings and command line.
 ''' </summary>
 Public Class StartTests
 
@@ -47,20 +47,6 @@ Public Class StartTests
         Assert.Equal("", gl_sCommandSourceFile)
         Assert.False(AppStatus.StartFromCommand)
         Assert.False(ProcessCommandArgs(Nothing))
-    End Sub
-
-    <Fact>
-    Public Sub BuildStringHandsOnTheWholeName()
-        Dim objBS As New BuildString
-        Dim lstNames As New List(Of String)
-        AddHandler objBS.StringOK, Sub(sResult) lstNames.Add(sResult)
-        For Each c As Char In "/d/a.dev"
-            objBS.p(New IntPtr(AscW(c)))
-        Next
-        objBS.p(IntPtr.Zero)
-        objBS.p(New IntPtr(AscW("b"c)))
-        objBS.p(IntPtr.Zero)
-        Assert.Equal({"/d/a.dev", "b"}, lstNames.ToArray)
     End Sub
 
 End Class
