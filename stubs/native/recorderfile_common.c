@@ -209,30 +209,27 @@ int rf_list_ints(const char *list, int start, int num, int64_t *out) {
     return got;
 }
 
-void rf_copystr(char *dst, const char *src, int size) {
+/* src into size bytes of dst: at most max bytes of text (never cut inside a UTF-8 character),
+ * then fill up to size bytes */
+static void rf_filltext(char *dst, const char *src, int size, int max, char fill) {
     int n;
     if (dst == NULL || size < 1) return;
     if (src == NULL) src = "";
     n = (int)strlen(src);
-    if (n > size) {
-        n = size;
+    if (n > max) {
+        n = max;
         while (n > 0 && ((unsigned char)src[n] & 0xC0) == 0x80) n--;
     }
     memcpy(dst, src, n);
-    memset(dst + n, ' ', size - n);
+    memset(dst + n, fill, size - n);
+}
+
+void rf_copystr(char *dst, const char *src, int size) {
+    rf_filltext(dst, src, size, size, ' ');
 }
 
 void rf_copycstr(char *dst, const char *src, int size) {
-    int n;
-    if (dst == NULL || size < 1) return;
-    if (src == NULL) src = "";
-    n = (int)strlen(src);
-    if (n > size - 1) {
-        n = size - 1;
-        while (n > 0 && ((unsigned char)src[n] & 0xC0) == 0x80) n--;
-    }
-    memcpy(dst, src, n);
-    memset(dst + n, 0, size - n);
+    rf_filltext(dst, src, size, size - 1, 0);
 }
 
 void rf_todatetime(int32_t t, int32_t *y, int32_t *mo, int32_t *d, int32_t *h, int32_t *mi, int32_t *s) {
