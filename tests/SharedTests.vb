@@ -47,6 +47,31 @@ Public Class SharedTests
     End Sub
 
     <Fact>
+    Public Sub FileLinesSavesAndIniSections()
+        Dim objFU As New norviza.cls_FileUtilities
+        Dim sFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "futest" & Guid.NewGuid.ToString("N"))
+        IO.File.WriteAllText(sFile, "first" & vbCrLf & "second" & vbCrLf & "third")
+        Assert.Equal("second", objFU.ReadLine(sFile, 2))
+        Call objFU.FileSave(sFile, "new")
+        Assert.Equal("new", IO.File.ReadAllText(sFile))
+        Assert.ThrowsAny(Of Exception)(Sub() objFU.SaveSerializedObject(sFile, Process.GetCurrentProcess()))
+        Assert.Equal("new", IO.File.ReadAllText(sFile))
+        Call objFU.SaveSerializedObject(sFile, "saved")
+        Assert.Equal("saved", objFU.LoadSerializedObject(sFile))
+        IO.File.WriteAllText(sFile, "[A]" & vbLf & "k=1" & vbLf & "[B]" & vbLf & "k=2=3" & vbLf)
+        Assert.Equal({"k€2=3"}, objFU.INIReadAllSection(sFile, "b").ToArray)
+        IO.File.Delete(sFile)
+    End Sub
+
+    <Fact>
+    Public Sub RandomNumberStaysInRange()
+        Dim objFU As New norviza.cls_FileUtilities
+        For i As Integer = 1 To 200
+            Assert.InRange(CInt(objFU.RandomNumber(3, 1)), 1, 3)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub PCTimeZoneDetails()
         Dim dtUTC As DateTime, iOffset As Integer, tz As TimeZone = Nothing, bDaylightActive As Boolean, sName As String = ""
         Dim dtStart As DateTime, dtEnd As DateTime, iDelta As Integer, bDaylightSet As Boolean

@@ -66,7 +66,7 @@ Public Class cls_FileUtilities
     Private Declare Function GetShortPathName Lib "kernel32" Alias "GetShortPathNameA" ( _
           ByVal lpszLongPath As String, _
           ByVal lpszShortPath As String, _
-          ByVal cchBuffer As Long) As Integer
+          ByVal cchBuffer As Integer) As Integer
 
     ' File Operation Structure used to COPY,DELETE, RENAME,
     ' or MOVE Directories or Files
@@ -96,7 +96,7 @@ Public Class cls_FileUtilities
     Private Declare Function PlaySound Lib "winmm.dll" ( _
       ByVal pszSound() As Byte, _
       ByVal hMod As Short, _
-      ByVal fdwSound As Long) As Boolean
+      ByVal fdwSound As Integer) As Boolean
 
     '--------KEYBOARD-------------
     Const VK_CONTROL As Integer = &H11
@@ -205,6 +205,7 @@ Public Class cls_FileUtilities
 
     Private mFilename As String
     Private IniData As List(Of String)
+    Private mWavHandle As GCHandle
 
 
 #Region " FILES "
@@ -235,7 +236,7 @@ Public Class cls_FileUtilities
 
         If FileExists(mFile) Then DeleteFile(mFile)
 
-        Dim mFS As New FileStream(mFile, FileMode.OpenOrCreate)
+        Dim mFS As New FileStream(mFile, FileMode.Create)
         Dim mBW As New BinaryWriter(mFS)
 
         'Write the file to disk
@@ -250,7 +251,7 @@ Public Class cls_FileUtilities
 
         If FileExists(mFile) Then DeleteFile(mFile)
 
-        Dim mFS As New FileStream(mFile, FileMode.OpenOrCreate)
+        Dim mFS As New FileStream(mFile, FileMode.Create)
         Dim mSW As New StreamWriter(mFS)
 
         'Write the file to disk
@@ -293,7 +294,7 @@ Public Class cls_FileUtilities
 
         Try
             Dim FULL As String = My.Computer.FileSystem.ReadAllText(mfile, System.Text.Encoding.Default)
-            Zarray = FULL.Split(vbCrLf)
+            Zarray = FULL.Split(New String() {vbCrLf}, StringSplitOptions.None)
 
             If line > 0 Then
                 Errant = Zarray(line - 1)
@@ -657,6 +658,7 @@ Public Class cls_FileUtilities
         Dim mResult As Integer
 
         sSource = sSource & vbNullChar & vbNullChar
+        sDestination = sDestination & vbNullChar & vbNullChar
 
         'Perform requested action using MS Shell routine
         SHFILE.wFunc = FO_FUNC
@@ -728,6 +730,11 @@ Public Class cls_FileUtilities
           Drawing.Imaging.PixelFormat.Format32bppArgb, bmData.Scan0)
 
         g.DrawImage(bmTemp, New Rectangle(0, 0, bmSource.Width, bmSource.Height), 0, 0, bmSource.Width, bmSource.Height, GraphicsUnit.Pixel, m)
+
+        bmTemp.Dispose()
+        bmSource.UnlockBits(bmData)
+        bmSource.Dispose()
+        m.Dispose()
 
     End Sub
 
@@ -931,7 +938,15 @@ Public Class cls_FileUtilities
         ' Handle binary resources, instead of the above SR
         ReDim MyBuffer(Stream.Length - 1)
         Stream.Read(MyBuffer, 0, Stream.Length)
-        PlaySound(MyBuffer, 0, &H1 Or &H2 Or &H4 Or &H10 Or &H2000) '  SND_ASYNC, SND_NODEFAULT, SND_MEMORY, SND_NOSTOP, SND_NOWAIT
+        'the sound plays from the buffer after the call returns: it stays pinned until
+        'the next sound starts (SND_NOSTOP: a sound still playing makes the call fail)
+        Dim hWav As GCHandle = GCHandle.Alloc(MyBuffer, GCHandleType.Pinned)
+        If PlaySound(MyBuffer, 0, &H1 Or &H2 Or &H4 Or &H10 Or &H2000) Then '  SND_ASYNC, SND_NODEFAULT, SND_MEMORY, SND_NOSTOP, SND_NOWAIT
+            If mWavHandle.IsAllocated Then mWavHandle.Free()
+            mWavHandle = hWav
+        Else
+            hWav.Free()
+        End If
         Stream.Close()
 
     End Sub
@@ -1049,7 +1064,7 @@ Public Class cls_FileUtilities
 
         Dim mA As System.Text.Encoding
 
-        mA = System.Text.Encoding.ASCII
+        mA = System.Text.Encoding.GetEncoding("iso-8859-1")
 
         Return mA.GetString(mHash1).Equals(mA.GetString(mHash2))
 
@@ -1316,7 +1331,7 @@ System.Reflection.Assembly.GetExecutingAssembly.Location)
 
             End If
 
-            If CInt(TmpLine.Length) And CInt(DoCurSection) Then
+            If CInt(TmpLine.Length) And CInt(DoCurSection) And CInt(Not IsSelection(TmpLine)) Then
 
                 ' READ DATA
                 Dim TmpStr As String
@@ -1479,17 +1494,21 @@ System.Reflection.Assembly.GetExecutingAssembly.Location)
 
         Dim bf As BinaryFormatter
         Dim fs As FileStream
+        Dim ms As New MemoryStream
+
+        'serialize into memory first: an object that cannot be serialized
+        'throws here, before the old file is touched
+        bf = New BinaryFormatter()
+        bf.Serialize(ms, obj)
 
         If File.Exists(mPath) Then DeleteFile(mPath)
 
         'file doesn't exist?  magically create it at the same place
         'where you stashed your original file
-        bf = New BinaryFormatter()
-
         fs = New FileStream(mPath, FileMode.Create, FileAccess.ReadWrite)
 
         Try
-            bf.Serialize(fs, obj)
+            ms.WriteTo(fs)
         Catch ex As Exception
 
         End Try
@@ -1516,7 +1535,7 @@ System.Reflection.Assembly.GetExecutingAssembly.Location)
 
     Public Function RandomNumber(ByVal Max As Double, ByVal min As Double) As Object
         Randomize()
-        Return CInt(((Max - min + 1) * Rnd()) + min)
+        Return CInt(Int(((Max - min + 1) * Rnd()) + min))
     End Function
 
     Public Function PlainBoboIt(ByVal ToBobo As String) As String
