@@ -23,6 +23,15 @@ Public Class DXADVTests
         Return sDir
     End Function
 
+    ''' <summary>
+    ''' A copy of the sample with one piece of text replaced, alone in a new folder.
+    ''' </summary>
+    Private Function SampleWith(ByVal sOld As String, ByVal sNew As String) As String
+        Dim sPath As String = IO.Path.Combine(TempDir(), "sample.dsd")
+        IO.File.WriteAllText(sPath, IO.File.ReadAllText(sFile).Replace(sOld, sNew))
+        Return sPath
+    End Function
+
     <Fact>
     Public Sub InfoRowsOfADsdFile()
         Dim lst As New ListBox
@@ -37,6 +46,9 @@ Public Class DXADVTests
         ' The second text and signature comment are shorter than the first: nothing of the first stays.
         Assert.Contains("Text 2: " & vbTab & "Night", lst.Items.Cast(Of String))
         Assert.Contains("Signature 2: " & vbTab & "open", lst.Items.Cast(Of String))
+        ' Below one second the interval keeps three fraction digits: 50 ms is 0.050 s.
+        sInfo = CType(objData.cfkt_ReadDXADVFileInfo(SampleWith("interval=1500", "interval=50"), lst), String(,))
+        Assert.Equal("0" & Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator & "050", Row(sInfo, "sSampleRate"))
     End Sub
 
     <Fact>
@@ -58,6 +70,31 @@ Public Class DXADVTests
         ' Demo version: samples 0, 5, ... are masked.
         Assert.Equal("DEMO", lstRows(5).sDateTime)
         Assert.Equal(0.0, lstRows(5).ValueMin)
+        ' After a pause the last sample keeps its own time, not one more interval.
+        lstRows = objData.cDXADVGetMeasDataEx(0, SampleWith(",1710489613", ",1710489700"), sDate, sTime, sTimeEasy, sTimeMsec)
+        Assert.Equal("08:01:40.500", lstRows.Find(Function(y) y.Channel = 12 AndAlso y.MeasurementIndex = 9).sTime)
+    End Sub
+
+    <Fact>
+    Public Sub MeasDataFillsTablesOfTheSampleCount()
+        ' Rows 1 to n of the tables and elements 0 to n - 1 of the time arrays. The first and last
+        ' sample share one time, so the times are rebuilt at the fixed step. No error is logged.
+        Dim sSame As String = SampleWith(",1710489613", ",1710489600")
+        Dim n As Integer = 10
+        Dim sDate(n - 1), sTime(n - 1), sTimeEasy(n - 1), sTimeMsec(n - 1) As String
+        Dim dMin(n, 3), dMax(n, 3) As Double
+        Dim sAlarm(n, 3) As String
+        sTime(0) = "28800000"
+        sTimeEasy(0) = New Date(2024, 3, 15).ToShortDateString
+        sTimeMsec(0) = "1500"
+        Dim sLogPath As String = objData.PathAllUserApplication
+        objData.PathAllUserApplication = IO.Path.GetDirectoryName(sSame) & IO.Path.DirectorySeparatorChar
+        norviza.DllDXADVFileAccess.DXADVGetMeasData(0, sSame, {"", "0", "1", "2", ""}, n, {0, 1, 0, 1, 0}, sDate, sTime, sTimeEasy, sTimeMsec,
+                                                    dMin, dMax, {0, 0, 0, 1, 0}, sAlarm, {0, 1, 4, 1, 0})
+        objData.PathAllUserApplication = sLogPath
+        Assert.Equal({24.0, 24.2}, {dMin(n, 1), dMax(n, 1)})
+        Assert.Equal("08:00:13.500", sTime(n - 1))
+        Assert.Empty(IO.Directory.GetFiles(IO.Path.GetDirectoryName(sSame), "*.log"))
     End Sub
 
     <Fact>
@@ -66,6 +103,14 @@ Public Class DXADVTests
         Dim sWritten As String = objData.cDXADVExportSettingCommand(0, sFile, sOut)
         Assert.Equal(sOut & ".pnl", sWritten)
         Assert.Contains("EH12,SET,3,1.5,1.48", IO.File.ReadAllLines(sWritten))
+        ' The file opened for the export is closed again: the next open gets the same handle.
+        Dim h1, h2 As Integer
+        norviza.DllDXADVFileAccess.DllDXADVOpenReadFile(sFile, h1)
+        norviza.DllDXADVFileAccess.DllDXADVCloseFile(h1)
+        objData.cDXADVExportSettingCommand(0, sFile, sOut)
+        norviza.DllDXADVFileAccess.DllDXADVOpenReadFile(sFile, h2)
+        norviza.DllDXADVFileAccess.DllDXADVCloseFile(h2)
+        Assert.Equal(h1, h2)
     End Sub
 
     <Fact>

@@ -343,10 +343,10 @@ Partial Module DllDXADVFileAccess
 					sAlarmType = "Delay Low"
 					sAlarmTypeShort = "tL"
 					310:
-				' Only the long text is cleared here. sAlarmTypeShort keeps the value the caller
-				' passed in.
+				' Other codes clear both texts.
 				Case Else
 					sAlarmType = ""
+					sAlarmTypeShort = ""
 					320:
 			End Select
 			330: Select Case alarmaction

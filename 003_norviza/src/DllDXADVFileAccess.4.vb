@@ -436,8 +436,8 @@ Partial Module DllDXADVFileAccess
             If lhandle = 0 Then
                 DllDXADVCloseFile(lHandleFile)
             End If
-            x = 690
             sb.Append("Error line: " & x).AppendLine()
+            x = 690
             x = 700
             sb.Append(ex.ToString).AppendLine()
             x = 710
@@ -702,7 +702,7 @@ Partial Module DllDXADVFileAccess
                 ConvertRecorderTimeInSecToDateTime(msgTime, msgmsec, lEventDate, 0, timeChangeCnt,
                                                    cEventVals.sEventDate, cEventVals.sEventTimeWithMsec, cEventVals.sEventTime, "", "", 0)
                 x = 350
-                cEventVals.lTimeInSec = CLng(msgmsec.ToString & msgmsec.ToString("000"))
+                cEventVals.lTimeInSec = CLng(msgTime.ToString & msgmsec.ToString("000"))
                 x = 360
                 ' The seconds are followed by the milliseconds padded to three digits, which
                 ' equals seconds * 1000 + milliseconds. For example, 1000 s and 7 ms give "1000" &

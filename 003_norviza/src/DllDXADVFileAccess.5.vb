@@ -289,12 +289,14 @@ Partial Module DllDXADVFileAccess
 
 910:
             ' The loop reads one sample per call from the channel named in sChIndex(1) and
-            ' converts that sample's returned time into the date and time arrays at position i.
+            ' converts that sample's returned time into the date and time arrays at position i,
+            ' in the same form as the fixed-step times below; iDataArr keeps its seconds.
             For i = 0 To iValidNum - 1
 
 920:            iErr = DllDXADVGetShortData(iHandle, iChNo, i, iHoleData, 1, iDataArrShort(0), iRettime, iRetmsec)
+925:            iDataArr(i) = iRettime
 
-930:            ConvertRecorderTimeInSecToDateTime(iRettime, iRetmsec, dDate, 0, timeChangeCnt, sDate(i), sTimeMsec(i), sTimeEasy(i), sTime(i), "", 0)
+930:            ConvertRecorderTimeInSecToDateTime(iRettime, iRetmsec, dDate, 0, timeChangeCnt, sDate(i), sTime(i), sTimeEasy(i), "", sTimeMsec(i), 0)
 
 940:
             Next
@@ -306,10 +308,10 @@ Partial Module DllDXADVFileAccess
 
 
 970:
-                ' Times are rebuilt at a fixed step taken from the caller's sTimeMsec(0) with the
-                ' decimal separator removed. For example, a start of 1000 and a step of 500 gives
-                ' 1500, 2000 and so on.
-                For i = 1 To iValidNum
+                ' When the first and last sample carry the same time, times are rebuilt at a fixed
+                ' step taken from the caller's sTimeMsec(0) with the decimal separator removed. For
+                ' example, a start of 1000 and a step of 500 gives 1500, 2000 and so on.
+                For i = 1 To iValidNum - 1
 
 
 980:                lTime0 = lTime0 + lTimeMSec
@@ -329,7 +331,7 @@ Partial Module DllDXADVFileAccess
 1030:
             ' Decimal formatting runs only after all raw values are in the tables. Maximum values
             ' are formatted only for non-event files, because only those files fill dDatamax.
-            For i = 0 To iNumAll
+            For i = 0 To iNumAll - 1
 
 
 1040:

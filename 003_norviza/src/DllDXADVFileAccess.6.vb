@@ -579,11 +579,11 @@ Partial Module DllDXADVFileAccess
 200:        outFileName.Value = sOutFileName
 210:        Count = DllDXADVExportSettingCommand(j, outFileName.Value)
 
-220:        If lhandle > 0 Then
-                ' Closes the handle the caller passed in. The caller must not use that handle
-                ' after this call, because lhandle is ByVal and the caller's variable still holds
-                ' the old value.
-                Dim i As Integer = lhandle
+220:        If j > 0 Then
+                ' Closes the handle used here: the one opened above, or the one the caller passed
+                ' in. The caller must not use its handle after this call, because lhandle is ByVal
+                ' and the caller's variable still holds the old value.
+                Dim i As Integer = j
                 DllDXADVCloseFile(i)
                 lhandle = i
             End If
@@ -630,8 +630,7 @@ Partial Module DllDXADVFileAccess
         ' Parses the exported settings text and keeps only lines that start with "EH" and have
         ' "SET" as the second field. For example, "EH12,SET,3,1.5,1.48" gives ChannelNo 12,
         ' SETCount 3, MeasuredValue 1.5 and TrueValue 1.48. CInt and CDbl follow the current
-        ' culture. A line shorter than two characters throws, and the Catch then returns the
-        ' points read before it.
+        ' culture. A line shorter than two characters, such as an empty one, is skipped.
         Dim sFileNamePNL As String
 
 40:     Dim Comments As System.Text.StringBuilder = New System.Text.StringBuilder
@@ -650,7 +649,7 @@ Partial Module DllDXADVFileAccess
 130:        Dim fields() As String
 140:        Do While CSV_File_Reader.EndOfStream = False
 150:            row = CSV_File_Reader.ReadLine
-160:            If row.Substring(0, 2) = "EH" Then
+160:            If Left(row, 2) = "EH" Then
 170:                fields = row.Split(",")
 180:                If fields(1).ToUpper = "SET" Then
 190:                    Retcc1data = New cls_ListCC1Data

@@ -503,8 +503,8 @@ Partial Module DllDXADVFileAccess
 
             hd_indx = 1670
         Catch ex As Exception
+            sbErrorMsg.Append("Error line: " & hd_indx).AppendLine
             hd_indx = 1680
-            sbErrorMsg.Append("Error line: " & Err.Erl).AppendLine
             hd_indx = 1690
             sbErrorMsg.Append(ex.ToString).AppendLine()
             hd_indx = 1700

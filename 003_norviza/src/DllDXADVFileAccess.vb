@@ -471,7 +471,9 @@ Partial Module DllDXADVFileAccess
 
             Else
 760:
-                sSampleRate = "0" & gl_sDecSeparator & Trim(Str(interval))
+                ' Below one second the fraction keeps three digits, e.g. 50 gives "0" & separator &
+                ' "050".
+                sSampleRate = "0" & gl_sDecSeparator & interval.ToString("000")
 770:
 
             End If
