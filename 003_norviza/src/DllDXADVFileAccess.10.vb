@@ -81,8 +81,8 @@ Partial Module DllDXADVFileAccess
 250:            lChannelDataType(k) = lstChannelInfo(k - 1).iChannelDataType
 260:            lArrayLinearScaleFlag(k) = lstChannelInfo(k - 1).iChannellinScl
             Next
-            ' DXADVGetMeasData writes rows 1 to iValidNum + 1 of the tables and elements 0 to
-            ' iValidNum of the time arrays.
+            ' DXADVGetMeasData writes rows 1 to iValidNum of the tables and elements 0 to
+            ' iValidNum - 1 of the time arrays.
 270:        ReDim dDatamin(iValidNum + 1, lstChannelInfo.Count + 1)
 280:        ReDim dDatamax(iValidNum + 1, lstChannelInfo.Count + 1)
 290:        ReDim sDataAlarmStatus(iValidNum + 1, lstChannelInfo.Count + 1)
