@@ -1,9 +1,10 @@
 /* Stand-in for the maker's DllDXFileAccess32.dll (DX files DEV/DDS and CX files CEV/CDS): the
- * functions that norviza's fkt_ReadDXFileInfo and DXGetMeasDataEx reach, over a plain-text
- * stand-in file (FORMAT.md) whose [header] has format=DX or format=CX. Arguments follow the
- * Declare statements in 003_norviza/src/DllDXFileAccess.vb: ByVal Integer = int32_t,
- * ByRef Integer = int32_t *, ByRef Short = int16_t *, ByRef Byte = uint8_t *, ByVal String =
- * an ANSI buffer the function writes into (at most the field size of the API's constants). */
+ * functions that norviza's DX readers (fkt_ReadDXFileInfo, DXGetMeasDataEx, the group, alarm and
+ * event readers) reach, over a plain-text stand-in file (FORMAT.md) whose [header] has
+ * format=DX or format=CX. Arguments follow the Declare statements in
+ * 003_norviza/src/DllDXFileAccess.vb: ByVal Integer = int32_t, ByRef Integer = int32_t *,
+ * ByRef Short = int16_t *, ByRef Byte = uint8_t *, ByRef Double = double *, ByVal String = an
+ * ANSI buffer the function writes into (at most the field size of the API's constants). */
 #include <stdio.h>
 #include <stdlib.h>
 
@@ -24,6 +25,7 @@
 #define DX_TAGID 8
 #define DX_UNIT 8
 #define DX_GRPNAME 16
+#define DX_EVENT 16
 
 static const char *const dx_formats[] = {"DX", "CX", NULL};
 
@@ -252,6 +254,67 @@ EXPORT int DllDXgetGroupInfoFile(int32_t handle, int32_t groupIndx, char *groupN
     if (f == NULL || groupIndx < 0 || !rf_has_section(f, sec)) return DX_ERROR;
     rf_copystr(groupName, rf_get(f, sec, "groupName"), DX_GRPNAME);
     SET(channelNum, (int32_t)rf_geti(f, sec, "channelNum", rf_list_count(rf_get(f, sec, "chIndx"))));
+    return DX_OK;
+}
+
+/* chIndxInGr is a slot of the group (0-based): chIndx gets item chIndxInGr of the group's chIndx
+ * list, or -1 for a slot past its end; the display settings come back as 0 */
+EXPORT int DllDXgetGroupChInfoFile(int32_t handle, int32_t groupIndx, int32_t chIndxInGr, int32_t *chIndx, int32_t *show,
+                                   double *min, double *max, int32_t *minPos, int32_t *maxPos, int32_t *tripASw,
+                                   int32_t *tripBSw, double *tripA, double *tripB, int32_t *Color, int32_t *yaxisShow,
+                                   int32_t *yAxis) {
+    rf_file *f = rf_get_file(handle);
+    const char *sec = rf_item_sec(f, "group", groupIndx);
+    if (sec == NULL || chIndxInGr < 0) return DX_ERROR;
+    SET(chIndx, (int32_t)rf_list_int(rf_get(f, sec, "chIndx"), chIndxInGr, -1));
+    SET(show, 0);
+    SET(min, 0.0);
+    SET(max, 0.0);
+    SET(minPos, 0);
+    SET(maxPos, 0);
+    SET(tripASw, 0);
+    SET(tripBSw, 0);
+    SET(tripA, 0.0);
+    SET(tripB, 0.0);
+    SET(Color, 0);
+    SET(yaxisShow, 0);
+    SET(yAxis, 0);
+    return DX_OK;
+}
+
+/* alarmNo is 0-based: alarm 0 is [alarm1] */
+EXPORT int DllDXgetAlarmInfoFile(int32_t handle, int32_t alarmNo, int32_t *chNo, int32_t *Level, int32_t *kind,
+                                 int32_t *startNo, int32_t *startTime, int32_t *startTime125, int32_t *endNo,
+                                 int32_t *endTime, int32_t *endTime125) {
+    rf_file *f = rf_get_file(handle);
+    const char *sec = rf_item_sec(f, "alarm", alarmNo);
+    if (sec == NULL) return DX_ERROR;
+    SET(chNo, (int32_t)rf_geti(f, sec, "chNo", 0));
+    SET(Level, (int32_t)rf_geti(f, sec, "Level", 0));
+    SET(kind, (int32_t)rf_geti(f, sec, "kind", 0));
+    SET(startNo, (int32_t)rf_geti(f, sec, "startNo", 0));
+    SET(startTime, (int32_t)rf_geti(f, sec, "startTime", 0));
+    SET(startTime125, (int32_t)rf_geti(f, sec, "startTime125", 0));
+    SET(endNo, (int32_t)rf_geti(f, sec, "endNo", 0));
+    SET(endTime, (int32_t)rf_geti(f, sec, "endTime", 0));
+    SET(endTime125, (int32_t)rf_geti(f, sec, "endTime125", 0));
+    return DX_OK;
+}
+
+/* EventNo is 0-based: event 0 is [event1] */
+EXPORT int DllDXgetEventInfoFile(int32_t handle, int32_t EventNo, int32_t *dataNo, int32_t *eventTime,
+                                 int32_t *eventTime125, char *eventStr, int32_t *mssgNo, int32_t *userInfo,
+                                 char *userName) {
+    rf_file *f = rf_get_file(handle);
+    const char *sec = rf_item_sec(f, "event", EventNo);
+    if (sec == NULL) return DX_ERROR;
+    SET(dataNo, (int32_t)rf_geti(f, sec, "dataNo", 0));
+    SET(eventTime, (int32_t)rf_geti(f, sec, "eventTime", 0));
+    SET(eventTime125, (int32_t)rf_geti(f, sec, "eventTime125", 0));
+    rf_copycstr(eventStr, rf_get(f, sec, "eventStr"), DX_EVENT);
+    SET(mssgNo, (int32_t)rf_geti(f, sec, "mssgNo", 0));
+    SET(userInfo, (int32_t)rf_geti(f, sec, "userInfo", 0));
+    rf_copycstr(userName, rf_get(f, sec, "userName"), DX_NAME);
     return DX_OK;
 }
 
