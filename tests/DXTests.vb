@@ -108,6 +108,17 @@ Public Class DXTests
     End Sub
 
     <Fact>
+    Public Sub GroupListThroughTheCallersHandle()
+        Dim iHandle As Integer
+        Assert.Equal(0, DllDXFileAccess.DllDXopenReadFile(DataFile("sample.dev"), iHandle))
+        Dim arName() As String = Nothing, arCount() As Integer = Nothing, arChannels() As String = Nothing
+        DllDXFileAccess.DXGetGroupInfo(iHandle, DataFile("sample.dev"), arName, arCount, arChannels)
+        Assert.Equal({"HEATERS", "ENERGY"}, arName)
+        Assert.Equal({"1,2,", "31,"}, arChannels)
+        Assert.Equal(0, DllDXFileAccess.DXcloseReadFile(iHandle))
+    End Sub
+
+    <Fact>
     Public Sub MissingAndUnsupportedFilesGiveErrorRows()
         For Each sCase As String() In {New String() {"missing.dev", "-1"}, New String() {"wrong.dev", "-4"}}
             Dim arInfo As String(,) = Nothing

@@ -245,18 +245,6 @@ Module DllDXFileAccess
         intLocalErrLine = 60
         Try
             intLocalErrLine = 70
-            ' Only positive values count as open handles; 0 is the "not opened" value used
-            ' across this module.
-            If dy_iHandle > 0 Then
-                intLocalErrLine = 80
-                dy_iHandleReturn = DllDXcloseReadFile(dy_iHandle)
-                intLocalErrLine = 90
-                dy_sbErrorInfo.Append("dy_iHandle: " & CStr(dy_iHandle)).AppendLine()
-                intLocalErrLine = 100
-                dy_sbErrorInfo.Append("dy_iHandleReturn: " & CStr(dy_iHandleReturn)).AppendLine()
-                intLocalErrLine = 110
-            End If
-            intLocalErrLine = 120
             Try
                 intLocalErrLine = 130
                 Dim groupNum As Integer = 0
@@ -278,6 +266,18 @@ Module DllDXFileAccess
                 clsLog.Eventlog(dy_sbErrorInfo, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
                 intLocalErrLine = 220
             End Try
+            ' Only positive values count as open handles; 0 is the "not opened" value used
+            ' across this module.
+            If dy_iHandle > 0 Then
+                intLocalErrLine = 80
+                dy_iHandleReturn = DllDXcloseReadFile(dy_iHandle)
+                intLocalErrLine = 90
+                dy_sbErrorInfo.Append("dy_iHandle: " & CStr(dy_iHandle)).AppendLine()
+                intLocalErrLine = 100
+                dy_sbErrorInfo.Append("dy_iHandleReturn: " & CStr(dy_iHandleReturn)).AppendLine()
+                intLocalErrLine = 110
+            End If
+            intLocalErrLine = 120
             intLocalErrLine = 230
             DXcloseReadFile = dy_iHandleReturn
 
@@ -294,9 +294,9 @@ Module DllDXFileAccess
     End Function
 
     ''' <summary>
-    ''' Fills one entry per group index from 0 to groupNum with the group name, its channel
-    ''' count and a comma-separated list of channel numbers. The three ByRef arrays are resized
-    ''' with ReDim Preserve at each step and end with groupNum + 1 elements.
+    ''' Fills one entry per group index from 0 to groupNum - 1 with the group name, its
+    ''' channel count and a comma-separated list of channel numbers. The three ByRef arrays are
+    ''' resized with ReDim Preserve at each step and end with groupNum elements.
     ''' </summary>
     Friend Sub DXGetGroupInfo(ByVal lhandle As Long, ByVal sFileName As String, ByRef arGroupName() As String, ByRef arGroupChannelCount() As Integer, ByRef arGroupChannel() As String)
 
@@ -387,7 +387,7 @@ Module DllDXFileAccess
             intLocalErrLine = 330
             intLocalErrLine = 340
             intLocalErrLine = 350
-            For iGroup As Integer = 0 To groupNum
+            For iGroup As Integer = 0 To groupNum - 1
                 intLocalErrLine = 360
                 Call DllDXgetGroupInfoFile(handle, iGroup, GroupName.Value, dy_iGroupChannels)
                 intLocalErrLine = 370
