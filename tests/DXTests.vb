@@ -105,6 +105,22 @@ Public Class DXTests
         Dim lstRows As List(Of String) = ReadRows(DataFile("sample.cds"), True, arInfo)
         Dim dtEnd As New DateTime(2024, 3, 16, 8, 0, 13)
         Assert.Contains("End Time: " & vbTab & dtEnd.ToShortDateString & " " & dtEnd.ToLongTimeString, lstRows)
+        ' event and alarm of sample.cds at 08:00:01 and 08:00:10 with four 125 ms steps
+        Dim rEvent = DllDXFileAccess.DXGetEventInfoEx(0, DataFile("sample.cds"), False).Single
+        Assert.Equal(1710576001L, rEvent.lTimeInSec)
+        Assert.Equal(1710576001500L, rEvent.lTimeInMSec)
+        Assert.EndsWith(".500", rEvent.sEventActTime)
+        Assert.Contains(".500", rEvent.sEventTimeWithMsec)
+        Dim rAlarm = DllDXFileAccess.DXGetAlarmInfoEx(0, DataFile("sample.cds"), False).Single
+        Assert.Contains(".500", rAlarm.sAlarmStartTimeWithMsec)
+        Assert.Contains(".500", rAlarm.sAlarmEndTimeWithMsec)
+        Dim iChannel, iStartNo, iEndNo, iLevel As Integer, sStartDate, sStartTime, sEndDate, sEndTime, sType As String
+        DllDXFileAccess.DXGetAlarmInfo(0, DataFile("sample.cds"), 0, iChannel, iStartNo, sStartDate, sStartTime, iEndNo, sEndDate, sEndTime, sType, iLevel)
+        Assert.Contains(".500", sStartTime)
+        Assert.Contains(".500", sEndTime)
+        Dim sDate(10), sTime(10), sTimeEasy(10), sTimeMsec(10) As String, dMin(11, 1), dMax(11, 1) As Double
+        DllDXFileAccess.DXGetMeasData(0, DataFile("sample.cds"), {"", "1", ""}, 10, {0, 1}, sDate, sTime, sTimeEasy, sTimeMsec, dMin, dMax)
+        Assert.Contains(".500", sTimeMsec(1))
     End Sub
 
     <Fact>

@@ -1563,7 +1563,7 @@ Module DllDXFileAccess
             intLocalErrLine = 260
             intLocalErrLine = 270
             intLocalErrLine = 280
-            Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(alarmStartTime, alarmStartTime125, dystartDataDateTime_Date, 0, timeAdjust, sAlarmStartDate, sAlarmStartTime, sStartTimeEasy, sStartDateTime, "", 0)
+            Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(alarmStartTime, alarmStartTime125 * 125, dystartDataDateTime_Date, 0, timeAdjust, sAlarmStartDate, sAlarmStartTime, sStartTimeEasy, sStartDateTime, "", 0)
             intLocalErrLine = 290
             sAlarmType = ""
             intLocalErrLine = 300
@@ -1613,7 +1613,7 @@ Module DllDXFileAccess
             lAlarmEndNo = alarmEndNo
             intLocalErrLine = 440
             intLocalErrLine = 450
-            Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(alarmEndTime, alarmEndTime125, dystartDataDateTime_Date, 0, timeAdjust, sAlarmEndDate, sAlarmEndTime, sEndTimeEasy, sEndDateTime, "", 0)
+            Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(alarmEndTime, alarmEndTime125 * 125, dystartDataDateTime_Date, 0, timeAdjust, sAlarmEndDate, sAlarmEndTime, sEndTimeEasy, sEndDateTime, "", 0)
             intLocalErrLine = 460
         Catch ex As Exception
             If lhandle = 0 Then
@@ -1730,7 +1730,7 @@ Module DllDXFileAccess
 
             Call DisplayTime(alarmStartTime, alarmStartTime125, "", "", sTimeStr, sTimeEasyStr, "")
 
-            Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(alarmStartTime, alarmStartTime125, dystartDataDateTime_Date, 0, timeAdjust, sStartDate, sStartTimeWithMsec, sStartTime, sStartDateTime, "", 0)
+            Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(alarmStartTime, alarmStartTime125 * 125, dystartDataDateTime_Date, 0, timeAdjust, sStartDate, sStartTimeWithMsec, sStartTime, sStartDateTime, "", 0)
 
             acls.sAlarmStartTime = sStartTime
             acls.sAlarmStartTimeWithMsec = sStartTimeWithMsec
@@ -1776,7 +1776,7 @@ Module DllDXFileAccess
             ' end time. Its sAlarmEndTimeWithMsec keeps the value it was created with.
             If alarmEndTime > 0 Then
                 acls.lAlarmEndNo = alarmEndNo
-                Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(alarmEndTime, alarmEndTime125, dystartDataDateTime_Date, 0, timeAdjust, acls.sAlarmEndDate, acls.sAlarmEndTimeWithMsec, acls.sAlarmEndTime, "", "", 0)
+                Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(alarmEndTime, alarmEndTime125 * 125, dystartDataDateTime_Date, 0, timeAdjust, acls.sAlarmEndDate, acls.sAlarmEndTimeWithMsec, acls.sAlarmEndTime, "", "", 0)
             Else
                 acls.lAlarmEndNo = 0
                 acls.sAlarmEndDate = ""
@@ -2046,6 +2046,8 @@ Module DllDXFileAccess
                 intLocalErrLine = 490
                 Call DllDXgetEventInfoFile(iHandle, i, eventScanNo, eventTimeInSec, eventTimeInMSec, sEventStr.Value, mssgNo,
                                            userInfo, sEventUser.Value)
+                ' The library counts the part below the second in 125 ms units (0 to 7).
+                eventTimeInMSec = eventTimeInMSec * 125
 
                 intLocalErrLine = 500
                 acls.EventNo = i
@@ -2089,16 +2091,17 @@ Module DllDXFileAccess
                 intLocalErrLine = 640
                 Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(eventTimeInSec, eventTimeInMSec, dystartDataDateTime_Date, 0, timeAdjust, acls.sEventDate, acls.sEventTimeWithMsec, acls.sEventTime, "", "", 0)
                 intLocalErrLine = 650
-                ' Seconds followed by the library's 125 ms count padded to three digits. For
-                ' example, 1000 s and count 4 give "1000004". Both time fields receive this
-                ' same text.
-                acls.lTimeInSec = eventTimeInSec.ToString & eventTimeInMSec.ToString("000")
+                ' The seconds, and for the milliseconds field the seconds followed by the
+                ' milliseconds padded to three digits. For example, 1000 s and count 4 give
+                ' 1000 and "1000500".
+                acls.lTimeInSec = eventTimeInSec
                 intLocalErrLine = 660
                 acls.lTimeInMSec = eventTimeInSec.ToString & eventTimeInMSec.ToString("000")
                 intLocalErrLine = 670
                 Call DllDXADVFileAccess.DisplayTimeDXA(eventTimeInSec, eventTimeInMSec, "", acls.sEventActDate, acls.sEventActTime, "", "")
                 intLocalErrLine = 680
-                ' Appends the same three-digit count as a fraction, so count 4 gives ".004".
+                ' Appends the same three-digit milliseconds as a fraction, so count 4 gives
+                ' ".500".
                 acls.sEventActTime = acls.sEventActTime & "." & eventTimeInMSec.ToString("000")
                 intLocalErrLine = 690
                 acls.lEventGroupID = 0
@@ -2638,7 +2641,7 @@ Module DllDXFileAccess
             ' row iValidNum + 1.
             For j = 0 To iValidRead
                 intLocalErrLine = 740
-                Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(stimeSec(j), stime125(j), dystartDataDateTime_Date, 0, timeAdjust, sDate(j), sTimeMsec(j), sTimeEasy(j), sTime(j), "", 0)
+                Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(stimeSec(j), stime125(j) * 125, dystartDataDateTime_Date, 0, timeAdjust, sDate(j), sTimeMsec(j), sTimeEasy(j), sTime(j), "", 0)
                 intLocalErrLine = 750
 
                 For iChN = 1 To iDataChIndx

@@ -62,9 +62,9 @@ endTime=1710576013
 endTime125=4
 
 [event1]
-dataNo=2
-eventTime=1710576003
-eventTime125=0
+dataNo=1
+eventTime=1710576001
+eventTime125=4
 eventStr=Pump start
 mssgNo=2
 userInfo=0
