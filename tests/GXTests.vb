@@ -19,6 +19,21 @@ Public Class GXTests
         Return objData.cGXGetMeasDataEx(0, sFile, sDate, sTime, sTimeEasy, sTimeMsec)
     End Function
 
+    ''' <summary>
+    ''' A small stand-in event file (one value a sample) in the temp folder: 50 ms scan, channels
+    ''' 0013 (short, with alarms and statuses) and 0003 (long), an invalid group 1 and group 2 with
+    ''' channel 13 before channel 3.
+    ''' </summary>
+    Private Shared Function SmallEventFile() As String
+        Dim sFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "gx" & System.Guid.NewGuid.ToString("N") & ".gev")
+        IO.File.WriteAllLines(sFile, {"[header]", "format=GX", "fileType=2", "scanInterval=50",
+                                      "[ch1]", "channelName=0013", "dataType=2", "data=0,0,5,6,7", "alarm=0,0,1,1,0", "status=0,0,3,4,5",
+                                      "[ch2]", "channelName=0003", "dataType=3", "data=100,200,300,400,500",
+                                      "[group1]", "grpValidFlag=0", "chIdxInFile=1",
+                                      "[group2]", "groupName=PUMPS", "chIdxInFile=0,1"})
+        Return sFile
+    End Function
+
     Private Shared Function Value(ByVal lstValues As List(Of cls_ListMeasurementValues), ByVal iChannel As Integer, ByVal j As Integer) As cls_ListMeasurementValues
         Return lstValues.Single(Function(r) r.Channel = iChannel AndAlso r.MeasurementIndex = j)
     End Function
@@ -44,6 +59,9 @@ Public Class GXTests
         Dim dtStart As New DateTime(2024, 3, 15, 9, 0, 0)
         Assert.Equal(dtStart.ToShortDateString & " " & dtStart.ToLongTimeString, dicInfo("sStartTime"))
         Assert.Equal(dtStart.ToShortDateString & " " & dtStart.AddSeconds(4).ToLongTimeString, dicInfo("sEndTime"))
+        ' a scan interval under 100 ms keeps its leading zero: 50 ms is 0.050 s
+        objData.cfkt_ReadGXFileInfo(SmallEventFile(), s_Listbox)
+        Assert.Contains("Sampling Int.: " & vbTab & "0" & mod_globalvariable.gl_sDecSeparator & "050", s_Listbox.Items.Cast(Of String))
     End Sub
 
     <Fact>
@@ -67,6 +85,50 @@ Public Class GXTests
         Dim s_Listbox As New ListBox
         objData.cfkt_ReadGXFileInfo(DataFile("sample.gds"), s_Listbox)
         Assert.Contains(s_Listbox.Items.Cast(Of Object), Function(o) o.ToString.StartsWith("Group Name: " & vbTab & "BOILER 3"))
+        ' the array reader fills fresh arrays too: channel index 0 in slot 1, row 1 the first pair
+        Dim sDates(9), sTimes(9), sTimesEasy(9), sTimesMsec(9) As String
+        Dim dMin(10, 2), dMax(10, 2) As Double, sAlarms(10, 2) As String
+        DLLGXFileAccessFkt.GXGetMeasData(0, DataFile("sample.gds"), {Nothing, "0", Nothing}, 10, {0, 1, 0}, sDates, sTimes, sTimesEasy, sTimesMsec, dMin, dMax, {0, 2, 0}, sAlarms, Nothing)
+        Assert.Equal({215.0, 215.4}, {dMin(1, 1), dMax(1, 1)})
+    End Sub
+
+    <Fact>
+    Public Sub DataReadsStartAtTheBeginIndex()
+        Dim iHandle As Integer, iReal As Integer, lReal As Long
+        Assert.Equal(0, DLLGXFileAccess.DllGXFAOpenFile(SmallEventFile(), iHandle))
+        Try
+            ' samples 2 to 4 of each series
+            Assert.Equal({5S, 6S, 7S}, DLLGXFileAccessFkt.DllGXFAGetShortDataEx(iHandle, 0, 2, 3, iReal).Take(3))
+            Assert.Equal({300, 400, 500}, DLLGXFileAccessFkt.DllGXFAGetLongDataEx(iHandle, 1, 2, 3, iReal).Take(3))
+            Assert.Equal(New Byte() {1, 1, 0}, DLLGXFileAccessFkt.DllGXFAGetAlarmDataEx(iHandle, 0, 2, 3, lReal))
+            Assert.Equal({3, 4, 5}, DLLGXFileAccessFkt.DllGXFAGetStatusEx(iHandle, 0, 2, 3, iReal).Take(3))
+            Assert.Equal({True, True, True}, DLLGXFileAccessFkt.DllGXFAGetBoolDataEx(iHandle, 0, 2, 3, iReal))
+        Finally
+            DLLGXFileAccess.DllGXFACloseFile(iHandle)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GroupChannelLists()
+        Dim sFile As String = SmallEventFile()
+        ' channel 3 after channel 13 is a channel of its own
+        Dim oGroup As cls_ListGroups = DLLGXFileAccessFkt.GXGetGroupInfoEx(0, sFile, False).Single
+        Assert.Equal({"13,3", "2"}, {oGroup.sGroupChannelList, oGroup.lGroupChannelCount.ToString})
+        ' an invalid first group does not end the read of the groups behind it
+        Dim arName() As String = Nothing, arCount() As Integer = Nothing, arChannel() As String = Nothing
+        Assert.Equal(2, DLLGXFileAccessFkt.GXGetGroupInfo(0, sFile, arName, arCount, arChannel).Count)
+        Assert.Equal({"3,", "13,3,"}, arChannel)
+    End Sub
+
+    <Fact>
+    Public Sub EventTextUserAndActionType()
+        Dim oEvent As cls_ListEvents = DLLGXFileAccessFkt.GXGetEventInfoEx(0, DataFile("sample.gds"), False).Single
+        Assert.Equal({"Burner on", "OPERATOR1"}, {oEvent.sEventStr, oEvent.sEventUser})
+        ' one event by its number also hands back its action data type
+        Dim lScanNo, lMessageNo, lUserInfo As Integer
+        Dim sDate, sTime, sDataType, sStr, sUser, sActDate, sActTime, sActDataType As String
+        DLLGXFileAccessFkt.GXGetEventInfo(0, DataFile("sample.gds"), 0, lScanNo, sDate, sTime, sDataType, lMessageNo, lUserInfo, sStr, sUser, sActDate, sActTime, sActDataType)
+        Assert.Equal({"Burner on", "Remote entry", "Remote entry"}, {sStr, sDataType, sActDataType})
     End Sub
 
     <Fact>
@@ -105,8 +167,11 @@ Public Class GXTests
     <Fact>
     Public Sub MissingFileGivesNoRows()
         Dim s_Listbox As New ListBox
+        objData.cfkt_ReadGXFileInfo(DataFile("sample.gds"), s_Listbox)
         Dim arInfo As String(,) = CType(objData.cfkt_ReadGXFileInfo(DataFile("missing.gds"), s_Listbox), String(,))
         Assert.Equal(49, arInfo.GetLength(0))
+        ' nothing of the file read before
+        Assert.Equal({"0", ""}, {arInfo(7, 1), arInfo(2, 1)})
         Assert.Empty(ReadValues(DataFile("missing.gds")))
     End Sub
 

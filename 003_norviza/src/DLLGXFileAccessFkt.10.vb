@@ -80,12 +80,13 @@ Partial Friend Module DLLGXFileAccessFkt
 330:                Call ConvertSmartDacRecorderTimeInSecToDateTime(lSignatureDate.low, lSignatureTime, dSignatureDateTime, DLLGXFileAccess.dstFlag, DLLGXFileAccess.gxTimeZone, ls_SignInfo.sSignDate, ls_SignInfo.sSignTimeWithMsec, ls_SignInfo.sSignTime, "", "", 0)
 
 370:
-                    ' The text is the time followed by itself padded to three digits, so 42 gives
-                    ' "42042". A negative time gives "-5-005" and a long value overflows Long; in
-                    ' either case both fields fall back to 0.
+                    ' lSignatureTime holds the milliseconds, lSignatureDate.low the seconds. The
+                    ' time in ms is the seconds followed by the milliseconds padded to three digits,
+                    ' so 1700000000 s and 42 ms give 1700000000042. A negative millisecond value
+                    ' gives text that is no number; then both fields fall back to 0.
                     Try
-380:                    ls_SignInfo.lTimeInSec = CLng(lSignatureTime.ToString & lSignatureTime.ToString("000"))
-390:                    ls_SignInfo.lTimeInMSec = CLng(lSignatureTime.ToString & lSignatureTime.ToString("000"))
+380:                    ls_SignInfo.lTimeInSec = lSignatureDate.low
+390:                    ls_SignInfo.lTimeInMSec = CLng(lSignatureDate.low.ToString & lSignatureTime.ToString("000"))
 400:
                     Catch ex As Exception
 410:                    ls_SignInfo.lTimeInSec = 0
@@ -352,7 +353,8 @@ Partial Friend Module DLLGXFileAccessFkt
 
 1330:       Lieseinstellung.Clear()
 
-1340:       chCount = ChannelNames.Length
+            ' index is the last slot filled; with no channel chosen it stays -1 and nothing is read.
+1340:       chCount = index + 1
 1350:
 1360:
             'für jeden Wert noch kalibkurve checken

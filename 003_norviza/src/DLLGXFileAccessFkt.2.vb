@@ -88,6 +88,9 @@ Partial Module DLLGXFileAccessFkt
                                                                  DllGXFileAccess.trigIdx, _
                                                                  DllGXFileAccess.trigTimeSec, _
                                                                  DllGXFileAccess.trigTimeMsec)
+            ' A file that could not be opened gives an error here; the shared fields then still
+            ' hold the previous file, so nothing is read and the Catch logs the status.
+            If dy_iErrStatus <> 0 Then Throw New IO.IOException("DllGXFAGetCommonInfo returned " & CStr(dy_iErrStatus))
 
             'Valid dataNum
 120:        lValidDataCount = DllGXFileAccess.dataNum
@@ -147,12 +150,13 @@ Partial Module DLLGXFileAccessFkt
             '********************************
 240:
             ' scanInterval is split so its last three digits follow gl_sDecSeparator. 1500 gives
-            ' "1" & separator & "500", and 250 gives "0" & separator & "250".
+            ' "1" & separator & "500", 250 gives "0" & separator & "250" and 50 gives "0" &
+            ' separator & "050".
             If DllGXFileAccess.scanInterval > 999 Then
 250:            sSampleRate = Left(Trim(Str(DllGXFileAccess.scanInterval)), Len(Trim(Str(DllGXFileAccess.scanInterval))) - 3) & gl_sDecSeparator & Right(Trim(Str(DllGXFileAccess.scanInterval)), 3)
 260:
             Else
-270:            sSampleRate = "0" & gl_sDecSeparator & Trim(Str(DllGXFileAccess.scanInterval))
+270:            sSampleRate = "0" & gl_sDecSeparator & DllGXFileAccess.scanInterval.ToString("000")
 280:
             End If
             '********************************

@@ -37,9 +37,9 @@ Partial Module DLLGXFileAccessFkt
             dy_iErrStatus = DLLGXFileAccess.DllGXFAGetAlarmNum(iFile, alarmNum)
 
             intPos = 90
-            ' Returning here leaves all ByRef outputs unchanged, so the caller sees whatever
-            ' values it passed in.
-            If alarmNo > alarmNum Then Exit Sub
+            ' Leaving here keeps all ByRef outputs unchanged, so the caller sees whatever values
+            ' it passed in; the close after End Try still runs.
+            If alarmNo > alarmNum Then Exit Try
 
             ' dstFlag and gxTimeZone read here feed the time conversion below, so this call must
             ' come before it.
@@ -53,11 +53,6 @@ Partial Module DLLGXFileAccessFkt
 
             intPos = 110
             lAlarmSerial = alarmSerial
-
-            intPos = 120
-            If lhandle = 0 Then
-                DLLGXFileAccess.DllGXFACloseFile(iFile)
-            End If
 
             intPos = 130
             ' Converts the library's zero-based channel index to a one-based channel number.
@@ -540,6 +535,8 @@ Partial Module DLLGXFileAccessFkt
                     sEventDataType = "unknown"
                     intPos = 210
             End Select
+            ' The action data type is the same text, taken from the same action code.
+            sEventActDataType = sEventDataType
 
             intPos = 220
             ' Unlike the alarm routines, no DST flag or time zone is passed for the event times.

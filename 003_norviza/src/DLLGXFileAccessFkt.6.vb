@@ -74,9 +74,10 @@ Partial Module DLLGXFileAccessFkt
                 oEvent = New cls_ListEvents
 
                 ' message and messageUser are shared fields, so they are cleared before each event
-                ' is read.
-                message = ""
-                messageUser = ""
+                ' is read. The buffers keep their size, because the library writes only up to
+                ' their length.
+                message = Space(64)
+                messageUser = Space(32)
                 'Und über Events zum GroupID suchen
                 xStep = 200
                 dy_iErrStatus = DllGXFAGetMessageInfo(lFileHandle, index, msgNo, msgSerial, dataIndex, action, msgGroupID, actTimeSec,
@@ -240,13 +241,12 @@ Partial Module DLLGXFileAccessFkt
             Dim sTimeData As String = sTimeEasy(0)
 
             xStep = 100
-            ' sTimeMsec(0) must be numeric once gl_sDecSeparator is removed, and sTime(0) must
-            ' convert with CLng. Otherwise the catch is reached before any file access and nothing
-            ' is filled.
-            min = CLng(sTimeMsec(0).Replace(gl_sDecSeparator, ""))
+            ' Val gives 0 for an empty or unset element 0 of the time arrays, so fresh arrays are
+            ' filled as well.
+            min = Val(Replace(sTimeMsec(0), gl_sDecSeparator, ""))
 
             xStep = 110
-            sec = CLng(sTime(0))
+            sec = Val(sTime(0))
             xStep = 120
             Dim nRow As Integer = 9
             xStep = 130

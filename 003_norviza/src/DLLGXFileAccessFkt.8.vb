@@ -439,11 +439,12 @@ Partial Module DLLGXFileAccessFkt
 30:
       dy_logtext.Append(sFileName).AppendLine()
 40:
+      ' Declared before the Try, so the Catch can close the file opened below.
+      Dim iFileID As Integer
 
       Try
 50:
          'initialize variables and arrays
-         Dim iFileID As Integer
 60:
          ' The open status lands in the module-wide dy_iErrStatus, which the channel loop below
          ' overwrites.
@@ -508,6 +509,9 @@ Partial Module DLLGXFileAccessFkt
          End If
 290:
       Catch ex As Exception
+         If iFileID > 0 Then
+            DllGXFACloseFile(iFileID)
+         End If
 300:
          dy_logtext.Append("Error line: " & Err.Erl).AppendLine()
 310:

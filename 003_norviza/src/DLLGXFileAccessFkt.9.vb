@@ -44,9 +44,9 @@ Partial Module DLLGXFileAccessFkt
             ' Holds one block of at most 10 samples (10 * rng + 1 entries). The native call writes
             ' into it through its first element.
             Dim tmpAlarm() As Byte
-            ' Number of samples already requested, and also the start index of the next native
-            ' request. Example: alarmNum = 25 and rng = 2 give blocks of 10, 10 and 5 at nOrg 0,
-            ' 10 and 20. The third block is copied to alarm(40) through alarm(49).
+            ' Number of samples already requested; the next native request starts at
+            ' beginAlarmIdx + nOrg. Example: alarmNum = 25 and rng = 2 give blocks of 10, 10 and 5
+            ' at nOrg 0, 10 and 20. The third block is copied to alarm(40) through alarm(49).
             Dim nOrg As Integer
             'Alarm are saved in memory in WORD format
 20:         If (bEventfile = True) Then
@@ -63,7 +63,7 @@ Partial Module DLLGXFileAccessFkt
 130:            If (alarmNum - nOrg < num) Then
 140:                num = alarmNum - nOrg
 150:            End If
-160:            DllGXFAGetAlarmData(handle, chIdx, nOrg, num, tmpAlarm(0), realNum)
+160:            DllGXFAGetAlarmData(handle, chIdx, beginAlarmIdx + nOrg, num, tmpAlarm(0), realNum)
                 'Send data to array AlarmData
 170:            For j = 0 To (realNum * rng - 1)
 180:                bufIdx = j + nOrg * rng
@@ -135,7 +135,7 @@ Partial Module DLLGXFileAccessFkt
 80:         ReDim boolData(dataNum * rng - 1)
 90:         k = beginDataIdx
 100:        j = 0
-110:        While (k < dataNum)
+110:        While (k < beginDataIdx + dataNum)
 120:            DllGXFAGetBoolData(CInt(handle), CInt(chIdx), CInt(k), CInt(rng), buf(0), realNum)
 130:            If (bEventfile = True) Then
 140:                boolData(j) = buf(0)
@@ -205,7 +205,7 @@ Partial Module DLLGXFileAccessFkt
 130:            If (dataNum - nOrg < num) Then
 140:                num = dataNum - nOrg
 150:            End If
-160:            DllGXFAGetShortData(handle, chIdx, nOrg, num, tmpData(0), realNum)
+160:            DllGXFAGetShortData(handle, chIdx, beginDataIdx + nOrg, num, tmpData(0), realNum)
                 'Send data to array ShortData
 170:            For j = 0 To (realNum * rng - 1)
 180:                bufIdx = j + nOrg * rng
@@ -271,7 +271,7 @@ Partial Module DLLGXFileAccessFkt
 130:            If (dataNum - nOrg < num) Then
 140:                num = dataNum - nOrg
 150:            End If
-160:            DllGXFAGetLongData(handle, chIdx, nOrg, num, tmpData(0), realNum)
+160:            DllGXFAGetLongData(handle, chIdx, beginDataIdx + nOrg, num, tmpData(0), realNum)
                 'Send data to array longData
 170:            For j = 0 To (realNum * rng - 1)
 180:                bufIdx = j + nOrg * rng
@@ -335,7 +335,7 @@ Partial Module DLLGXFileAccessFkt
 130:            If (statusNum - nOrg < num) Then
 140:                num = statusNum - nOrg
 150:            End If
-160:            DllGXFAGetStatus(handle, chIdx, nOrg, num, tmpStatus(0), realNum)
+160:            DllGXFAGetStatus(handle, chIdx, beginStatusIdx + nOrg, num, tmpStatus(0), realNum)
                 'Send data to array status
 170:            For j = 0 To (realNum * rng - 1)
 180:                bufIdx = j + nOrg * rng
@@ -621,9 +621,10 @@ Partial Module DLLGXFileAccessFkt
 
 1240:           End Select
 
-1260:           logInfo.lTimeInSec = CLng(timeSecond.ToString & timeSecond.ToString("000"))
+                ' timeSecond holds the milliseconds of the entry; its seconds are logTime.low.
+1260:           logInfo.lTimeInSec = logTime.low
 
-1270:           logInfo.lTimeInMSec = CLng(timeSecond.ToString & timeSecond.ToString("000"))
+1270:           logInfo.lTimeInMSec = CLng(logTime.low.ToString & timeSecond.ToString("000"))
 
 1280:           Call ConvertSmartDacRecorderTimeInSecToDateTime(logTime.low, timeSecond, dtLogTime, dstFlag, gxTimeZone, logInfo.sLogDate,
                         logInfo.sLogTimeWithMsec, logInfo.sLogTime, "", "", 0)

@@ -58,16 +58,16 @@ Partial Module DLLGXFileAccessFkt
 170:
                 dy_iErrStatus = DLLGXFileAccess.DllGXFAGetGroupInfo(lHandleLocal, liGroupNo, DLLGXFileAccess.grpValidFlag, DLLGXFileAccess.grpNo, DLLGXFileAccess.chNumInGrp, DLLGXFileAccess.groupName)
 
+190:
+                ' The arrays grow for every group, valid or not, since the channel list below is
+                ' kept for each group index; Preserve keeps the entries of earlier groups.
+                ReDim Preserve arGroupName(liGroupNo)
+200:
+                ReDim Preserve arGroupChannelCount(liGroupNo)
+210:
+                ReDim Preserve arGroupChannel(liGroupNo)
 180:
                 If Not DLLGXFileAccess.grpValidFlag = 0 Then
-190:
-                    ' The arrays grow only for valid groups, and Preserve keeps the entries of
-                    ' earlier groups.
-                    ReDim Preserve arGroupName(liGroupNo)
-200:
-                    ReDim Preserve arGroupChannelCount(liGroupNo)
-210:
-                    ReDim Preserve arGroupChannel(liGroupNo)
 220:
 
                     arGroupName(liGroupNo) = fkt_StrFilter(DLLGXFileAccess.groupName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
@@ -255,8 +255,9 @@ Partial Module DLLGXFileAccessFkt
                             ' channels are left out of both lists.
                             If vchAuswahlform > 0 Then
                                 ' A number already in the list is not appended again, and the
-                                ' channel count grows only when a number is appended.
-                                If Not sGroupChannels.Contains(vchAuswahlform & ",") Then
+                                ' channel count grows only when a number is appended. The list is
+                                ' searched with a comma on both sides, so 3 is not found in "13,".
+                                If Not ("," & sGroupChannels).Contains("," & vchAuswahlform & ",") Then
 360:
                                     sGroupChannelsName &= arrayGroupstream & ","
 361:
