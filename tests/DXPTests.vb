@@ -73,6 +73,13 @@ Public Class DXPTests
         Dim lstRows As List(Of String) = Rows(lst)
         Assert.Equal("DllDXPFileAccess.fkt_ReadDXPFileInfo", lstRows(0).TrimEnd(ChrW(13)))
         Assert.Contains(lstRows, Function(s) s.Contains("DllDXPopenReadFile: 7"))
+        ' the readers that open the file themselves (handle 0) stop there, rather than report the
+        ' values left from the file read before
+        Assert.Equal(56, CType(norviza.DllDXPFileAccess.DXPGetFileElements(0, DataFile("sample.dbd")), String(,)).GetLength(0))
+        Assert.Equal(2, CType(norviza.DllDXPFileAccess.DXPGetFileElements(0, DataFile("missing.dbd")), String(,)).GetLength(0))
+        Dim sDate() As String = Nothing, sTime() As String = Nothing, sTimeEasy() As String = Nothing, sTimeMsec() As String = Nothing
+        Assert.Equal(18, norviza.DllDXPFileAccess.DXPGetMeasDataEx(0, DataFile("sample.dbd"), sDate, sTime, sTimeEasy, sTimeMsec).Count)
+        Assert.Empty(norviza.DllDXPFileAccess.DXPGetMeasDataEx(0, DataFile("missing.dbd"), sDate, sTime, sTimeEasy, sTimeMsec))
     End Sub
 
 End Class

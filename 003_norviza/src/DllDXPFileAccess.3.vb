@@ -27,9 +27,10 @@ Partial Module DllDXPFileAccess
         Dim TmpSecond As Integer
 10:
 20:
-        ' The numeric labels give Err().Erl a step to report in the event log. lError is
-        ' overwritten by every call and is not tested, so a call that fails without throwing
-        ' leaves its fields empty or holding earlier values.
+        ' The numeric labels give Err().Erl a step to report in the event log. Only the open is
+        ' tested: a file that cannot be opened ends in the Catch. The later calls' lError is not
+        ' tested, so a call that fails without throwing leaves its fields empty or holding earlier
+        ' values.
         Try
 30:         Call DllDXFileAccess.sub_clearFormatTags()
 
@@ -37,7 +38,7 @@ Partial Module DllDXPFileAccess
 
 50:         If lHandle = 0 Then
 60:             lError = DllDXPopenReadFile(sFileName, fileType, handle)
-70:
+70:             If lError <> DllDXP_FRet_noError Then Throw New System.IO.IOException("DllDXPopenReadFile: " & CStr(lError))
             End If
 
 80:         lError = DllDXPgetBasicInfo(handle, strSerialNo.Value, strHostName.Value, measChNum, mathChNum, _
@@ -228,6 +229,9 @@ Partial Module DllDXPFileAccess
         Catch ex As Exception
 680:        dy_sErrorMessage = "Error line: " & Err().Erl
 690:        Call clsLog.Eventlog("AdvRptExcelV2.DllDXPFileAccess.DXPGetFileElements", dy_sErrorMessage & vbNewLine & ex.ToString, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+            If lHandle = 0 And handle <> 0 Then
+                Call DllDXPcloseReadFile(handle)
+            End If
 
 700:        ti_Labels = New String(,) {{"ti_O", ti_O}, _
                                        {"ti_B", ti_B}}
@@ -266,7 +270,7 @@ Partial Module DllDXPFileAccess
 
 50:         If lHandle = 0 Then
 60:             lError = DllDXPopenReadFile(sFileName, fileType, tmpHandle)
-70:
+70:             If lError <> DllDXP_FRet_noError Then Throw New System.IO.IOException("DllDXPopenReadFile: " & CStr(lError))
             End If
             ' This call is made for timeChange, which every ConvertRecorderTimeInSecToDateTime
             ' call below depends on. It must stay ahead of those conversions.
@@ -282,6 +286,7 @@ Partial Module DllDXPFileAccess
                 ' The conversions below only use values already returned into module variables, so
                 ' the file can be closed before them.
                 Call DllDXPcloseReadFile(tmpHandle)
+                tmpHandle = 0
             End If
 100:        lAlarmChannelNo = chIndex + 1
 
@@ -359,6 +364,9 @@ Partial Module DllDXPFileAccess
         Catch ex As Exception
 480:        dy_sErrorMessage = "Error line: " & Err().Erl
 490:        Call clsLog.Eventlog("AdvRptExcelV2.DllDXPFileAccess.DXPGetAlarmInfo", dy_sErrorMessage & vbNewLine & ex.ToString, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+            If lHandle = 0 And tmpHandle <> 0 Then
+                Call DllDXPcloseReadFile(tmpHandle)
+            End If
 500:
         End Try
 
@@ -390,7 +398,7 @@ Partial Module DllDXPFileAccess
 
 50:         If lHandle = 0 Then
 60:             lError = DllDXPopenReadFile(sFileName, fileType, tmpHandle)
-70:
+70:             If lError <> DllDXP_FRet_noError Then Throw New System.IO.IOException("DllDXPopenReadFile: " & CStr(lError))
             End If
 
             ' This call is made for timeChange, which the time conversion further down uses. It
@@ -455,6 +463,9 @@ Partial Module DllDXPFileAccess
         Catch ex As Exception
 320:        dy_sErrorMessage = "Error line: " & Err().Erl
 330:        Call clsLog.Eventlog("AdvRptExcelV2.DllDXPFileAccess.DXPGetEventInfo", dy_sErrorMessage & vbNewLine & ex.ToString, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+            If lHandle = 0 And tmpHandle <> 0 Then
+                Call DllDXPcloseReadFile(tmpHandle)
+            End If
 340:
         End Try
     End Sub

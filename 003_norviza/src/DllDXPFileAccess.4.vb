@@ -36,7 +36,8 @@ Partial Module DllDXPFileAccess
 100:        If lhandle = 0 Then
                 ' A zero handle means the file is opened here and closed at the end. A nonzero
                 ' handle belongs to the caller and is left open.
-                DllDXPopenReadFile(sFileName, fileType, lReadHandle)
+                lError = DllDXPopenReadFile(sFileName, fileType, lReadHandle)
+                If lError <> DllDXP_FRet_noError Then Throw New System.IO.IOException("DllDXPopenReadFile: " & CStr(lError))
             End If
 
 110:        Dim sSerialNo As String = strSerialNo.Value
@@ -170,7 +171,7 @@ Partial Module DllDXPFileAccess
 30:         lReadHandle = lHandle
 40:         If lHandle = 0 Then
 50:             lError = DllDXPopenReadFile(sFileName, fileType, lReadHandle)
-60:
+60:             If lError <> DllDXP_FRet_noError Then Throw New System.IO.IOException("DllDXPopenReadFile: " & CStr(lError))
             End If
 
 70:         Dim sChName As String = strChName.Value
@@ -218,6 +219,9 @@ Partial Module DllDXPFileAccess
 
 250:        dy_sErrorMessage = "Error line: " & Err.Erl
 260:        clsLog.Eventlog("AdvRptExcelV2.DllDXPFileAccess.DXPGetChDataInfo", dy_sErrorMessage & vbNewLine & ex.ToString, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+            If lHandle = 0 And lReadHandle <> 0 Then
+                DllDXPcloseReadFile(lReadHandle)
+            End If
 
 270:
 
@@ -294,7 +298,7 @@ Partial Module DllDXPFileAccess
 
 180:        If lHandle = 0 Then
 190:            lError = DllDXPopenReadFile(sFileName, fileType, lReadHandle)
-200:
+200:            If lError <> DllDXP_FRet_noError Then Throw New System.IO.IOException("DllDXPopenReadFile: " & CStr(lError))
             End If
 
             ' Sets timeChange, which the sample time conversion below depends on.
@@ -445,8 +449,8 @@ Partial Module DllDXPFileAccess
             Next i
 
 880:        If lHandle = 0 Then
-                ' Reached only inside the Try block, so a file opened here is not closed if an
-                ' exception occurs earlier.
+                ' Reached only inside the Try block; after an exception the Catch closes a file
+                ' opened here.
                 DllDXPcloseReadFile(lReadHandle)
             End If
 
@@ -456,6 +460,9 @@ Partial Module DllDXPFileAccess
 
 900:        dy_sErrorMessage = "Error line: " & Err.Erl
 910:        clsLog.Eventlog("AdvRptExcelV2.DllDXPFileAccess.DXPGetMeasData", dy_sErrorMessage & vbNewLine & ex.ToString, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+            If lHandle = 0 And lReadHandle <> 0 Then
+                DllDXPcloseReadFile(lReadHandle)
+            End If
 
 920:
 

@@ -19,6 +19,7 @@ Partial Module DllDXPFileAccess
         ' Returns one row per selected channel per record, grouped by channel in selection order.
         ' On any error it logs and returns the rows built so far.
         Dim iChanIndex As Integer
+        Dim iHandle As Integer
         Dim lMeasData() As Integer
         Dim lMathData() As Integer
         Dim index As Integer
@@ -85,12 +86,13 @@ Partial Module DllDXPFileAccess
             ' here. Only a zero lhandle makes this method open and close the file itself. CType
             ' throws OverflowException for a Long outside the Integer range, which the Catch below
             ' handles.
-            Dim iHandle As Integer = CType(lhandle, Integer)
+            iHandle = CType(lhandle, Integer)
 110:
             '
             ' open data file 
             If (lhandle = 0) Then
-                DllDXPopenReadFile(sFileName, fileType, iHandle)
+                lError = DllDXPopenReadFile(sFileName, fileType, iHandle)
+                If lError <> DllDXP_FRet_noError Then Throw New System.IO.IOException("DllDXPopenReadFile: " & CStr(lError))
             End If
             '
 120:
@@ -563,6 +565,9 @@ Partial Module DllDXPFileAccess
             myStrBuld.Append(ex.ToString).AppendLine()
 2220:
             clsLog.Eventlog(myStrBuld, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+            If lhandle = 0 And iHandle <> 0 Then
+                DllDXPcloseReadFile(iHandle)
+            End If
 2230:
         End Try
         '
@@ -606,7 +611,7 @@ Partial Module DllDXPFileAccess
             If lHandle = 0 Then
 70:
                 lError = DllDXPopenReadFile(sFileName, fileType, iHandle)
-80:
+80:             If lError <> DllDXP_FRet_noError Then Throw New System.IO.IOException("DllDXPopenReadFile: " & CStr(lError))
             End If
             '
 85:
@@ -674,6 +679,9 @@ Partial Module DllDXPFileAccess
             dy_sErrorMessage = "Error line: " & CStr(Err.Erl)
 320:
             clsLog.Eventlog("AdvRptExcelV2.DllDXPFileAccess.DXPGetSignData", dy_sErrorMessage & vbNewLine & ex.ToString, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+            If lHandle = 0 And iHandle <> 0 Then
+                DllDXPcloseReadFile(iHandle)
+            End If
 330:
         End Try
 

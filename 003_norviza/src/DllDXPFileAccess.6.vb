@@ -83,6 +83,7 @@ Partial Module DllDXPFileAccess
                 lStep = 160
                 lError = DllDXPopenReadFile(sFileName, fileType, lHandleNo)
                 lStep = 170
+                If lError <> DllDXP_FRet_noError Then Throw New System.IO.IOException("DllDXPopenReadFile: " & CStr(lError))
             End If
             ' This must run before the loop, because timeChange set here is passed to the time
             ' conversion of each entry.
@@ -397,6 +398,7 @@ Partial Module DllDXPFileAccess
             ' not changed.
             clsLog.Eventlog(sbLog, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
             lStep = 1240
+            If lHandle = 0 And lHandleNo <> 0 Then DllDXPcloseReadFile(lHandleNo)
         End Try
 
     End Sub

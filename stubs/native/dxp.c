@@ -1,10 +1,12 @@
 /* Stand-in for the maker's DllDXPFileAccess library (DXP files DBD/DBE): the functions that
  * norviza's fkt_ReadDXPFileInfo reaches (itself and through DXPGetFileElements and
- * DXPGetOperatingLogInf), over a plain-text stand-in file (FORMAT.md) whose [header] has
- * format=DXP. Arguments follow the Declare statements in 003_norviza/src/DllDXPFileAccess.vb:
- * ByVal Integer = int32_t, ByRef Integer = int32_t *, ByVal String = an ANSI buffer the function
- * writes into (at most the field size of the DllDXP_FNum_* constants). */
+ * DXPGetOperatingLogInf) and those of the measurement reader DXPGetMeasDataEx, over a plain-text
+ * stand-in file (FORMAT.md) whose [header] has format=DXP. Arguments follow the Declare
+ * statements in 003_norviza/src/DllDXPFileAccess.vb: ByVal Integer = int32_t, ByRef Integer =
+ * int32_t *, ByRef Double = double *, ByVal String = an ANSI buffer the function writes into (at
+ * most the field size of the DllDXP_FNum_* constants). */
 #include <stdio.h>
+#include <stdlib.h>
 
 #include "recorderfile_common.h"
 
@@ -19,6 +21,9 @@
 #define DXP_HOSTNAME 64
 #define DXP_COMMENT 32
 #define DXP_MODELNAME 8
+#define DXP_CHNAME 8
+#define DXP_TAG 16
+#define DXP_UNIT 6
 #define DXP_GRPNAME 16
 #define DXP_USERNAME 20
 #define DXP_LEVEL 64
@@ -199,6 +204,90 @@ EXPORT int DllDXPgetEachOpeLoginf(int32_t handle, int32_t no, int32_t *opeLogTim
     SET(errorNo, GETI(sec, "errorNo", 0));
     rf_copystr(FileName, rf_get(f, sec, "FileName"), DXP_OPELOGFILE);
     return DXP_OK;
+}
+
+/* chIndx is 0-based: channel 0 is [ch1] */
+EXPORT int DllDXPgetChDataInfo2(int32_t handle, int32_t chIndx, int32_t *chType, int32_t *dataType, char *name,
+                                char *tag, char *Unit, int32_t *decPnt, double *min, double *max, int32_t *Color,
+                                int32_t *yAxis, int32_t *linScl, int32_t *logMin, int32_t *logMax, int32_t *cc1_opt) {
+    rf_file *f = rf_get_file(handle);
+    const char *sec = rf_item_sec(f, "ch", chIndx);
+    if (sec == NULL) return DXP_ERROR;
+    SET(chType, GETI(sec, "chType", 0));
+    SET(dataType, GETI(sec, "dataType", 0));
+    rf_copystr(name, rf_get(f, sec, "name"), DXP_CHNAME);
+    rf_copystr(tag, rf_get(f, sec, "tag"), DXP_TAG);
+    rf_copystr(Unit, rf_get(f, sec, "Unit"), DXP_UNIT);
+    SET(decPnt, GETI(sec, "decPnt", 0));
+    SET(min, rf_getd(f, sec, "min", 0));
+    SET(max, rf_getd(f, sec, "max", 0));
+    SET(Color, GETI(sec, "Color", 0));
+    SET(yAxis, GETI(sec, "yAxis", 0));
+    SET(linScl, GETI(sec, "linScl", 0));
+    SET(logMin, GETI(sec, "logMin", 0));
+    SET(logMax, GETI(sec, "logMax", 0));
+    SET(cc1_opt, GETI(sec, "cc1_opt", 0));
+    return DXP_OK;
+}
+
+/* dataNum sample times from sample dataNo on: seconds and 125 ms steps */
+EXPORT int DllDXPgetTimes(int32_t handle, int32_t dataNo, int32_t dataNum, int32_t *time, int32_t *time125ms,
+                          int32_t *validNum) {
+    rf_file *f = rf_get_file(handle);
+    int n, all;
+    if (f == NULL || dataNo < 0) return DXP_ERROR;
+    all = rf_list_count(rf_get(f, H, "time"));
+    for (n = 0; n < dataNum && dataNo + n < all; n++) {
+        if (time) time[n] = rf_header_item(f, "time", dataNo + n);
+        if (time125ms) time125ms[n] = rf_header_item(f, "time125ms", dataNo + n);
+    }
+    SET(validNum, n);
+    return DXP_OK;
+}
+
+/* Data index: in a display file (fileType bit 0x2) 2 x channel index reads the channel's dataMin
+ * series and the next index its dataMax series; otherwise the index is the channel index and
+ * reads its data series. width 2 fills a Short buffer, 4 an Integer one. */
+static int dxp_data(int32_t handle, int32_t chIndx, int32_t startNo, int32_t dataNum, int32_t *startTime,
+                    int32_t *start125ms, void *Data, int width, int32_t *validNum) {
+    rf_file *f = rf_get_file(handle);
+    const char *key = "data", *list, *sec;
+    int64_t *v;
+    int i, n, ch = chIndx;
+    if (f == NULL || chIndx < 0 || startNo < 0) return DXP_ERROR;
+    if (GETI(H, "fileType", 10) & 0x2) {
+        ch = chIndx / 2;
+        key = chIndx % 2 ? "dataMax" : "dataMin";
+    }
+    sec = rf_item_sec(f, "ch", ch);
+    if (sec == NULL) return DXP_ERROR;
+    list = rf_get(f, sec, key);
+    if (list == NULL) list = rf_get(f, sec, "data");
+    if (list == NULL) return DXP_ERROR;
+    if (dataNum < 0) dataNum = 0;
+    v = calloc(dataNum + 1, sizeof(int64_t));
+    n = rf_list_ints(list, startNo, dataNum, v);
+    for (i = 0; Data != NULL && i < n; i++) {
+        if (width == 2)
+            ((int16_t *)Data)[i] = (int16_t)v[i];
+        else
+            ((int32_t *)Data)[i] = (int32_t)v[i];
+    }
+    free(v);
+    SET(startTime, rf_header_item(f, "time", startNo));
+    SET(start125ms, rf_header_item(f, "time125ms", startNo));
+    SET(validNum, n);
+    return DXP_OK;
+}
+
+EXPORT int DllDXPgetMeasData(int32_t handle, int32_t chIndx, int32_t startNo, int32_t dataNum, int32_t *startTime,
+                             int32_t *start125ms, int16_t *Data, int32_t *validNum) {
+    return dxp_data(handle, chIndx, startNo, dataNum, startTime, start125ms, Data, 2, validNum);
+}
+
+EXPORT int DllDXPgetMathData(int32_t handle, int32_t chIndx, int32_t startNo, int32_t dataNum, int32_t *startTime,
+                             int32_t *start125ms, int32_t *Data, int32_t *validNum) {
+    return dxp_data(handle, chIndx, startNo, dataNum, startTime, start125ms, Data, 4, validNum);
 }
 
 EXPORT void DllDXPtoDateTime(int32_t time, int32_t *pYear, int32_t *pMonth, int32_t *pDay, int32_t *pHour,
