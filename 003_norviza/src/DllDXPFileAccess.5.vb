@@ -351,7 +351,7 @@ Partial Module DllDXPFileAccess
             totalNumTemp = iReadValues
 1280:
 1290:
-            nValidSeg = sChannelName.Length
+            nValidSeg = iChNum + 1
 1300:
             ReDim lMeasValue(iReadValues)
 1310:

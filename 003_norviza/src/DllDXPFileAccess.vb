@@ -49,11 +49,10 @@ Partial Module DllDXPFileAccess
     Friend Const DllDXP_FType_YPMask As Integer = &H20000
     Friend Const DllDXP_FType_YBMask As Integer = &H40000
     ''' <summary>
-    ''' As a Short, &amp;HFFFFS is -1. Mixed with an Integer it widens to &amp;HFFFFFFFF, not
-    ''' &amp;H0000FFFF, so an And with a file type keeps the model and form bytes as well as the low
-    ''' 16 bits.
+    ''' As an Integer, &amp;HFFFF is &amp;H0000FFFF, so an And with a file type keeps only the
+    ''' low 16 bits, the file-kind flags, and drops the model and form bytes.
     ''' </summary>
-    Friend Const DllDXP_FType_fileMask As Short = &HFFFFS
+    Friend Const DllDXP_FType_fileMask As Integer = &HFFFF
     ''' <summary>
     ''' File-kind values are single bits from &amp;H1 to &amp;H400, so one file type can carry
     ''' several of them, and each is tested with And. All are positive Shorts and widen to Integer
