@@ -171,7 +171,7 @@ Public Class GXTests
         Dim arInfo As String(,) = CType(objData.cfkt_ReadGXFileInfo(DataFile("missing.gds"), s_Listbox), String(,))
         Assert.Equal(49, arInfo.GetLength(0))
         ' nothing of the file read before
-        Assert.Equal({"0", ""}, {arInfo(7, 1), arInfo(2, 1)})
+        Assert.Equal({"0", "", ""}, {arInfo(7, 1), arInfo(2, 1), arInfo(26, 1).Trim})
         Assert.Empty(ReadValues(DataFile("missing.gds")))
     End Sub
 

@@ -82,6 +82,9 @@ Partial Module DLLGXFileAccessFkt
             ' Must run before the comment loop, because dstFlag and gxTimeZone filled here are
             ' used to turn comment times into date and time.
             dy_iErrStatus = DllGXFileAccess.DllGXFAGetCommonInfo(hFile, DLLGXFileAccess.modeCode, DLLGXFileAccess.fileHeader, DLLGXFileAccess.dataNum, DLLGXFileAccess.scanInterval, DLLGXFileAccess.dstFlag, DLLGXFileAccess.gxTimeZone, DLLGXFileAccess.logDigit, DLLGXFileAccess.crcStatus, DLLGXFileAccess.trigIdx, DLLGXFileAccess.trigTimeSec, DLLGXFileAccess.trigTimeMsec)
+            ' A file that could not be opened gives an error here; the shared fields then still
+            ' hold the previous file, so nothing is read and the Catch logs the status.
+            If dy_iErrStatus <> 0 Then Throw New IO.IOException("DllGXFAGetCommonInfo returned " & CStr(dy_iErrStatus))
 
             'Log-Batch-aktion
 120:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetUserActionInfo(hFile, DLLGXFileAccess.startAction, DLLGXFileAccess.stopAction, DLLGXFileAccess.startUser, DLLGXFileAccess.stopUser)
