@@ -47,6 +47,9 @@ Public Class DXPTests
         Assert.Equal("500", sTimeMsec)
         Assert.Equal("8:0:5", sTimeEasy)
         Assert.Equal(sDate & " 8:0:5.500", sDateTime)
+        ' the measurement rows give the same steps: the last sample of sample.dbd has 4
+        Dim sDates() As String = Nothing, sTimes() As String = Nothing, sEasy() As String = Nothing, sMsec() As String = Nothing
+        Assert.Equal("500", norviza.DllDXPFileAccess.DXPGetMeasDataEx(0, DataFile("sample.dbd"), sDates, sTimes, sEasy, sMsec).Last.sTimeMsec)
     End Sub
 
     <Fact>

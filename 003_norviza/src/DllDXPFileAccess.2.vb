@@ -324,6 +324,7 @@ Partial Module DllDXPFileAccess
 				' With no handle given, the file named by sFileName is opened here, and the module
 				' field fileType is overwritten.
 				lError = DllDXPopenReadFile(sFileName, fileType, intHandle)
+				If lError <> DllDXP_FRet_noError Then Throw New System.IO.IOException("DllDXPopenReadFile: " & CStr(lError))
 			End If
 			
 220:		lError = DllDXPgetBasicInfo(intHandle, strSerialNo.Value, strHostName.Value, measChNum, mathChNum, validNum, preLastNo, thisLastNo, localLastNo, convertFlag, strComment.Value, timeChange, startFactor, endFactor, tagFlag, sampleRate, sampleRate125ms, triggerNo, triggerTime, triggerTime125ms, alarmLevels, alarmNum, messageNum, batFlag, userFlag, tmPVEventNum, ctrlModeNum, groupNum, chNumInGrp, loopNum, logDigit, circleTime, circleTime125ms, strModelName.Value, crcStatus, totalNum, fdMode)
@@ -368,6 +369,9 @@ Partial Module DllDXPFileAccess
 		Catch ex As Exception
 450:		dy_sErrorMessage = "Error line: " & Err.Erl
 460:		clsLog.Eventlog("AdvRptExcelV2.DllDXADVFileAccess.DXADVGetGroupInfo", dy_sErrorMessage & vbNewLine & ex.ToString, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+			If lhandle = 0 And intHandle <> 0 Then
+				DllDXPcloseReadFile(intHandle)
+			End If
 470:
 		End Try
 		

@@ -296,19 +296,19 @@ Partial Module DllDXPFileAccess
 
 130:
 140:
-150:        Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(startTime, startTime125ms, TmpDate, 0, timeChange, sAlarmStartDate, sAlarmStartTime, _
+150:        Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(startTime, startTime125ms * 125, TmpDate, 0, timeChange, sAlarmStartDate, sAlarmStartTime, _
                                             strDate1, strTime1, "", 0)
 
 200:        lAlarmEndNo = IIf(endNo < 0, 0, endNo)
 
 210:
-220:        Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(endTime, endTime125ms, TmpDate, 0, timeChange, sAlarmEndDate, sAlarmEndTime, _
+220:        Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(endTime, endTime125ms * 125, TmpDate, 0, timeChange, sAlarmEndDate, sAlarmEndTime, _
                                             strDate2, strTime2, "", 0)
 
 270:        lAlarmAckNo = IIf(ackDataNo < 0, 0, ackDataNo)
 
 280:
-290:        Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(ackTime, ackTime125ms, TmpDate, 0, timeChange, sAlarmAckDate, sAlarmAckTime, _
+290:        Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(ackTime, ackTime125ms * 125, TmpDate, 0, timeChange, sAlarmAckDate, sAlarmAckTime, _
                                             strDate3, strTime3, "", 0)
 
 340:        sAlarmAckUser = DllDXFileAccess.fkt_StrFilter(ackName.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
@@ -451,7 +451,7 @@ Partial Module DllDXPFileAccess
 
 230:
 240:
-250:        Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(messageTime, messageTime125ms, CDateTmp, 0, timeChange, sEventDate, strTime, _
+250:        Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(messageTime, messageTime125ms * 125, CDateTmp, 0, timeChange, sEventDate, strTime, _
                                             strDate, sEventTime, "", 0)
 
 300:        If lHandle = 0 Then

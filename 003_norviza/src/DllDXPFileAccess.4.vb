@@ -63,6 +63,8 @@ Partial Module DllDXPFileAccess
 160:            strMessage.Value = ""
 170:            strUserName.Value = ""
 180:            lError = DllDXPgetMessageInfo(lReadHandle, i, dataNo, messageTime, messageTime125ms, strMessage.Value, msgGrpNo, msgNo, inputType, strUserName.Value)
+                ' The library counts the part below the second in 125 ms units (0 to 7).
+                messageTime125ms = messageTime125ms * 125
 
 190:            oListEvents.EventNo = i
 
@@ -110,8 +112,8 @@ Partial Module DllDXPFileAccess
 330:
 
 340:            Dim dStartDate As Date
-                ' Below, lTimeInSec and lTimeInMSec join the seconds with the 125 ms count padded
-                ' to three digits. For example, 1000 and 5 give "1000005".
+                ' Below, lTimeInSec and lTimeInMSec join the seconds with the milliseconds padded
+                ' to three digits. For example, 1000 s and count 5 give "1000625".
                 Call ConvertRecorderTimeInSecToDateTime(messageTime, messageTime125ms, dStartDate, 0, timeChange, oListEvents.sEventDate, oListEvents.sEventTimeWithMsec, oListEvents.sEventTime, "", "", 0)
 380:            oListEvents.lTimeInSec = messageTime.ToString & messageTime125ms.ToString("000")
 
@@ -393,7 +395,7 @@ Partial Module DllDXPFileAccess
 
 570:        For i = 0 To maxnum
 
-580:            Call ConvertRecorderTimeInSecToDateTime(iarrStart(i), iarrStart2(i), dStartDate, 0, timeChange, sDate(i), sTimeMsec(i), sTimeEasy(i), sTime(i), "", 0)
+580:            Call ConvertRecorderTimeInSecToDateTime(iarrStart(i), iarrStart2(i) * 125, dStartDate, 0, timeChange, sDate(i), sTimeMsec(i), sTimeEasy(i), sTime(i), "", 0)
 
 630:            For j = 1 To iChannelCount
 

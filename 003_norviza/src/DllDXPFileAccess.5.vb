@@ -395,7 +395,7 @@ Partial Module DllDXPFileAccess
 1510:
                 ' Each record's seconds and 125 ms part are converted into the date and time texts
                 ' used by every channel's rows.
-                DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(lTime(idxCurrent), ltime125ms(idxCurrent), oldSc, 0, timeChange, sDate(idxCurrent), sTime(idxCurrent), sTimeEasy(idxCurrent), sFullText(idxCurrent), sTimeMsec(idxCurrent), lTime(idxCurrent))
+                DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(lTime(idxCurrent), ltime125ms(idxCurrent) * 125, oldSc, 0, timeChange, sDate(idxCurrent), sTime(idxCurrent), sTimeEasy(idxCurrent), sFullText(idxCurrent), sTimeMsec(idxCurrent), lTime(idxCurrent))
 1520:
                 ltime125ms(idxCurrent) = ltime125ms(idxCurrent)
 1530:
@@ -665,7 +665,7 @@ Partial Module DllDXPFileAccess
 240:
             ' Arguments are positional, as in the measurement read. sTime takes the position of
             ' the short time text there, and the empty strings discard the other time forms.
-            DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(signTime, signTime125, sttime, 0, timeChange, sDate, "", sTime, "", "", 0)
+            DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(signTime, signTime125 * 125, sttime, 0, timeChange, sDate, "", sTime, "", "", 0)
             '
 290:
             ' close data file 

@@ -372,7 +372,7 @@ Partial Module DllDXPFileAccess
 
                 ' logTime is in seconds and logTime125 is in 125 ms steps. Only the date and time
                 ' strings are used from this call.
-                Call ConvertRecorderTimeInSecToDateTime(logTime, logTime125, dTmp, 0, timeChange, s_sDAQLogDate, "", s_sDAQLogTime, "", "", 0)
+                Call ConvertRecorderTimeInSecToDateTime(logTime, logTime125 * 125, dTmp, 0, timeChange, s_sDAQLogDate, "", s_sDAQLogTime, "", "", 0)
                 lStep = 1160
                 sOpeDate(lLoop) = s_sDAQLogDate
                 lStep = 1170
