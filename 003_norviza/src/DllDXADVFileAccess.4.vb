@@ -702,11 +702,11 @@ Partial Module DllDXADVFileAccess
                 ConvertRecorderTimeInSecToDateTime(msgTime, msgmsec, lEventDate, 0, timeChangeCnt,
                                                    cEventVals.sEventDate, cEventVals.sEventTimeWithMsec, cEventVals.sEventTime, "", "", 0)
                 x = 350
-                cEventVals.lTimeInSec = CLng(msgTime.ToString & msgmsec.ToString("000"))
+                cEventVals.lTimeInSec = msgTime
                 x = 360
-                ' The seconds are followed by the milliseconds padded to three digits, which
-                ' equals seconds * 1000 + milliseconds. For example, 1000 s and 7 ms give "1000" &
-                ' "007", which is 1000007.
+                ' For the milliseconds field the seconds are followed by the milliseconds padded to
+                ' three digits, which equals seconds * 1000 + milliseconds. For example, 1000 s and
+                ' 7 ms give "1000" & "007", which is 1000007.
                 cEventVals.lTimeInMSec = CLng(msgTime.ToString & msgmsec.ToString("000"))
                 x = 370
                 ConvertRecorderTimeInSecToDateTime(actTime, actmsec, lEventDate, 0, timeChangeCnt,

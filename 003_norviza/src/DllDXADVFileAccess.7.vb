@@ -488,10 +488,10 @@ Partial Module DllDXADVFileAccess
                 ConvertRecorderTimeInSecToDateTime(logTime, logmsec, Nothing, 0, timeChangeCnt, ListLogData.sLogDate, ListLogData.sLogTimeWithMsec, ListLogData.sLogTime)
                 'set time in sec when possible (with or without msec)
                 hd_indx = 1630
-                ' The milliseconds are padded to three digits and joined to the seconds as text.
-                ' Example: logTime 1156330800 and logmsec 45 give "1156330800045". Both this field
-                ' and lTimeInMSec receive the same value.
-                ListLogData.lTimeInSec = logTime.ToString & logmsec.ToString("000")
+                ' This field gets the seconds; for lTimeInMSec the milliseconds are padded to three
+                ' digits and joined to the seconds as text. Example: logTime 1156330800 and logmsec
+                ' 45 give "1156330800045".
+                ListLogData.lTimeInSec = logTime
                 hd_indx = 1640
                 ListLogData.lTimeInMSec = logTime.ToString & logmsec.ToString("000")
 
@@ -602,8 +602,8 @@ Partial Module DllDXADVFileAccess
 
                 hd_indx = 300
                 ' The signature time is built the same way as the log time: signTime 1156330800
-                ' and signmsec 7 give "1156330800007".
-                ListSignData.lTimeInSec = signTime.ToString & signmsec.ToString("000")
+                ' and signmsec 7 give 1156330800 and "1156330800007".
+                ListSignData.lTimeInSec = signTime
                 hd_indx = 310
                 ListSignData.lTimeInMSec = signTime.ToString & signmsec.ToString("000")
                 hd_indx = 320

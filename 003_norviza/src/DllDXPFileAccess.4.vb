@@ -112,10 +112,11 @@ Partial Module DllDXPFileAccess
 330:
 
 340:            Dim dStartDate As Date
-                ' Below, lTimeInSec and lTimeInMSec join the seconds with the milliseconds padded
-                ' to three digits. For example, 1000 s and count 5 give "1000625".
+                ' Below, lTimeInSec gets the seconds, and lTimeInMSec joins the seconds with the
+                ' milliseconds padded to three digits. For example, 1000 s and count 5 give 1000
+                ' and "1000625".
                 Call ConvertRecorderTimeInSecToDateTime(messageTime, messageTime125ms, dStartDate, 0, timeChange, oListEvents.sEventDate, oListEvents.sEventTimeWithMsec, oListEvents.sEventTime, "", "", 0)
-380:            oListEvents.lTimeInSec = messageTime.ToString & messageTime125ms.ToString("000")
+380:            oListEvents.lTimeInSec = messageTime
 
 390:            oListEvents.lTimeInMSec = messageTime.ToString & messageTime125ms.ToString("000")
 
