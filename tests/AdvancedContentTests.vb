@@ -320,7 +320,9 @@ Public Class AdvancedContentTests
     ''' <summary>
     ''' Only file drops are taken. A dropped file shows its rows (demo version) and the trend
     ''' chart of its first channel as the reader returns it (demo zeros included); the channel
-    ''' list holds the file's channels, and picking one redraws the chart with its values.
+    ''' list holds the file's channels, and picking one redraws the chart with its values. A
+    ''' second file dropped after that is read and charted in turn; losing focus (twice) then
+    ''' keeps its rows and loads nothing again.
     ''' </summary>
     <Fact>
     Public Sub DroppedFileShowsRowsChartAndChannelList()
@@ -345,6 +347,17 @@ Public Class AdvancedContentTests
         Assert.Contains(0.0, lY())
         frm.cmb_channellist.SelectedIndex = 1
         Assert.Equal(lstValues.Where(Function(r) r.Channel = 2).Select(Function(r) r.ValueMin).ToArray, lY())
+        Dim sCds As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "sample.cds")
+        lstValues = New norviza.cls_data().cCXGetMeasDataEx(0, sCds, sDate, sTime, sTimeEasy, sTimeMsec)
+        Run(frm, "lst_fileinfo_DragDrop", New DragEventArgs(New DataObject(DataFormats.FileDrop, {sCds}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None))
+        WaitFor(Function() frm.lst_fileinfo.Items.Count > 0 AndAlso frm.cmb_channellist.Items.Count > 0 AndAlso gl_iStatus = 0)
+        Dim asRows() As String = frm.lst_fileinfo.Items.Cast(Of String).ToArray
+        Assert.Equal("File name:" & vbTab & "sample.cds", asRows(0))
+        Assert.Equal(lstValues.Select(Function(r) r.Channel.ToString).Distinct.ToArray, frm.cmb_channellist.Items.Cast(Of String).ToArray)
+        Assert.Equal(lstValues.Where(Function(r) r.ChannelIndex = 0).Select(Function(r) r.ValueMin).ToArray, lY())
+        Run(frm, "frm_main_Deactivate")
+        Run(frm, "frm_main_Deactivate")
+        Assert.Equal(asRows, frm.lst_fileinfo.Items.Cast(Of String).ToArray)
         frm.Dispose()
     End Sub
 

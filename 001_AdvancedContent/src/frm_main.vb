@@ -78,9 +78,9 @@ Public Class frm_main
     End Sub
 
     ''' <summary>
-    ''' Losing focus toggles both worker threads and hides the form unless it is pinned. For a
-    ''' command-line start with no dialog open, the application exits instead. AppStatus.Config
-    ''' is True around dialogs so their focus change only hides the form.
+    ''' Losing focus stops the worker threads that are still set and hides the form unless it
+    ''' is pinned. For a command-line start with no dialog open, the application exits instead.
+    ''' AppStatus.Config is True around dialogs so their focus change only hides the form.
     ''' </summary>
     Private Sub frm_main_Deactivate(sender As Object, e As EventArgs) Handles Me.Deactivate
 10:         Dim s_Msg As New System.Text.StringBuilder
@@ -88,8 +88,8 @@ Public Class frm_main
 30:         s_Msg.Append(gl_sFilename).AppendLine()
 40:
         Try
-50:             Call StartStoppChart("")
-60:             Call StartStoppData("")
+50:             If m_GraphThread IsNot Nothing Then Call StartStoppChart("")
+60:             If m_DataThread IsNot Nothing Then Call StartStoppData("")
 70:             gl_iStatus = 0
 80:             If gl_bLeaveAlwaysOnTop = False Then
 90:                 If AppStatus.StartFromCommand And AppStatus.Config = False Then
@@ -248,8 +248,9 @@ Public Class frm_main
 
     ''' <summary>
     ''' Common entry for files from the dialog, drag-and-drop, the user message and the command
-    ''' line. It resets the channel index to 0, and both threads toggle in the order data, then
-    ''' chart. Always returns True, even after a logged error.
+    ''' line. It resets the channel index and the picked channel to 0, stops the threads still
+    ''' set from the previous file and starts both again, data, then chart. Always returns True,
+    ''' even after a logged error.
     ''' </summary>
     Private Function fkt_ReadAllFileINformations(ByRef sFileName As String) As Boolean
 10:         Dim s_Output As New System.Text.StringBuilder
@@ -263,8 +264,11 @@ Public Class frm_main
 
 80:             dy_sChartData.sFilename = sFileName
 90:             dy_sChartData.iChannelNo = 0
-100:            Call StartStoppData()
-110:            Call StartStoppChart()
+95:             gl_iChannelno = 0
+100:            If m_DataThread IsNot Nothing Then Call StartStoppData()
+105:            Call StartStoppData()
+110:            If m_GraphThread IsNot Nothing Then Call StartStoppChart()
+115:            Call StartStoppChart()
 
 120:            intX = Screen.PrimaryScreen.Bounds.Width
 130:            intY = Screen.PrimaryScreen.Bounds.Height
