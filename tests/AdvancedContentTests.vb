@@ -389,11 +389,16 @@ Public Class AdvancedContentTests
         frm.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' Show opens the current file by its extension; so does printing it without a program
+    ''' (its keystrokes take about 15 s).
+    ''' </summary>
     <Fact>
     Public Sub ShowOpensTheCurrentFile()
         Dim frm As frm_main = NewMainForm()
         gl_sFilename = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "sample.dev")
         Assert.Equal({gl_sFilename}, Opened(1, Sub() Run(frm, "ToolStripMenuItem2_Click")))
+        Assert.Equal({gl_sFilename}, Opened(1, Sub() PrintDocument(gl_sFilename)))
         frm.Dispose()
     End Sub
 

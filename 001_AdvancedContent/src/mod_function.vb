@@ -79,9 +79,20 @@ Module mod_function
             'welchem das Dokument zum Druck übergeben wird
             .Arguments = """" & DocumentFile & """"
             .UseShellExecute = True
-            .WindowStyle = ProcessWindowStyle.Hidden
-            .WorkingDirectory = clsFU.GetPathOnly(ProgramFile, True)
-            .FileName = ProgramFile
+            ' Sichtbar, damit das Programm den Fokus für die Tastatureingaben bekommt.
+            .WindowStyle = ProcessWindowStyle.Normal
+            If ProgramFile <> Nothing Then
+                .WorkingDirectory = clsFU.GetPathOnly(ProgramFile, True)
+                .FileName = ProgramFile
+            ElseIf Environment.OSVersion.Platform = PlatformID.Unix Then
+                ' As in OpenDocument: under Mono the desktop's opener opens the file by its
+                ' extension.
+                .FileName = "xdg-open"
+            Else
+                'ohne ProgramFile öffnet die zugehörige Applikation das Dokument über die Dateiendung
+                .FileName = DocumentFile
+                .Arguments = ""
+            End If
         End With
         'Programm starten und auf Reaktion warten
         'Es muss '^p' versendet werden, um das Dokument zu drucken.
