@@ -1054,6 +1054,7 @@ Public Class frm_main
             lst_fileinfo.Items.Add("DEMOVERSION")
             lst_fileinfo.Items.Add("")
             lst_fileinfo.Items.Add("PLEASE CHECK YOUR LICENCE NO!")
+            AppStatus.Config = False
             Exit Sub
         End If
         With OpenFileDialog1
@@ -1066,6 +1067,7 @@ Public Class frm_main
             ' name box.
             .FileName = ""
             If .ShowDialog = System.Windows.Forms.DialogResult.Cancel Then
+                AppStatus.Config = False
                 Exit Sub
             End If
             gl_sFilename = .FileName

@@ -12,7 +12,7 @@ Module mod_globalvariable
     End Structure
 
     Public Declare Function CreateMutex Lib "kernel32" Alias "CreateMutexA" (ByRef lpMutexAttributes As SECURITY_ATTRIBUTES, ByVal bInitialOwner As Integer, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef lpName As String) As Integer
-    Public Declare Function CloseHandle Lib "kernel32" (ByVal hObject As Long) As Long
+    Public Declare Function CloseHandle Lib "kernel32" (ByVal hObject As IntPtr) As Integer
 #End Region
 
 #Region "Daten Variable für Berechnungen"

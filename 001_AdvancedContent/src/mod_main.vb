@@ -66,6 +66,7 @@ Public Module mod_main
         Dim frm As New frm_info
 
         frm.ShowDialog()
+        frm.Dispose()
 
         frm = Nothing
     End Sub
