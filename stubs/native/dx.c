@@ -192,10 +192,9 @@ EXPORT int DllDXgetTimesFile(int32_t handle, int32_t dataNo, int32_t dataNum, in
 static int dx_data(int32_t handle, int32_t chIndx, int32_t startNo, int32_t dataNum, int32_t *startTime,
                    int32_t *start125ms, void *Data, int width, int32_t *validNum) {
     rf_file *f = rf_get_file(handle);
-    const char *key = "data", *list;
+    const char *key = "data";
     char sec[64];
-    int64_t *v;
-    int i, n, ch = chIndx, type;
+    int ch = chIndx, type;
     if (f == NULL || chIndx < 0 || startNo < 0) return DX_ERROR;
     type = dx_filetype(f);
     if (type == 49 || type == 65) {
@@ -203,22 +202,7 @@ static int dx_data(int32_t handle, int32_t chIndx, int32_t startNo, int32_t data
         key = chIndx % 2 ? "dataMax" : "dataMin";
     }
     snprintf(sec, sizeof sec, "ch%d", ch + 1);
-    list = rf_get(f, sec, key);
-    if (list == NULL) list = rf_get(f, sec, "data");
-    if (list == NULL) return DX_ERROR;
-    if (dataNum < 0) dataNum = 0;
-    v = calloc(dataNum + 1, sizeof(int64_t));
-    n = rf_list_ints(list, startNo, dataNum, v);
-    for (i = 0; Data != NULL && i < n; i++) {
-        if (width == 2)
-            ((int16_t *)Data)[i] = (int16_t)v[i];
-        else
-            ((int32_t *)Data)[i] = (int32_t)v[i];
-    }
-    free(v);
-    SET(startTime, rf_header_item(f, "time", startNo));
-    SET(start125ms, rf_header_item(f, "time125ms", startNo));
-    SET(validNum, n);
+    if (rf_series(f, sec, key, startNo, dataNum, startTime, start125ms, Data, width, validNum) < 0) return DX_ERROR;
     return DX_OK;
 }
 

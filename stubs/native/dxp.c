@@ -251,9 +251,8 @@ EXPORT int DllDXPgetTimes(int32_t handle, int32_t dataNo, int32_t dataNum, int32
 static int dxp_data(int32_t handle, int32_t chIndx, int32_t startNo, int32_t dataNum, int32_t *startTime,
                     int32_t *start125ms, void *Data, int width, int32_t *validNum) {
     rf_file *f = rf_get_file(handle);
-    const char *key = "data", *list, *sec;
-    int64_t *v;
-    int i, n, ch = chIndx;
+    const char *key = "data", *sec;
+    int ch = chIndx;
     if (f == NULL || chIndx < 0 || startNo < 0) return DXP_ERROR;
     if (GETI(H, "fileType", 10) & 0x2) {
         ch = chIndx / 2;
@@ -261,22 +260,7 @@ static int dxp_data(int32_t handle, int32_t chIndx, int32_t startNo, int32_t dat
     }
     sec = rf_item_sec(f, "ch", ch);
     if (sec == NULL) return DXP_ERROR;
-    list = rf_get(f, sec, key);
-    if (list == NULL) list = rf_get(f, sec, "data");
-    if (list == NULL) return DXP_ERROR;
-    if (dataNum < 0) dataNum = 0;
-    v = calloc(dataNum + 1, sizeof(int64_t));
-    n = rf_list_ints(list, startNo, dataNum, v);
-    for (i = 0; Data != NULL && i < n; i++) {
-        if (width == 2)
-            ((int16_t *)Data)[i] = (int16_t)v[i];
-        else
-            ((int32_t *)Data)[i] = (int32_t)v[i];
-    }
-    free(v);
-    SET(startTime, rf_header_item(f, "time", startNo));
-    SET(start125ms, rf_header_item(f, "time125ms", startNo));
-    SET(validNum, n);
+    if (rf_series(f, sec, key, startNo, dataNum, startTime, start125ms, Data, width, validNum) < 0) return DXP_ERROR;
     return DXP_OK;
 }
 

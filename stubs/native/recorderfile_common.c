@@ -209,6 +209,29 @@ int rf_list_ints(const char *list, int start, int num, int64_t *out) {
     return got;
 }
 
+int rf_series(rf_file *f, const char *sec, const char *key, int32_t startNo, int32_t dataNum, int32_t *startTime,
+              int32_t *start125ms, void *Data, int width, int32_t *validNum) {
+    const char *list = rf_get(f, sec, key);
+    int64_t *v;
+    int i, n;
+    if (list == NULL) list = rf_get(f, sec, "data");
+    if (list == NULL) return -1;
+    if (dataNum < 0) dataNum = 0;
+    v = calloc(dataNum + 1, sizeof(int64_t));
+    n = rf_list_ints(list, startNo, dataNum, v);
+    for (i = 0; Data != NULL && i < n; i++) {
+        if (width == 2)
+            ((int16_t *)Data)[i] = (int16_t)v[i];
+        else
+            ((int32_t *)Data)[i] = (int32_t)v[i];
+    }
+    free(v);
+    SET(startTime, rf_header_item(f, "time", startNo));
+    SET(start125ms, rf_header_item(f, "time125ms", startNo));
+    SET(validNum, n);
+    return 0;
+}
+
 /* src into size bytes of dst: at most max bytes of text (never cut inside a UTF-8 character),
  * then fill up to size bytes */
 static void rf_filltext(char *dst, const char *src, int size, int max, char fill) {
