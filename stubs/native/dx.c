@@ -202,7 +202,8 @@ static int dx_data(int32_t handle, int32_t chIndx, int32_t startNo, int32_t data
         key = chIndx % 2 ? "dataMax" : "dataMin";
     }
     snprintf(sec, sizeof sec, "ch%d", ch + 1);
-    if (rf_series(f, sec, key, startNo, dataNum, startTime, start125ms, Data, width, validNum) < 0) return DX_ERROR;
+    if (rf_series(f, sec, key, startNo, dataNum, "time", startTime, "time125ms", start125ms, Data, width, validNum) < 0)
+        return DX_ERROR;
     return DX_OK;
 }
 

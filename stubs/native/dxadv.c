@@ -275,25 +275,11 @@ EXPORT int DllDXADVGetChannelInfo(int32_t Handle, int32_t chIdx, int32_t *chType
 static int adv_data(int32_t Handle, int32_t chIdx, int32_t startIdx, int32_t holdData, int32_t dataNum, void *data,
                     int width, int32_t *dataTime, int32_t *datamsec) {
     rf_file *f = rf_get_file(Handle);
-    const char *sec = rf_item_sec(f, "ch", chIdx), *list = NULL;
-    int64_t *v;
-    int i, n;
+    const char *sec = rf_item_sec(f, "ch", chIdx), *key = "data";
     if (sec == NULL || startIdx < 0) return ADV_ERROR;
-    if ((adv_filetype(f) & 0xF) != 1) list = rf_get(f, sec, holdData ? "dataMax" : "dataMin");
-    if (list == NULL) list = rf_get(f, sec, "data");
-    if (list == NULL) return ADV_ERROR;
-    if (dataNum < 0) dataNum = 0;
-    v = calloc(dataNum + 1, sizeof(int64_t));
-    n = rf_list_ints(list, startIdx, dataNum, v);
-    for (i = 0; data != NULL && i < n; i++) {
-        if (width == 2)
-            ((int16_t *)data)[i] = (int16_t)v[i];
-        else
-            ((int32_t *)data)[i] = (int32_t)v[i];
-    }
-    free(v);
-    SET(dataTime, rf_header_item(f, "dataTime", startIdx));
-    SET(datamsec, rf_header_item(f, "datamsec", startIdx));
+    if ((adv_filetype(f) & 0xF) != 1) key = holdData ? "dataMax" : "dataMin";
+    if (rf_series(f, sec, key, startIdx, dataNum, "dataTime", dataTime, "datamsec", datamsec, data, width, NULL) < 0)
+        return ADV_ERROR;
     return ADV_OK;
 }
 

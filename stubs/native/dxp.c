@@ -260,7 +260,8 @@ static int dxp_data(int32_t handle, int32_t chIndx, int32_t startNo, int32_t dat
     }
     sec = rf_item_sec(f, "ch", ch);
     if (sec == NULL) return DXP_ERROR;
-    if (rf_series(f, sec, key, startNo, dataNum, startTime, start125ms, Data, width, validNum) < 0) return DXP_ERROR;
+    if (rf_series(f, sec, key, startNo, dataNum, "time", startTime, "time125ms", start125ms, Data, width, validNum) < 0)
+        return DXP_ERROR;
     return DXP_OK;
 }
 

@@ -209,8 +209,8 @@ int rf_list_ints(const char *list, int start, int num, int64_t *out) {
     return got;
 }
 
-int rf_series(rf_file *f, const char *sec, const char *key, int32_t startNo, int32_t dataNum, int32_t *startTime,
-              int32_t *start125ms, void *Data, int width, int32_t *validNum) {
+int rf_series(rf_file *f, const char *sec, const char *key, int32_t startNo, int32_t dataNum, const char *timeKey,
+              int32_t *startTime, const char *subKey, int32_t *startSub, void *Data, int width, int32_t *validNum) {
     const char *list = rf_get(f, sec, key);
     int64_t *v;
     int i, n;
@@ -226,8 +226,8 @@ int rf_series(rf_file *f, const char *sec, const char *key, int32_t startNo, int
             ((int32_t *)Data)[i] = (int32_t)v[i];
     }
     free(v);
-    SET(startTime, rf_header_item(f, "time", startNo));
-    SET(start125ms, rf_header_item(f, "time125ms", startNo));
+    SET(startTime, rf_header_item(f, timeKey, startNo));
+    SET(startSub, rf_header_item(f, subKey, startNo));
     SET(validNum, n);
     return 0;
 }

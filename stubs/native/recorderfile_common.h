@@ -64,10 +64,10 @@ int64_t rf_list_int(const char *list, int n, int64_t def);
 int rf_list_ints(const char *list, int start, int num, int64_t *out);
 
 /* series key (else "data") of section sec, items from startNo on, into a Short (width 2) or
- * Integer (width 4) buffer, with the header's time and time125ms of item startNo: the body of
- * the DX and DXP data calls; -1 when the section has no such series, else 0 */
-int rf_series(rf_file *f, const char *sec, const char *key, int32_t startNo, int32_t dataNum, int32_t *startTime,
-              int32_t *start125ms, void *Data, int width, int32_t *validNum);
+ * Integer (width 4) buffer, with item startNo of the header lists timeKey and subKey: the body of
+ * the DX, DXP and DXADV data calls; -1 when the section has no such series, else 0 */
+int rf_series(rf_file *f, const char *sec, const char *key, int32_t startNo, int32_t dataNum, const char *timeKey,
+              int32_t *startTime, const char *subKey, int32_t *startSub, void *Data, int width, int32_t *validNum);
 
 /* text into a caller's buffer of size bytes (ANSI, in/out), as into a fixed-length string:
  * the text, cut to size bytes (never inside a UTF-8 character), then blanks up to size bytes,
