@@ -1,7 +1,7 @@
 /* Stand-in for the maker's DllDL850FileAccess library (DL850 waveform files WDF): the functions
  * that norviza's fkt_ReadDL850FileInfo reaches, over a plain-text stand-in file (FORMAT.md) whose
  * [header] has format=DL850. Arguments follow the Declare statements in
- * 003_norviza/src/DllDL850FileAccess.vb: ByRef Integer = int32_t *, ByRef Double = double *,
+ * norviza/DllDL850FileAccess.vb: ByRef Integer = int32_t *, ByRef Double = double *,
  * ByVal String = an ANSI buffer the function writes into. */
 #include <stddef.h>
 

@@ -2,7 +2,7 @@
  * functions that norviza's DX readers (fkt_ReadDXFileInfo, DXGetMeasDataEx, the group, alarm and
  * event readers) reach, over a plain-text stand-in file (FORMAT.md) whose [header] has
  * format=DX or format=CX. Arguments follow the Declare statements in
- * 003_norviza/src/DllDXFileAccess.vb: ByVal Integer = int32_t, ByRef Integer = int32_t *,
+ * norviza/DllDXFileAccess.vb: ByVal Integer = int32_t, ByRef Integer = int32_t *,
  * ByRef Short = int16_t *, ByRef Byte = uint8_t *, ByRef Double = double *, ByVal String = an
  * ANSI buffer the function writes into (at most the field size of the API's constants). */
 #include <stdio.h>

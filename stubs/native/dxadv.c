@@ -3,7 +3,7 @@
  * DXADVExportSettingCommand reach, over a plain-text stand-in file (FORMAT.md) whose [header]
  * has format=DXADV. DllDXADVtoDateTime also serves the other readers through
  * ConvertRecorderTimeInSecToDateTime. Arguments follow the DllImport declarations in
- * 003_norviza/src/DllDXADVFileAccess.4.vb and .9.vb: ByVal Integer = int32_t, ByRef Integer =
+ * norviza/DllDXADVFileAccess.4.vb and .9.vb: ByVal Integer = int32_t, ByRef Integer =
  * int32_t *, ByRef Short = int16_t *, ByRef Byte = uint8_t *, ByRef Double = double *, a
  * VBByRefStr string = an ANSI buffer of the caller's FixedLengthString (its size is given here). */
 #include <stdio.h>

@@ -2,7 +2,7 @@
  * norviza's fkt_ReadDXPFileInfo reaches (itself and through DXPGetFileElements and
  * DXPGetOperatingLogInf) and those of the measurement reader DXPGetMeasDataEx, over a plain-text
  * stand-in file (FORMAT.md) whose [header] has format=DXP. Arguments follow the Declare
- * statements in 003_norviza/src/DllDXPFileAccess.vb: ByVal Integer = int32_t, ByRef Integer =
+ * statements in norviza/DllDXPFileAccess.vb: ByVal Integer = int32_t, ByRef Integer =
  * int32_t *, ByRef Double = double *, ByVal String = an ANSI buffer the function writes into (at
  * most the field size of the DllDXP_FNum_* constants). */
 #include <stdio.h>
