@@ -11,7 +11,7 @@ Public Class BuildString
     ''' Takes the LParam of one message: a character is appended, 0 hands the collected string
     ''' on and starts a new one. A 0 with nothing collected raises nothing.
     ''' </summary>
-    Public Sub p(ByVal LParam As IntPtr)
+    Public Sub AddChar(ByVal LParam As IntPtr)
         Dim iChar As Integer = LParam.ToInt32
         If iChar = 0 Then
             Dim sResult As String = sb_Text.ToString

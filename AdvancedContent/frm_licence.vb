@@ -26,7 +26,7 @@ Public Class frm_licence
     Private Sub OK_Button_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles OK_Button.Click
 
         ' Settings are written before the dialog closes with OK.
-        fkt_writeinistettings()
+        fkt_writeinisettings()
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
@@ -41,12 +41,12 @@ Public Class frm_licence
     ''' example, with items 1 and 3 checked it writes "0|1|3". Item 0 is never read, so the default
     ''' level always stays in.
     ''' </summary>
-    Private Function fkt_writeinistettings() As Integer
+    Private Function fkt_writeinisettings() As Integer
         Dim intRc As Integer
         Dim sLog As System.Text.StringBuilder
         Dim sEventlogRateBit As String
 10:     sLog = New System.Text.StringBuilder
-20:     sLog.Append("frm_licence.fkt_writeinistettings").AppendLine()
+20:     sLog.Append("frm_licence.fkt_writeinisettings").AppendLine()
 40:
         Try
 50:         sEventlogRateBit = "0"
@@ -70,9 +70,9 @@ Public Class frm_licence
         End Try
         Return intRc
     End Function
-    Private Function fkt_readinistettings() As Integer
+    Private Function fkt_readinisettings() As Integer
         Dim sLog As New System.Text.StringBuilder
-        sLog.Append("frm_mdic_prgsetting.fkt_readinistettings").AppendLine()
+        sLog.Append("frm_licence.fkt_readinisettings").AppendLine()
 
         'Write Inifile values to Form 
         gl_sEventlogRate = clsFU.INIRead(gl_sIniFile, "Settings", "EventlogRateBit", "0")
@@ -149,7 +149,7 @@ Public Class frm_licence
 260:        clb_eventlograte.Items.Add("convertion events")
 270:        clb_eventlograte.Items.Add("program events")
 280:        clb_eventlograte.SetItemChecked(0, True)
-290:        fkt_readinistettings()
+290:        fkt_readinisettings()
 300:
         Catch ex As Exception
 310:        sLog.Append("Error line: " & Err.Erl).AppendLine()

@@ -41,11 +41,11 @@ Partial Class frm_main
         Me.AboutToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator4 = New System.Windows.Forms.ToolStripSeparator()
         Me.ExitToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem4 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MoreToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ExportProjectConfigurationToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.WelbetorStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem2 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ShowToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ClipboardToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.PathFilenameToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.FileNameToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.PathToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
@@ -93,7 +93,7 @@ Partial Class frm_main
         Me.MenuStrip1.Font = New System.Drawing.Font("Segoe UI", 7.0!)
         Me.MenuStrip1.GripStyle = System.Windows.Forms.ToolStripGripStyle.Visible
         Me.MenuStrip1.ImageScalingSize = New System.Drawing.Size(10, 10)
-        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PinToolStripMenuItem, Me.FileToolStripMenuItem, Me.ToolStripMenuItem2, Me.ToolStripMenuItem1, Me.mnu_exit})
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PinToolStripMenuItem, Me.FileToolStripMenuItem, Me.ShowToolStripMenuItem, Me.ClipboardToolStripMenuItem, Me.mnu_exit})
         Me.MenuStrip1.Location = New System.Drawing.Point(0, 0)
         Me.MenuStrip1.Name = "MenuStrip1"
         Me.MenuStrip1.Size = New System.Drawing.Size(277, 24)
@@ -115,7 +115,7 @@ Partial Class frm_main
         'FileToolStripMenuItem
         '
         Me.FileToolStripMenuItem.AutoToolTip = True
-        Me.FileToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.OpenToolStripMenuItem, Me.toolStripSeparator, Me.PrintToolStripMenuItem, Me.PrintPreviewToolStripMenuItem, Me.toolStripSeparator2, Me.LicenceToolStripMenuItem, Me.InfoToolStripMenuItem, Me.AboutToolStripMenuItem, Me.ToolStripSeparator4, Me.ExitToolStripMenuItem, Me.ToolStripMenuItem4})
+        Me.FileToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.OpenToolStripMenuItem, Me.toolStripSeparator, Me.PrintToolStripMenuItem, Me.PrintPreviewToolStripMenuItem, Me.toolStripSeparator2, Me.LicenceToolStripMenuItem, Me.InfoToolStripMenuItem, Me.AboutToolStripMenuItem, Me.ToolStripSeparator4, Me.ExitToolStripMenuItem, Me.MoreToolStripMenuItem})
         Me.FileToolStripMenuItem.Name = "FileToolStripMenuItem"
         Me.FileToolStripMenuItem.Size = New System.Drawing.Size(31, 20)
         Me.FileToolStripMenuItem.Text = "&File"
@@ -189,12 +189,12 @@ Partial Class frm_main
         Me.ExitToolStripMenuItem.Size = New System.Drawing.Size(157, 22)
         Me.ExitToolStripMenuItem.Text = "&Exit"
         '
-        'ToolStripMenuItem4
+        'MoreToolStripMenuItem
         '
-        Me.ToolStripMenuItem4.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ExportProjectConfigurationToolStripMenuItem, Me.WelbetorStripMenuItem})
-        Me.ToolStripMenuItem4.Name = "ToolStripMenuItem4"
-        Me.ToolStripMenuItem4.Size = New System.Drawing.Size(157, 22)
-        Me.ToolStripMenuItem4.Text = "-->"
+        Me.MoreToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ExportProjectConfigurationToolStripMenuItem, Me.WelbetorStripMenuItem})
+        Me.MoreToolStripMenuItem.Name = "MoreToolStripMenuItem"
+        Me.MoreToolStripMenuItem.Size = New System.Drawing.Size(157, 22)
+        Me.MoreToolStripMenuItem.Text = "-->"
         '
         'ExportProjectConfigurationToolStripMenuItem
         '
@@ -208,28 +208,28 @@ Partial Class frm_main
         Me.WelbetorStripMenuItem.Size = New System.Drawing.Size(194, 22)
         Me.WelbetorStripMenuItem.Text = "."
         '
-        'ToolStripMenuItem2
+        'ShowToolStripMenuItem
         '
-        Me.ToolStripMenuItem2.AutoToolTip = True
-        Me.ToolStripMenuItem2.Checked = True
-        Me.ToolStripMenuItem2.CheckState = System.Windows.Forms.CheckState.Checked
-        Me.ToolStripMenuItem2.Font = New System.Drawing.Font("Segoe UI", 7.0!)
-        Me.ToolStripMenuItem2.Image = My.Resources.Resources._078461_blue_jelly_icon_business_charts1_sc1
-        Me.ToolStripMenuItem2.Name = "ToolStripMenuItem2"
-        Me.ToolStripMenuItem2.Size = New System.Drawing.Size(51, 20)
-        Me.ToolStripMenuItem2.Text = "&Show"
-        Me.ToolStripMenuItem2.ToolTipText = "Show file with Viewer Software"
+        Me.ShowToolStripMenuItem.AutoToolTip = True
+        Me.ShowToolStripMenuItem.Checked = True
+        Me.ShowToolStripMenuItem.CheckState = System.Windows.Forms.CheckState.Checked
+        Me.ShowToolStripMenuItem.Font = New System.Drawing.Font("Segoe UI", 7.0!)
+        Me.ShowToolStripMenuItem.Image = My.Resources.Resources._078461_blue_jelly_icon_business_charts1_sc1
+        Me.ShowToolStripMenuItem.Name = "ShowToolStripMenuItem"
+        Me.ShowToolStripMenuItem.Size = New System.Drawing.Size(51, 20)
+        Me.ShowToolStripMenuItem.Text = "&Show"
+        Me.ShowToolStripMenuItem.ToolTipText = "Show file with Viewer Software"
         '
-        'ToolStripMenuItem1
+        'ClipboardToolStripMenuItem
         '
-        Me.ToolStripMenuItem1.AutoToolTip = True
-        Me.ToolStripMenuItem1.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PathFilenameToolStripMenuItem, Me.FileNameToolStripMenuItem, Me.PathToolStripMenuItem, Me.ToolStripSeparator3, Me.CompleteDataToolStripMenuItem})
-        Me.ToolStripMenuItem1.Font = New System.Drawing.Font("Segoe UI", 7.0!)
-        Me.ToolStripMenuItem1.Image = My.Resources.Resources.gtk_paste
-        Me.ToolStripMenuItem1.Name = "ToolStripMenuItem1"
-        Me.ToolStripMenuItem1.Size = New System.Drawing.Size(69, 20)
-        Me.ToolStripMenuItem1.Text = "&Clipboard"
-        Me.ToolStripMenuItem1.ToolTipText = "Copy to Clipboard Options"
+        Me.ClipboardToolStripMenuItem.AutoToolTip = True
+        Me.ClipboardToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PathFilenameToolStripMenuItem, Me.FileNameToolStripMenuItem, Me.PathToolStripMenuItem, Me.ToolStripSeparator3, Me.CompleteDataToolStripMenuItem})
+        Me.ClipboardToolStripMenuItem.Font = New System.Drawing.Font("Segoe UI", 7.0!)
+        Me.ClipboardToolStripMenuItem.Image = My.Resources.Resources.gtk_paste
+        Me.ClipboardToolStripMenuItem.Name = "ClipboardToolStripMenuItem"
+        Me.ClipboardToolStripMenuItem.Size = New System.Drawing.Size(69, 20)
+        Me.ClipboardToolStripMenuItem.Text = "&Clipboard"
+        Me.ClipboardToolStripMenuItem.ToolTipText = "Copy to Clipboard Options"
         '
         'PathFilenameToolStripMenuItem
         '
@@ -427,8 +427,8 @@ Partial Class frm_main
 
     Friend WithEvents lst_fileinfo As System.Windows.Forms.ListBox
     Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
-    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ClipboardToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ShowToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents FileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents OpenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents toolStripSeparator As System.Windows.Forms.ToolStripSeparator
@@ -460,7 +460,7 @@ Partial Class frm_main
     Friend WithEvents AboutToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents cmnu_ShowWindow As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents ToolStripMenuItem4 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MoreToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents WelbetorStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ExportProjectConfigurationToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents InfoToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem

@@ -4,7 +4,6 @@ Imports System.Threading
 Imports System.Text
 Imports System.IO
 Imports norviza
-Imports norviza.config
 Imports yadvlic
 
 Public Class frm_main
@@ -155,15 +154,15 @@ Public Class frm_main
             End If
 110:            dy_sChartData.sFilename = ""
 120:            dy_sChartData.iChannelNo = 0
-130:            txtStatus.Visible = CBool(mod_globalvariable.gl_bDebug)
-140:            WelbetorStripMenuItem.Visible = CBool(gl_bLicenceWelbetorOnly)
+130:            txtStatus.Visible = mod_globalvariable.gl_bDebug
+140:            WelbetorStripMenuItem.Visible = gl_bLicenceWelbetorOnly
 150:            ExportProjectConfigurationToolStripMenuItem.Visible = False
 160:            pic_logo.Visible = True
 170:            NotifyIcon1.Visible = True
 180:            If gl_sCommandSourceFile.Length > 4 Then
 190:                s_Msg.Append(gl_sCommandSourceFile).AppendLine()
 200:                If clsFU.IsValidWelbetorFile(gl_sCommandSourceFile) Then
-210:                    fkt_ReadAllFileINformations(gl_sCommandSourceFile)
+210:                    fkt_ReadAllFileInformations(gl_sCommandSourceFile)
 220:
                 Else
 230:                    tm_autohide.Enabled = True
@@ -220,7 +219,7 @@ Public Class frm_main
     ''' file.
     ''' </summary>
     Private Sub SB_StringOK(ByVal Result As String) Handles BS.StringOK
-        fkt_ReadAllFileINformations(Result)
+        fkt_ReadAllFileInformations(Result)
     End Sub
 
     ''' <summary>
@@ -232,7 +231,7 @@ Public Class frm_main
         Try
 20:             Select Case m.Msg
                 Case &H400
-30:                     BS.p(m.LParam)
+30:                     BS.AddChar(m.LParam)
 40:
                 Case Else
 50:                     MyBase.WndProc(m)
@@ -252,9 +251,9 @@ Public Class frm_main
     ''' set from the previous file and starts both again, data, then chart. Always returns True,
     ''' even after a logged error.
     ''' </summary>
-    Private Function fkt_ReadAllFileINformations(ByRef sFileName As String) As Boolean
+    Private Function fkt_ReadAllFileInformations(ByRef sFileName As String) As Boolean
 10:         Dim s_Output As New System.Text.StringBuilder
-20:         s_Output.Append("frm_main.fkt_ReadAllFileINformations").AppendLine()
+20:         s_Output.Append("frm_main.fkt_ReadAllFileInformations").AppendLine()
 30:         s_Output.Append(sFileName).AppendLine()
 40:
         Try
@@ -593,8 +592,8 @@ Public Class frm_main
         Try
 70:             If Me.InvokeRequired Then
 80:                 Dim s_Myargs(1) As Object
-                s_Myargs(0) = CStr(old_sFilename)
-                s_Myargs(1) = CStr(new_sFilename)
+                s_Myargs(0) = old_sFilename
+                s_Myargs(1) = new_sFilename
 90:
 100:                Dim s_MyDelegate As New Sub_ShowChartDelegate(AddressOf Sub_ShowChart)
 110:                Me.Invoke(s_MyDelegate, s_Myargs)
@@ -602,7 +601,7 @@ Public Class frm_main
             End If
 140:            AddStatus("read data: " & gl_sFilename)
 150:
-160:            Dim FileName As String = CStr(new_sFilename)
+160:            Dim FileName As String = new_sFilename
 170:            If FileName.Length > 4 Then
             Else
 180:                FileName = dy_sChartData.sFilename
@@ -648,7 +647,6 @@ Public Class frm_main
                 ' String X values make DataBindXY place points by index, evenly spaced,
                 ' whatever the time gaps are.
                 Dim arydy_sMeasTime() As String
-                Dim s_Channel As Integer = -1
 420:                If gl_iChannelno = 0 Then
 430:                    iChannelIndex = dy_sChartData.iChannelNo
 440:                    lList = gl_ListMeasurementValueFile.FindAll(Function(y) y.ChannelIndex = iChannelIndex)
@@ -782,7 +780,6 @@ Public Class frm_main
                 ' Long seconds give a numeric X axis, unlike the string times used in
                 ' Sub_ShowChart.
                 Dim arydy_MeasTicks() As Long
-                Dim s_Channel As Integer = -1
 110:                If dy_iChannelno = 0 Then
 120:                    iChannelIndex = dy_sChartData.iChannelNo
 130:                    lList = gl_ListMeasurementValueFile.FindAll(Function(y) y.ChannelIndex = iChannelIndex)
@@ -877,13 +874,12 @@ Public Class frm_main
         If lst_fileinfo.InvokeRequired Then
             lst_fileinfo.Invoke(New AddListBoxDataDeleg(AddressOf AddListBoxData), New Object() {value})
         Else
-            Dim mLst_fileinfo As ListBox = lst_fileinfo
-            mLst_fileinfo.Items.AddRange(value.Items)
+            lst_fileinfo.Items.AddRange(value.Items)
             Call fkt_updateFrmMainPanel()
         End If
     End Sub
 
-    Private Sub ToolStripMenuItem2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem2.Click
+    Private Sub ShowToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowToolStripMenuItem.Click
         Call OpenDocument(gl_sFilename, "")
     End Sub
 
@@ -893,8 +889,8 @@ Public Class frm_main
     ''' </summary>
     Private Sub LicenceToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles LicenceToolStripMenuItem.Click
         AppStatus.Config = True
-        Dim t_after As New frm_licence
-        t_after.ShowDialog()
+        Dim licence As New frm_licence
+        licence.ShowDialog()
         RestoreWindow()
         AppStatus.Config = False
     End Sub
@@ -933,9 +929,8 @@ Public Class frm_main
 
     Private Sub lst_fileinfo_DoubleClick(sender As Object, e As EventArgs) Handles lst_fileinfo.DoubleClick
         If lst_fileinfo.SelectedItem Is Nothing Then Exit Sub
-        Dim sData As String = lst_fileinfo.SelectedItem.ToString
         Clipboard.Clear()
-        Clipboard.SetText(sData)
+        Clipboard.SetText(lst_fileinfo.SelectedItem.ToString)
     End Sub
 
     ''' <summary>
@@ -943,7 +938,7 @@ Public Class frm_main
     ''' </summary>
     Private Sub lst_fileinfo_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles lst_fileinfo.DragDrop
         For Each sFilename As String In e.Data.GetData(DataFormats.FileDrop)
-            fkt_ReadAllFileINformations(sFilename)
+            fkt_ReadAllFileInformations(sFilename)
         Next
     End Sub
 
@@ -1076,7 +1071,7 @@ Public Class frm_main
         Dim sFilename As String = gl_sFilename
         ' Only an existing file is opened from here. Dropped files skip this check and show
         ' "File does not exist" instead.
-        If clsFU.FileExists(sFilename) Then fkt_ReadAllFileINformations(sFilename)
+        If clsFU.FileExists(sFilename) Then fkt_ReadAllFileInformations(sFilename)
         AppStatus.Config = False
     End Sub
 
@@ -1118,21 +1113,18 @@ Public Class frm_main
     End Sub
 
     Private Sub PathFilenameToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PathFilenameToolStripMenuItem.Click
-        Dim sData As String = gl_sFilename
         Clipboard.Clear()
-        Clipboard.SetText(sData)
+        Clipboard.SetText(gl_sFilename)
     End Sub
 
     Private Sub FileNameToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles FileNameToolStripMenuItem.Click
-        Dim sData As String = clsFU.GetFileNameOnly(gl_sFilename, True)
         Clipboard.Clear()
-        Clipboard.SetText(sData)
+        Clipboard.SetText(clsFU.GetFileNameOnly(gl_sFilename, True))
     End Sub
 
     Private Sub PathToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PathToolStripMenuItem.Click
-        Dim sData As String = clsFU.GetPathOnly(gl_sFilename, True)
         Clipboard.Clear()
-        Clipboard.SetText(sData)
+        Clipboard.SetText(clsFU.GetPathOnly(gl_sFilename, True))
     End Sub
 
     ''' <summary>
@@ -1151,9 +1143,9 @@ Public Class frm_main
 
     Private Sub WelbetorStripMenuItem_Click(sender As Object, e As EventArgs) Handles WelbetorStripMenuItem.Click
         AppStatus.Config = True
-        Dim t_after As New frm_pw
-        t_after.txt_filename.Text = gl_sFilename
-        t_after.ShowDialog()
+        Dim pw As New frm_pw
+        pw.txt_filename.Text = gl_sFilename
+        pw.ShowDialog()
         RestoreWindow()
         AppStatus.Config = False
     End Sub

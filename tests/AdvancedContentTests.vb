@@ -397,7 +397,7 @@ Public Class AdvancedContentTests
     Public Sub ShowOpensTheCurrentFile()
         Dim frm As frm_main = NewMainForm()
         gl_sFilename = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "sample.dev")
-        Assert.Equal({gl_sFilename}, Opened(1, Sub() Run(frm, "ToolStripMenuItem2_Click")))
+        Assert.Equal({gl_sFilename}, Opened(1, Sub() Run(frm, "ShowToolStripMenuItem_Click")))
         Assert.Equal({gl_sFilename}, Opened(1, Sub() PrintDocument(gl_sFilename)))
         frm.Dispose()
     End Sub
