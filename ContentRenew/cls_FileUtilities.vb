@@ -110,8 +110,8 @@ Public Class cls_FileUtilities
 
     Private Const SplitChar As String = "€"
     Private Const AssignChar As String = "="
-    Private Const SelectionStart As String = "["
-    Private Const SelectionEnd As String = "]"
+    Private Const SectionStart As String = "["
+    Private Const SectionEnd As String = "]"
 
 
     'the GetPrivateProfileString API is used to read a value from an ini file.
@@ -212,15 +212,15 @@ Public Class cls_FileUtilities
 
     Public Function OneGulp(ByVal mFile As String) As String
 
-        Dim Errant As String
+        Dim mResult As String
         Dim mSR As StreamReader
 
 
-        Errant = ""
+        mResult = ""
 
         Try
             mSR = IO.File.OpenText(mFile)
-            Errant = mSR.ReadToEnd
+            mResult = mSR.ReadToEnd
         Catch ex As Exception
         Finally
             If mSR IsNot Nothing Then
@@ -228,7 +228,7 @@ Public Class cls_FileUtilities
             End If
         End Try
 
-        Return Errant
+        Return mResult
 
     End Function
 
@@ -289,25 +289,25 @@ Public Class cls_FileUtilities
 
     Public Function ReadLine(ByVal mfile As String, ByVal line As Integer) As String
 
-        Dim Errant As String
-        Dim Zarray() As String
+        Dim mResult As String
+        Dim mLines() As String
 
         Try
             Dim FULL As String = My.Computer.FileSystem.ReadAllText(mfile, System.Text.Encoding.Default)
-            Zarray = FULL.Split(New String() {vbCrLf}, StringSplitOptions.None)
+            mLines = FULL.Split(New String() {vbCrLf}, StringSplitOptions.None)
 
             If line > 0 Then
-                Errant = Zarray(line - 1)
+                mResult = mLines(line - 1)
             ElseIf line < 0 Then
-                Errant = Zarray(Zarray.Length + line - 1)
+                mResult = mLines(mLines.Length + line - 1)
             Else
-                Errant = ""
+                mResult = ""
             End If
         Catch ex As Exception
-            Errant = ""
+            mResult = ""
         End Try
 
-        Return Errant
+        Return mResult
 
     End Function
 
@@ -518,11 +518,9 @@ Public Class cls_FileUtilities
 
     Public Function GetShortPath(ByVal LongPath As String) As String
 
-        Dim mLength As Integer
         Dim mShortPath As String
 
         'Get the length needed for the short path string
-        mLength = LongPath.Length + 1
         mShortPath = New String(vbNullChar, LongPath.Length + 1)
 
         GetShortPathName(LongPath, _
@@ -535,12 +533,11 @@ Public Class cls_FileUtilities
 
     Public Function GetLongPath(ByVal sShortFilename As String) As String
 
-        Dim lNum As Integer
         Dim sBuffer As String
 
         'For malformed filenames
         sBuffer = New String(" ", 1024)
-        lNum = GetLongPathName(sShortFilename, sBuffer, sBuffer.Length)
+        GetLongPathName(sShortFilename, sBuffer, sBuffer.Length)
         Return StripTerminator(sBuffer)
 
     End Function
@@ -1323,7 +1320,7 @@ System.Reflection.Assembly.GetExecutingAssembly.Location)
         Dim Reader As New System.IO.StreamReader(FileName)
         Do Until Reader.EndOfStream
             TmpLine = Reader.ReadLine.Trim
-            If CInt(TmpLine.Length) And CInt(IsSelection(TmpLine)) Then
+            If TmpLine.Length And CInt(IsSection(TmpLine)) Then
 
                 ' NEW SECTION
                 CurSection = RemoveBrackets(TmpLine)
@@ -1331,7 +1328,7 @@ System.Reflection.Assembly.GetExecutingAssembly.Location)
 
             End If
 
-            If CInt(TmpLine.Length) And CInt(DoCurSection) And CInt(Not IsSelection(TmpLine)) Then
+            If TmpLine.Length And CInt(DoCurSection) And CInt(Not IsSection(TmpLine)) Then
 
                 ' READ DATA
                 Dim TmpStr As String
@@ -1357,7 +1354,7 @@ System.Reflection.Assembly.GetExecutingAssembly.Location)
 
     End Function
 
-    Private Function GetSelection(ByVal TmpLine As String) As String
+    Private Function GetSection(ByVal TmpLine As String) As String
 
         Dim DivPos As Integer = TmpLine.IndexOf(SplitChar)
         If DivPos = 0 Then
@@ -1374,9 +1371,9 @@ System.Reflection.Assembly.GetExecutingAssembly.Location)
 
     End Function
 
-    Private Function IsSelection(ByVal TempLine As String) As Boolean
+    Private Function IsSection(ByVal TempLine As String) As Boolean
 
-        Return ((TempLine.StartsWith(SelectionStart)) And (TempLine.EndsWith(SelectionEnd)))
+        Return ((TempLine.StartsWith(SectionStart)) And (TempLine.EndsWith(SectionEnd)))
 
     End Function
 

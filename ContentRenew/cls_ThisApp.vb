@@ -38,10 +38,6 @@ Public Class cls_ThisApp
     End Property
 
     Sub New()
-        Dim VerMajor As Integer
-        Dim VerMinor As Integer
-        Dim VerRevision As Integer
-        Dim Version As String
         Dim stBuff() As String
         Try
 
@@ -61,12 +57,7 @@ Public Class cls_ThisApp
 
             '-------------------------------------------------------
             'get AssemblyVersion
-            VerMajor = Reflection.Assembly.GetExecutingAssembly.GetName.Version.Major
-            VerMinor = Reflection.Assembly.GetExecutingAssembly.GetName.Version.Minor
-            VerRevision = Reflection.Assembly.GetExecutingAssembly.GetName.Version.Build
-            Dim VerBuild As Integer = Reflection.Assembly.GetExecutingAssembly.GetName.Version.Revision
-            Version = Reflection.Assembly.GetExecutingAssembly.GetName.Version.ToString
-            mExeVersion = Version
+            mExeVersion = Reflection.Assembly.GetExecutingAssembly.GetName.Version.ToString
             '-------------------------------------------------------
 
         Catch

@@ -5,7 +5,7 @@ Public Class frm_main
     ''' </summary>
     Private Sub frm_main_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
-        Dim lError, RegAsm, SysRoot As String
+        Dim sArguments, RegAsm, SysRoot As String
         fkt_ReadVersion()
         ' The command arguments are processed before the checks below test gl_bRenew and
         ' gl_bAdmin.
@@ -21,19 +21,19 @@ Public Class frm_main
             ' is removed first. The folder and file name are joined with no separator, so
             ' gl_sPathApplication must end with a backslash. The result of either run is not
             ' checked, and the steps go on whatever it returns.
-            lError = "/unregister " & gl_sPathApplication & "AdvancedContentExp.dll"
+            sArguments = "/unregister " & gl_sPathApplication & "AdvancedContentExp.dll"
             SysRoot = Environment.GetEnvironmentVariable("SystemRoot")
             ' The path points to the RegAsm in the .NET 2.0 Framework folder under SystemRoot, so
             ' that tool must exist on the machine.
             RegAsm = SysRoot & "\Microsoft.NET\Framework\v2.0.50727\RegAsm.exe"
 
-            If OpenDocument(lError, RegAsm) Then
+            If OpenDocument(sArguments, RegAsm) Then
             End If
 
             ' /codebase writes the library's file path into the registration, so the library is
             ' loaded from gl_sPathApplication and must stay there.
-            lError = "/codebase " & gl_sPathApplication & "AdvancedContentExp.dll"
-            If OpenDocument(lError, RegAsm) Then
+            sArguments = "/codebase " & gl_sPathApplication & "AdvancedContentExp.dll"
+            If OpenDocument(sArguments, RegAsm) Then
             End If
 
             ' Each file extension gets a key under shellex\ContextMenuHandlers named by the
