@@ -1,7 +1,7 @@
 /* Stand-in for the maker's DllMXFileAccess library (MX files MXD/MXS/MXC): the functions that
  * norviza's fkt_ReadMXFileInfo and MXGetMeasDataEx reach, over a plain-text stand-in file
  * (FORMAT.md) whose [header] has format=MX. Arguments follow the Declare statements in
- * norviza/DllMXFileAccess.2.vb: ByVal Integer = int32_t, ByRef Integer = int32_t *,
+ * norviza/DllMXFileAccess.Reader.vb: ByVal Integer = int32_t, ByRef Integer = int32_t *,
  * ByVal String = an ANSI buffer the function writes into (at most the DllMX_FILE_*_BUF_NUM size). */
 #include <stdio.h>
 #include <stdlib.h>
