@@ -3,9 +3,10 @@
  * DXADVExportSettingCommand reach, over a plain-text stand-in file (FORMAT.md) whose [header]
  * has format=DXADV. DllDXADVtoDateTime also serves the other readers through
  * ConvertRecorderTimeInSecToDateTime. Arguments follow the DllImport declarations in
- * norviza/DllDXADVFileAccess.4.vb and .9.vb: ByVal Integer = int32_t, ByRef Integer =
- * int32_t *, ByRef Short = int16_t *, ByRef Byte = uint8_t *, ByRef Double = double *, a
- * VBByRefStr string = an ANSI buffer of the caller's FixedLengthString (its size is given here). */
+ * norviza/DllDXADVFileAccess.AlarmsAndEvents.vb and .Declarations.vb: ByVal Integer = int32_t,
+ * ByRef Integer = int32_t *, ByRef Short = int16_t *, ByRef Byte = uint8_t *, ByRef Double =
+ * double *, a VBByRefStr string = an ANSI buffer of the caller's FixedLengthString (its size is
+ * given here). */
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
