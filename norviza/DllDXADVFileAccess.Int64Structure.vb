@@ -8,10 +8,4 @@ Partial Module DllDXADVFileAccess
         Public high As Int32
     End Structure
 
-    Partial Friend NotInheritable Class h
-
-        Public Shared ReadOnly ah As New h()
-
-    End Class
-
 End Module
