@@ -524,17 +524,17 @@ Partial Module DllDXADVFileAccess
                                     EventNo, dataIdx, userName.Value, msgNo, msgStr.Value,
                                     action, writeGroup, msgTime, msgmsec, actTime, actmsec)
             x = 120
-            lEventScanNo = CInt(dataIdx)
+            lEventScanNo = dataIdx
             x = 130
             ' The message number is shown one higher than the library reports it. For example, 0
             ' becomes 1.
-            lEventMessageNo = CInt(msgNo) + 1
+            lEventMessageNo = msgNo + 1
             x = 140
             sEventStr = Trim(fkt_StrFilter(msgStr.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True))
             x = 150
             sEventUser = Trim(fkt_StrFilter(userName.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True))
             x = 160
-            lEventUserInfo = CInt(action)
+            lEventUserInfo = action
             x = 170
             ' Actions 0 and 1 both count as key entry. Codes above 4 show "unknown".
             Select Case action
@@ -665,16 +665,16 @@ Partial Module DllDXADVFileAccess
                 x = 200
                 cEventVals.EventNo = EventCnt
                 x = 210
-                cEventVals.lEventScanNo = CInt(dataIdx)
+                cEventVals.lEventScanNo = dataIdx
                 x = 220
                 ' Shown one higher than reported, as in DXADVGetEventInfo.
-                cEventVals.lEventMessageNo = CInt(msgNo) + 1
+                cEventVals.lEventMessageNo = msgNo + 1
                 x = 230
                 cEventVals.sEventStr = Trim(fkt_StrFilter(msgStr.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True))
                 x = 240
                 cEventVals.sEventUser = Trim(fkt_StrFilter(userName.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True))
                 x = 250
-                cEventVals.lEventUserInfo = CInt(action)
+                cEventVals.lEventUserInfo = action
                 x = 260
                 Select Case action
                     Case 0

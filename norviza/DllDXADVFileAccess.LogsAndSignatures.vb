@@ -692,9 +692,9 @@ Partial Module DllDXADVFileAccess
             hd_indx = 190
             ' The date and both time strings follow the current culture, so their layout changes
             ' with the machine's regional settings.
-            sDate = Convert.ToDateTime(dDateTime).ToShortDateString()
+            sDate = dDateTime.ToShortDateString()
             hd_indx = 200
-            sTimeHHMMSS = Convert.ToDateTime(dDateTime).ToLongTimeString()
+            sTimeHHMMSS = dDateTime.ToLongTimeString()
             hd_indx = 210
             Dim regexTime As String = System.Globalization.DateTimeFormatInfo.CurrentInfo.LongTimePattern
             hd_indx = 220
