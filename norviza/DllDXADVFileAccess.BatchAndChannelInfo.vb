@@ -56,7 +56,7 @@ Partial Module DllDXADVFileAccess
 
         ' CType from Long throws OverflowException for a handle outside the Integer range. The
         ' Catch below logs it and the list is returned empty.
-        Dim intDXADVcDXADV As Integer
+        Dim iHandle As Integer
         ' Comment times are written with dateBuild.ToString(), so their text follows the current
         ' culture's date format.
         Dim dateBuild As Date
@@ -74,14 +74,14 @@ Partial Module DllDXADVFileAccess
         ' Handle ownership: when lhandle is 0, this method opens the file and closes it on both
         ' paths. A handle passed in by the caller is used and left open.
         Try
-100:        intDXADVcDXADV = CType(lhandle, Integer)
+100:        iHandle = CType(lhandle, Integer)
 110:        If lhandle = 0 Then
                 ' Only reached when no handle was passed in.
-                DllDXADVOpenReadFile(sFileName, intDXADVcDXADV)
+                DllDXADVOpenReadFile(sFileName, iHandle)
             End If
 
-120:        DllDXADVGetCnctInfo(intDXADVcDXADV, serialNo.Value, startDataNo, endDataNo, startTime, startmsec, endTime, endmsec, fileType, timeChangeCnt, startFactor, endFactor, GUID(0), FileNo)
-130:        DllDXADVGetBatchInfo(intDXADVcDXADV, startAction, stopAction, startUser.Value, stopUser.Value, batchValidFlag)
+120:        DllDXADVGetCnctInfo(iHandle, serialNo.Value, startDataNo, endDataNo, startTime, startmsec, endTime, endmsec, fileType, timeChangeCnt, startFactor, endFactor, GUID(0), FileNo)
+130:        DllDXADVGetBatchInfo(iHandle, startAction, stopAction, startUser.Value, stopUser.Value, batchValidFlag)
 
 140:        sBatchStartUser = DllDXFileAccess.fkt_StrFilter(startUser.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 150:        Select Case startAction
@@ -119,7 +119,7 @@ Partial Module DllDXADVFileAccess
 
 300:        lBatchFlag = batchValidFlag
 310:        If batchValidFlag Then   '' Batchdaten vorhanden
-320:            DllDXADVGetBatchNames(intDXADVcDXADV, batchName.Value, batchLotNo, batchLotNoDigit)
+320:            DllDXADVGetBatchNames(iHandle, batchName.Value, batchLotNo, batchLotNoDigit)
 330:            sBatchName = DllDXFileAccess.fkt_StrFilter(batchName.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 340:            lBatchNo = batchLotNo
 
@@ -130,7 +130,7 @@ Partial Module DllDXADVFileAccess
 390:                rcUnit = New cls_ListBatchData
 400:                comment.Value = ""
 410:                userName.Value = ""
-420:                DllDXADVGetBatchComment(intDXADVcDXADV, commentNo, CmtTime, Cmtmsec, userName.Value, comment.Value)
+420:                DllDXADVGetBatchComment(iHandle, commentNo, CmtTime, Cmtmsec, userName.Value, comment.Value)
 
 430:                Call ConvertRecorderTimeInSecToDateTime(CmtTime, Cmtmsec, dateBuild, 0, timeChangeCnt, rcUnit.sBatchCommentDate, "", rcUnit.sBatchCommentTime, "", "", 0)
 
@@ -167,10 +167,10 @@ Partial Module DllDXADVFileAccess
 
                 ' When the count is 0 or less, the loop does not run and no text rows are added.
                 Dim textNumMax As Integer
-710:            textNumMax = DllDXADVGetBatchDescriptionNum(intDXADVcDXADV)
+710:            textNumMax = DllDXADVGetBatchDescriptionNum(iHandle)
 720:            For i = 0 To textNumMax - 1
 730:                rcUnit = New cls_ListBatchData
-740:                DllDXADVGetBatchDescription(intDXADVcDXADV, i, title.Value, text.Value)
+740:                DllDXADVGetBatchDescription(iHandle, i, title.Value, text.Value)
 
 750:                rcUnit.lBatchLotNo = lBatchNo
 760:                rcUnit.lBatchLotNoDigit = batchLotNoDigit
@@ -213,13 +213,13 @@ Partial Module DllDXADVFileAccess
 
 1010:       If lhandle = 0 Then
                 ' Closes only the file this method opened itself.
-                DllDXADVCloseFile(intDXADVcDXADV)
+                DllDXADVCloseFile(iHandle)
             End If
         Catch ex As Exception
             ' Closing here as well keeps a self-opened file from staying open after an error. Rows
             ' and ByRef outputs set before the failure are kept and returned.
             If lhandle = 0 Then
-                DllDXADVCloseFile(intDXADVcDXADV)
+                DllDXADVCloseFile(iHandle)
             End If
 
 1030:       sbError.Append("Error line: " & Err.Erl).AppendLine()
@@ -245,18 +245,18 @@ Partial Module DllDXADVFileAccess
 20:     sbError.Append("DllDXADVFileAccess.DXADVGetChDataInfo").AppendLine()
 30:     sbError.Append(sFileName).AppendLine()
 
-        Dim intDXADVcDXADV As Integer
+        Dim iHandle As Integer
 
         ' tag and Unit are shared buffers, so they are cleared before each read.
         Try
-60:         intDXADVcDXADV = CType(lhandle, Integer)
+60:         iHandle = CType(lhandle, Integer)
 70:         If lhandle = 0 Then
                 ' Only opened here when the caller passed no handle.
-                DllDXADVOpenReadFile(sFileName, intDXADVcDXADV)
+                DllDXADVOpenReadFile(sFileName, iHandle)
             End If
 80:         tag.Value = ""
 90:         Unit.Value = ""
-100:        DllDXADVGetChannelInfo(intDXADVcDXADV, chIndex, chType, dataType, chname.Value, tag.Value, Unit.Value, decPnt, min, max, Color, yAxis, linScl, logMin, logMax)
+100:        DllDXADVGetChannelInfo(iHandle, chIndex, chType, dataType, chname.Value, tag.Value, Unit.Value, decPnt, min, max, Color, yAxis, linScl, logMin, logMax)
 
 110:        lChannelType = chType
 120:        sChannelName = DllDXFileAccess.fkt_StrFilter(chname.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
@@ -276,12 +276,12 @@ Partial Module DllDXADVFileAccess
 
 250:        If lhandle = 0 Then
                 ' Closes only a file this method opened itself.
-                DllDXADVCloseFile(intDXADVcDXADV)
+                DllDXADVCloseFile(iHandle)
             End If
         Catch ex As Exception
             ' Closes a self-opened file on the error path too.
             If lhandle = 0 Then
-                DllDXADVCloseFile(intDXADVcDXADV)
+                DllDXADVCloseFile(iHandle)
             End If
 
 270:        sbError.Append("Error line: " & Err.Erl).AppendLine()
@@ -302,7 +302,7 @@ Partial Module DllDXADVFileAccess
 
         Dim rcUnit As cls_ListChannelInfo
 
-        Dim intDXADVcDXADV As Integer
+        Dim iHandle As Integer
         ' This local hides the module field chIndex.
         Dim chIndex As Integer
 
@@ -315,12 +315,12 @@ Partial Module DllDXADVFileAccess
         ' The file is closed after this block, so the close runs on success and after a logged
         ' error alike. A failure partway keeps the rows already added.
         Try
-100:        intDXADVcDXADV = lhandle
+100:        iHandle = lhandle
 110:        If lhandle = 0 Then
                 ' Only opened here when lhandle is 0.
-                DllDXADVOpenReadFile(sFileName, intDXADVcDXADV)
+                DllDXADVOpenReadFile(sFileName, iHandle)
             End If
-120:        DllDXADVGetChannelNumInfo(intDXADVcDXADV, totalNum, measChNum, mathChNum, extChNum)
+120:        DllDXADVGetChannelNumInfo(iHandle, totalNum, measChNum, mathChNum, extChNum)
 
 140:        Gesamt = measChNum + mathChNum + extChNum
 150:        For i = 0 To Gesamt - 1
@@ -329,7 +329,7 @@ Partial Module DllDXADVFileAccess
 170:            chIndex = i
 180:            tag.Value = ""
 190:            Unit.Value = ""
-200:            DllDXADVGetChannelInfo(intDXADVcDXADV, chIndex, chType, dataType, chname.Value, tag.Value, Unit.Value, decPnt, min, max, Color, yAxis, linScl, logMin, logMax)
+200:            DllDXADVGetChannelInfo(iHandle, chIndex, chType, dataType, chname.Value, tag.Value, Unit.Value, decPnt, min, max, Color, yAxis, linScl, logMin, logMax)
 
 210:            rcUnit.iChannelType = chType
 220:            rcUnit.iChannelDataType = dataType
@@ -369,7 +369,7 @@ Partial Module DllDXADVFileAccess
         End Try
 450:    If lhandle = 0 Then
             ' Runs after both success and a caught error, because the Catch does not rethrow.
-            DllDXADVCloseFile(intDXADVcDXADV)
+            DllDXADVCloseFile(iHandle)
         End If
 460:    Return listOfDataChannelInfo
     End Function ''end of DXADVGetChDataInfoEx
