@@ -259,7 +259,7 @@ Partial Module DllDXADVFileAccess
         Dim lFileHandle As Integer
         Dim sEndDate As String
         Dim sEndTimeMsec As String
-        Dim eldbhh As Date
+        Dim dDateTime As Date
 10:
         Dim sError As New StringBuilder
 20:
@@ -430,9 +430,9 @@ Partial Module DllDXADVFileAccess
 
 600:
 610:
-            ConvertRecorderTimeInSecToDateTime(startTime, startmsec, eldbhh, 0, timeChangeCnt, sStartDate, sStartTimeMsec, sStartTimeEasy, sStartTime, "", 0)
+            ConvertRecorderTimeInSecToDateTime(startTime, startmsec, dDateTime, 0, timeChangeCnt, sStartDate, sStartTimeMsec, sStartTimeEasy, sStartTime, "", 0)
 620:
-            ConvertRecorderTimeInSecToDateTime(endTime, endmsec, eldbhh, 0, timeChangeCnt, sEndDate, sEndTimeMsec, sEndTimeEasy, sEndTime, "", 0)
+            ConvertRecorderTimeInSecToDateTime(endTime, endmsec, dDateTime, 0, timeChangeCnt, sEndDate, sEndTimeMsec, sEndTimeEasy, sEndTime, "", 0)
 630:
             sSerialNo = DllDXFileAccess.fkt_StrFilter(serialNo.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 640:
@@ -459,7 +459,7 @@ Partial Module DllDXADVFileAccess
 710:
             lAlarmNum = alarmEventNum
 720:
-            ConvertRecorderTimeInSecToDateTime(trigTime, trig_msec, eldbhh, 0, timeChangeCnt, sTriggerDate, sTimeTime, sTriggerTime, sTriggerDateTime, "", 0)
+            ConvertRecorderTimeInSecToDateTime(trigTime, trig_msec, dDateTime, 0, timeChangeCnt, sTriggerDate, sTimeTime, sTriggerTime, sTriggerDateTime, "", 0)
 
 730:
             If interval > 999 Then
