@@ -21,7 +21,7 @@ Partial Module DllDXADVFileAccess
     ''' <remarks></remarks>
     ''' -----------------------------------------------------------------------------
     Friend Function fkt_ReadDXADVFileInfo(ByRef sFileName As String, ByRef obj_lstview As ListBox) As System.Array
-        Dim Result As System.Text.StringBuilder
+        Dim sbError As System.Text.StringBuilder
         ' A value of 0 or below means no file is open. The close call runs only for values above
         ' 0, on both the success and the error path.
         Dim lHandle As Integer
@@ -44,8 +44,8 @@ Partial Module DllDXADVFileAccess
         Dim sSampleRate As String
         Dim sTimeCorrect As String
         Dim sTriggerDateTime As String
-        Dim sTriggerSource As String
-        Dim sTriggerMode As String
+        Dim sTriggerDate As String
+        Dim sTriggerTime As String
         Dim lTriggerNo As Integer
         ' This count only decides whether the Start User and Stop User lines are shown.
         Dim lLoginUserNum As Integer
@@ -55,14 +55,14 @@ Partial Module DllDXADVFileAccess
         Dim sStoppedBy As String
         Dim sStartingCond As String
         Dim sDividingCond As String
-        Dim lGroupMeasChCount As Integer
-        Dim lGroupMathChCount As Integer
+        Dim lGroupNum As Integer
+        Dim lChInGrpNum As Integer
         Dim sGroupName As String
         Dim lAlarmNum As Integer
         Dim lEventNum As Integer
-        Dim lStatusNum As Integer
-        Dim lHeaderNum As Integer
-        Dim lMessageNum As Integer
+        Dim lBlockNum As Integer
+        Dim lAlarmON As Integer
+        Dim lAlarmLevels As Integer
         ' Only a value above 0 shows the batch section.
         Dim lBatchNum As Integer
         Dim sBatchApplication As String
@@ -90,22 +90,22 @@ Partial Module DllDXADVFileAccess
         Dim sBatchCommentTime2 As String
         Dim sBatchCommentTime3 As String
 
-        Dim sCountGoodSign As String
-        Dim sCountBadSign As String
-        Dim sSignNum As String
-        Dim sLogNum As String
-        Dim sDeviceVersion As String
-        Dim sFileVersion As String
+        Dim sBatchStartAction As String
+        Dim sBatchStartUser As String
+        Dim sBatchStopAction As String
+        Dim sBatchStopUser As String
+        Dim sStartTimeMsec As String
+        Dim sStartDate As String
 
         ' These two go into the String array by implicit conversion under Option Strict Off, while
         ' the other counts use ToString.
         Dim lLogNum As Integer
         Dim lSignNum As Integer
 
-10:     Result = New StringBuilder
+10:     sbError = New StringBuilder
 
-20:     Result.Append("DllDXADVFileAccess.fkt_ReadDXADVFileInfo").AppendLine()
-30:     Result.Append(sFileName).AppendLine()
+20:     sbError.Append("DllDXADVFileAccess.fkt_ReadDXADVFileInfo").AppendLine()
+30:     sbError.Append(sFileName).AppendLine()
 
 40:
 50:
@@ -125,8 +125,8 @@ Partial Module DllDXADVFileAccess
 180:    sSampleRate = ""
 190:    sTimeCorrect = ""
 200:    sTriggerDateTime = ""
-210:    sTriggerSource = ""
-220:    sTriggerMode = ""
+210:    sTriggerDate = ""
+220:    sTriggerTime = ""
 230:
 240:
 
@@ -167,12 +167,12 @@ Partial Module DllDXADVFileAccess
 590:    sBatchCommentTime1 = ""
 600:    sBatchCommentTime2 = ""
 610:    sBatchCommentTime3 = ""
-620:    sCountGoodSign = ""
-630:    sCountBadSign = ""
-640:    sSignNum = ""
-650:    sLogNum = ""
-660:    sDeviceVersion = ""
-670:    sFileVersion = ""
+620:    sBatchStartAction = ""
+630:    sBatchStartUser = ""
+640:    sBatchStopAction = ""
+650:    sBatchStopUser = ""
+660:    sStartTimeMsec = ""
+670:    sStartDate = ""
 
 680:
 
@@ -202,10 +202,10 @@ Partial Module DllDXADVFileAccess
 710:        DXADVGetInfo(lHandle, sFileName, lErrnum, sFileType, sDeviceType, sSerialNo, _
                          sFileMessage, lMeasChannelCount, lMathChannelCount, lExtChannelCount, lValidDataCount, _
                          sStartTime, sEndTime, sSampleRate, sTimeCorrect, sTriggerDateTime, _
-                         sTriggerSource, sTriggerMode, lTriggerNo, lLoginUserNum, _
+                         sTriggerDate, sTriggerTime, lTriggerNo, lLoginUserNum, _
                          sStartUser, sStopUser, sStartedBy, sStoppedBy, sStartingCond, sDividingCond, _
-                         lGroupMeasChCount, lGroupMathChCount, sGroupName, lAlarmNum, lEventNum, _
-                         lStatusNum, lHeaderNum, lMessageNum, sFileVersion, sDeviceVersion, _
+                         lGroupNum, lChInGrpNum, sGroupName, lAlarmNum, lEventNum, _
+                         lBlockNum, lAlarmON, lAlarmLevels, sStartDate, sStartTimeMsec, _
                          sStartTimeEasy, sEndTimeEasy, lLogNum, lSignNum)
 
 720:
@@ -213,7 +213,7 @@ Partial Module DllDXADVFileAccess
 730:        cls_BatchTexts = New List(Of cls_ListBatchData)
 740:        cls_BatchTexts = DXADVGetBatchInfo(lHandle, sFileName, lBatchNum, sBatchName, lBatchNo, sBatchApplication, _
                                                 sBatchComment1, sBatchComment2, sBatchComment3, _
-                                                sCountGoodSign, sCountBadSign, sSignNum, sLogNum, _
+                                                sBatchStartAction, sBatchStartUser, sBatchStopAction, sBatchStopUser, _
                                                 sBatchText1, sBatchText2, sBatchText3, sBatchText4, sBatchText5, sBatchText6, _
                                                 sBatchText7, sBatchText8, _
                                                 sBatchCommentUser1, sBatchCommentTime1, sBatchCommentUser2, sBatchCommentTime2, _
@@ -381,15 +381,15 @@ Partial Module DllDXADVFileAccess
                 DllDXADVCloseFile(lHandle)
             End If
 
-1460:       Result.Append("Error line: " & Err.Erl).AppendLine()
-1470:       Result.Append(ex.ToString).AppendLine()
-1480:       Call clsLog.Eventlog(Result, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+1460:       sbError.Append("Error line: " & Err.Erl).AppendLine()
+1470:       sbError.Append(ex.ToString).AppendLine()
+1480:       Call clsLog.Eventlog(sbError, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
 
 1490:       Dim objItems As ListBox.ObjectCollection
             ' Each line of the error text becomes its own list item. The text ends with a line
             ' break, so the last item is empty.
             objItems = obj_lstview.Items
-1500:       Dim tmp() As String = Split(Result.ToString, Chr(10))
+1500:       Dim tmp() As String = Split(sbError.ToString, Chr(10))
 1510:       For Each sTmp As String In tmp
 1520:           objItems.Add(sTmp.ToString)
 1530:
@@ -408,7 +408,7 @@ Partial Module DllDXADVFileAccess
     '''                        (scalevaluemax - scalevaluemin) * (MV - lStartPosition) 
     '''                        ----------------------------------------------------
     '''                        (lEndPosition - lStartPosition)                      
-    '''                 system: XX=dlogmax - dlogmin
+    '''                 system: dLogDiff=dlogmax - dlogmin
     ''' </summary>
     ''' <param name="dFileValue">file value</param>
     ''' <param name="dLogMax">logarithmic boundary values for scale</param>
@@ -426,30 +426,30 @@ Partial Module DllDXADVFileAccess
         ' Maps a linear file value in lMin..lMax onto the decades dLogMin..dLogMax: 10 ^ ((dLogMax
         ' - dLogMin) * (v - lMin) / (lMax - lMin) + dLogMin). For example, with dLogMin 0, dLogMax
         ' 3, lMin 0, lMax 1000 and v 500, the exponent is 1.5 and the result is about 31.62.
-        Dim Result As System.Text.StringBuilder
+        Dim sbError As System.Text.StringBuilder
         ' Starts at 0, so any exception inside the Try returns 0 after logging.
         Dim dReturn As Double
-10:     Result = New StringBuilder
+10:     sbError = New StringBuilder
 
-20:     Result.Append("DllDXADVFileAccess.fkt_logvalue").AppendLine()
+20:     sbError.Append("DllDXADVFileAccess.fkt_logvalue").AppendLine()
 30:     dReturn = 0.0#
 40:
         Try
             ' These are Object and late-bound under Option Strict Off. A dFileValue that cannot
             ' convert to a number throws here and ends in the 0 return.
-            Dim xx As Object
+            Dim dLogDiff As Object
             Dim dFileDiff As Object
             Dim dSystemDiff As Object
 50:
-60:         xx = dLogMax - dLogMin
+60:         dLogDiff = dLogMax - dLogMin
 70:         dFileDiff = dFileValue - lMin
 80:         dSystemDiff = lMax - lMin
-90:         dReturn = 10 ^ ((xx * dFileDiff) / dSystemDiff + dLogMin)
+90:         dReturn = 10 ^ ((dLogDiff * dFileDiff) / dSystemDiff + dLogMin)
 100:
         Catch ex As Exception
-110:        Result.Append("Error line: " & Err.Erl).AppendLine()
-120:        Result.Append(ex.ToString).AppendLine()
-130:        Call clsLog.Eventlog(Result, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+110:        sbError.Append("Error line: " & Err.Erl).AppendLine()
+120:        sbError.Append(ex.ToString).AppendLine()
+130:        Call clsLog.Eventlog(sbError, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
 
 140:
         End Try
@@ -476,11 +476,11 @@ Partial Module DllDXADVFileAccess
 
         ' Output arrays are sized by the login user count. A count of 0 gives ReDim (-1), which
         ' yields empty arrays.
-        Dim Result As System.Text.StringBuilder
-10:     Result = New StringBuilder
+        Dim sbError As System.Text.StringBuilder
+10:     sbError = New StringBuilder
 
-20:     Result.Append("DllDXADVFileAccess.DXAdvGetUserInfo").AppendLine()
-30:     Result.Append(sFileName).AppendLine()
+20:     sbError.Append("DllDXADVFileAccess.DXAdvGetUserInfo").AppendLine()
+30:     sbError.Append(sFileName).AppendLine()
 40:
         ' On failure this returns False after logging. The ByRef arrays may already be resized and
         ' partly filled.
@@ -529,9 +529,9 @@ Partial Module DllDXADVFileAccess
 290:        Return True
 
         Catch ex As Exception
-310:        Result.Append("Error line: " & Err.Erl).AppendLine()
-320:        Result.Append(ex.ToString).AppendLine()
-330:        Call clsLog.Eventlog(Result, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+310:        sbError.Append("Error line: " & Err.Erl).AppendLine()
+320:        sbError.Append(ex.ToString).AppendLine()
+330:        Call clsLog.Eventlog(sbError, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
 
 340:        Return False
         End Try
@@ -545,10 +545,10 @@ Partial Module DllDXADVFileAccess
     ''' <param name="sFileName">please insert a adv file name here that is already opened</param>
     ''' <returns>a string with the name of the pnl file</returns>
     Friend Function DXADVExportSettingCommand(ByVal lhandle As Long, ByVal sFileName As String, Optional ByRef sExportFilenamePath As String = "") As String
-10:     Dim Result As System.Text.StringBuilder = New System.Text.StringBuilder
-20:     Result.Append("DllDXADVFileAccess.DXADVExportSettingCommand").AppendLine()
-30:     Result.Append(sFileName).AppendLine()
-40:     Result.Append("ExportFilename:" & sExportFilenamePath).AppendLine()
+10:     Dim sbError As System.Text.StringBuilder = New System.Text.StringBuilder
+20:     sbError.Append("DllDXADVFileAccess.DXADVExportSettingCommand").AppendLine()
+30:     sbError.Append(sFileName).AppendLine()
+40:     sbError.Append("ExportFilename:" & sExportFilenamePath).AppendLine()
 50:     Dim sOutFileName As String = sExportFilenamePath
 
 60:
@@ -598,9 +598,9 @@ Partial Module DllDXADVFileAccess
                 DllDXADVCloseFile(i)
                 lhandle = i
             End If
-250:        Result.Append("Error line: " & Err.Erl).AppendLine()
-260:        Result.Append(ex.ToString).AppendLine()
-270:        Call clsLog.Eventlog(Result, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+250:        sbError.Append("Error line: " & Err.Erl).AppendLine()
+260:        sbError.Append(ex.ToString).AppendLine()
+270:        Call clsLog.Eventlog(sbError, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
 
 280:        Return ""
         End Try
@@ -633,9 +633,9 @@ Partial Module DllDXADVFileAccess
         ' culture. A line shorter than two characters, such as an empty one, is skipped.
         Dim sFileNamePNL As String
 
-40:     Dim Comments As System.Text.StringBuilder = New System.Text.StringBuilder
-50:     Comments.Append("DllDXADVFileAccess.DXADVExportSettingCommand").AppendLine()
-60:     Comments.Append(sFileName).AppendLine()
+40:     Dim sbError As System.Text.StringBuilder = New System.Text.StringBuilder
+50:     sbError.Append("DllDXADVFileAccess.DXADVExportSettingCommand").AppendLine()
+60:     sbError.Append(sFileName).AppendLine()
 70:     sFileNamePNL = ""
 80:
 90:
@@ -703,9 +703,9 @@ Partial Module DllDXADVFileAccess
             End If
 530:
         Catch ex As Exception
-540:        Comments.Append("Error line: " & Err.Erl).AppendLine()
-550:        Comments.Append(ex.ToString).AppendLine()
-560:        Call clsLog.Eventlog(Comments, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+540:        sbError.Append("Error line: " & Err.Erl).AppendLine()
+550:        sbError.Append(ex.ToString).AppendLine()
+560:        Call clsLog.Eventlog(sbError, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
 
 570:
         End Try
