@@ -17,9 +17,9 @@ Partial Module DllDXADVFileAccess
 		' and the Catch handles that.
 		Dim lhandle2 As Integer
 
-		10: Dim strTemp As New Text.StringBuilder
-		20: strTemp.Append("DllDXADVFileAccess.DXADVGetFileElements").AppendLine
-		30: strTemp.Append(sFileName).AppendLine
+		10: Dim sbError As New Text.StringBuilder
+		20: sbError.Append("DllDXADVFileAccess.DXADVGetFileElements").AppendLine
+		30: sbError.Append(sFileName).AppendLine
 		80:
 		40:
 		' Zero-padded to two, three and four digits: 7 gives "07", "007" and "0007". Str puts a
@@ -236,9 +236,9 @@ Partial Module DllDXADVFileAccess
 		Catch ex As Exception
 			'Fehler bei DXADVGetFileElements()
 			If lhandle = 0 Then DllDXADVCloseFile(lhandle2)
-			1050: strTemp.Append("Error line: " & Err.Erl).AppendLine
-			1060: strTemp.Append(ex.ToString).AppendLine
-			1070: clsLog.Eventlog(strTemp, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+			1050: sbError.Append("Error line: " & Err.Erl).AppendLine
+			1060: sbError.Append(ex.ToString).AppendLine
+			1070: clsLog.Eventlog(sbError, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
 
 			1080: Dim ar(,) As String = {{"ti_O", ""}, {"ti_B", ti_B}}
 
@@ -260,9 +260,9 @@ Partial Module DllDXADVFileAccess
 		' the file here.
 		Dim lhandle2 As Integer
 
-		10: Dim strTemp As New Text.StringBuilder
-		20: strTemp.Append("DllDXADVFileAccess.DXADVGetAlarmInfo").AppendLine
-		30: strTemp.Append(sFileName).AppendLine
+		10: Dim sbError As New Text.StringBuilder
+		20: sbError.Append("DllDXADVFileAccess.DXADVGetAlarmInfo").AppendLine
+		30: sbError.Append(sFileName).AppendLine
 		50:
 		40:
 
@@ -371,9 +371,9 @@ Partial Module DllDXADVFileAccess
 		Catch ex As Exception
 			'Fehler bei DXADVGetAlarmInfo()
 			If lhandle = 0 Then DllDXADVCloseFile(lhandle2)
-			400: strTemp.Append("Error line: " & Err.Erl).AppendLine
-			410: strTemp.Append(ex.ToString).AppendLine
-			420: clsLog.Eventlog(strTemp, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
+			400: sbError.Append("Error line: " & Err.Erl).AppendLine
+			410: sbError.Append(ex.ToString).AppendLine
+			420: clsLog.Eventlog(sbError, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
 			430:
 		End Try
 
