@@ -185,7 +185,7 @@ Partial Module DllDXADVFileAccess
         Dim sAlarmTypeShort As String
         Dim sAlarmAction As String
         Dim lHandleFile As Integer
-        Dim lAlarmDate As Date
+        Dim dAlarmDate As Date
 
         x = 20
         sb.Append("DllDXADVFileAccess.DXADVGetAlarmInfoEx").AppendLine()
@@ -306,7 +306,7 @@ Partial Module DllDXADVFileAccess
                 ' timeChangeCnt comes from the connection information read above.
                 cAlarmInfoVals.lAlarmStartTimeInSec = ConvertRecorderTimeInSecToDateTime(alarmTime,
                                                                                          alarmmsec,
-                                                                                         lAlarmDate,
+                                                                                         dAlarmDate,
                                                                                          0,
                                                                                          timeChangeCnt,
                                                                                          cAlarmInfoVals.sAlarmStartDate,
@@ -318,7 +318,7 @@ Partial Module DllDXADVFileAccess
                 x = 350
                 cAlarmInfoVals.lAlarmEndTimeInSec = ConvertRecorderTimeInSecToDateTime(alarmTime,
                                                                                        alarmmsec,
-                                                                                       lAlarmDate, 0,
+                                                                                       dAlarmDate, 0,
                                                                                        timeChangeCnt,
                                                                                        cAlarmInfoVals.sAlarmEndDate,
                                                                                        cAlarmInfoVals.sAlarmEndTimeWithMsec,
@@ -473,11 +473,11 @@ Partial Module DllDXADVFileAccess
         Dim sb As New Text.StringBuilder
 
         Dim lHandleFile As Integer
-        Dim lEventDate As Date
-        Dim lEventTime As String
-        Dim sEventTimeMSEC As String
-        Dim lEventActTime As String
-        Dim sEventActTimeMSEC As String
+        Dim dEventDate As Date
+        Dim sEventTimeWithMsec As String
+        Dim sEventTimeEasy As String
+        Dim sEventActTimeWithMsec As String
+        Dim sEventActTimeEasy As String
 
 
         x = 20
@@ -563,11 +563,11 @@ Partial Module DllDXADVFileAccess
             x = 260
             ' The action time below is converted the same way. Both conversions use timeChangeCnt
             ' from the connection information read above.
-            ConvertRecorderTimeInSecToDateTime(msgTime, msgmsec, lEventDate, 0, timeChangeCnt, sEventDate, lEventTime, sEventTimeMSEC, sEventTime, "", 0)
+            ConvertRecorderTimeInSecToDateTime(msgTime, msgmsec, dEventDate, 0, timeChangeCnt, sEventDate, sEventTimeWithMsec, sEventTimeEasy, sEventTime, "", 0)
 
             x = 270
             x = 280
-            ConvertRecorderTimeInSecToDateTime(actTime, actmsec, lEventDate, 0, timeChangeCnt, sEventActDate, lEventActTime, sEventActTimeMSEC, sEventActTime, "", 0)
+            ConvertRecorderTimeInSecToDateTime(actTime, actmsec, dEventDate, 0, timeChangeCnt, sEventActDate, sEventActTimeWithMsec, sEventActTimeEasy, sEventActTime, "", 0)
 
             x = 290
             If lhandle = 0 Then
@@ -604,7 +604,7 @@ Partial Module DllDXADVFileAccess
         Dim cEventVals As cls_ListEvents
         Dim listEventVals As New List(Of cls_ListEvents)
         Dim lHandleFile As Integer
-        Dim lEventDate As Date
+        Dim dEventDate As Date
 
         x = 30
         Dim sb As New Text.StringBuilder
@@ -699,7 +699,7 @@ Partial Module DllDXADVFileAccess
                 x = 330
                 x = 340
 
-                ConvertRecorderTimeInSecToDateTime(msgTime, msgmsec, lEventDate, 0, timeChangeCnt,
+                ConvertRecorderTimeInSecToDateTime(msgTime, msgmsec, dEventDate, 0, timeChangeCnt,
                                                    cEventVals.sEventDate, cEventVals.sEventTimeWithMsec, cEventVals.sEventTime, "", "", 0)
                 x = 350
                 cEventVals.lTimeInSec = msgTime
@@ -709,7 +709,7 @@ Partial Module DllDXADVFileAccess
                 ' 7 ms give "1000" & "007", which is 1000007.
                 cEventVals.lTimeInMSec = CLng(msgTime.ToString & msgmsec.ToString("000"))
                 x = 370
-                ConvertRecorderTimeInSecToDateTime(actTime, actmsec, lEventDate, 0, timeChangeCnt,
+                ConvertRecorderTimeInSecToDateTime(actTime, actmsec, dEventDate, 0, timeChangeCnt,
                                                    cEventVals.sEventActDate, cEventVals.sEventActTime, "", "", "", 0)
                 x = 380
                 ' Every message gets group 0 named "ALL". No grouping is read from the file.
