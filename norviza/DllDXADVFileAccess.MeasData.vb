@@ -46,7 +46,7 @@ Partial Module DllDXADVFileAccess
         Dim iRetMinMaxValue() As Integer
         Dim iRetminmsec() As Integer
         Dim iRetrectime() As Integer
-        Dim iHoleData As Integer
+        Dim iHoldData As Integer
 
         Dim iNumAll As Integer
 
@@ -150,11 +150,11 @@ Partial Module DllDXADVFileAccess
 
                 'Min-Werte
 
-430:            iHoleData = 0
+430:            iHoldData = 0
 
 440:            If lChannelDataType(k) = 0 Then
 
-450:                iErr = DllDXADVGetShortData(iHandle, iChNo, 0, iHoleData, iValidNum, iDataArrShort(0), iRettime, iRetmsec)
+450:                iErr = DllDXADVGetShortData(iHandle, iChNo, 0, iHoldData, iValidNum, iDataArrShort(0), iRettime, iRetmsec)
 
 460:                If (lArrayLinearScaleFlag(k) = 4) Or (lArrayLinearScaleFlag(k) = 5) Then
 
@@ -188,7 +188,7 @@ Partial Module DllDXADVFileAccess
 550:
                 Else
 
-560:                iErr = DllDXADVGetLongData(iHandle, iChNo, 0, iHoleData, iValidNum, intData(0), iRettime, iRetmsec)
+560:                iErr = DllDXADVGetLongData(iHandle, iChNo, 0, iHoldData, iValidNum, intData(0), iRettime, iRetmsec)
 
 570:
                     ' Channels whose data type is not 0 are read as 32-bit values, and no log
@@ -208,11 +208,11 @@ Partial Module DllDXADVFileAccess
 421:
 
                     'Max-Werte
-620:                iHoleData = 1
+620:                iHoldData = 1
 
 630:                If lChannelDataType(k) = 0 Then
 
-640:                    iErr = DllDXADVGetShortData(iHandle, iChNo, 0, iHoleData, iValidNum, iDataArrShort(0), iRettime, iRetmsec)
+640:                    iErr = DllDXADVGetShortData(iHandle, iChNo, 0, iHoldData, iValidNum, iDataArrShort(0), iRettime, iRetmsec)
 
 650:                    If (lArrayLinearScaleFlag(k) = 4) Or (lArrayLinearScaleFlag(k) = 5) Then
 
@@ -243,7 +243,7 @@ Partial Module DllDXADVFileAccess
 740:
                     Else
 
-750:                    iErr = DllDXADVGetLongData(iHandle, iChNo, 0, iHoleData, iValidNum, intData(0), iRettime, iRetmsec)
+750:                    iErr = DllDXADVGetLongData(iHandle, iChNo, 0, iHoldData, iValidNum, intData(0), iRettime, iRetmsec)
 
 760:
                         For l = 0 To iValidNum - 1
@@ -283,7 +283,7 @@ Partial Module DllDXADVFileAccess
             'Picktime A1
 880:        iChNo = Val(sChIndex(1))
 
-890:        iHoleData = 0
+890:        iHoldData = 0
 
 900:
 
@@ -293,7 +293,7 @@ Partial Module DllDXADVFileAccess
             ' in the same form as the fixed-step times below; iDataArr keeps its seconds.
             For i = 0 To iValidNum - 1
 
-920:            iErr = DllDXADVGetShortData(iHandle, iChNo, i, iHoleData, 1, iDataArrShort(0), iRettime, iRetmsec)
+920:            iErr = DllDXADVGetShortData(iHandle, iChNo, i, iHoldData, 1, iDataArrShort(0), iRettime, iRetmsec)
 925:            iDataArr(i) = iRettime
 
 930:            ConvertRecorderTimeInSecToDateTime(iRettime, iRetmsec, dDate, 0, timeChangeCnt, sDate(i), sTime(i), sTimeEasy(i), "", sTimeMsec(i), 0)
