@@ -30,7 +30,7 @@ Partial Module DllDXADVFileAccess
         Dim ListLogData As cls_ListLog
         Try
             hd_indx = 80
-            Dim iChCnt As Integer = 0
+            Dim iLogCnt As Integer = 0
 
             hd_indx = 90
             msgStr.Value = ""
@@ -54,11 +54,11 @@ Partial Module DllDXADVFileAccess
             DllDXADVGetLogNum(fHandle, messageNum)
             hd_indx = 150
             ' With a count of 0 or less the loop does not run and an empty list is returned.
-            iChCnt = messageNum
+            iLogCnt = messageNum
             hd_indx = 160
             ReturnValue.Clear()
             hd_indx = 170
-            For i = 0 To iChCnt - 1
+            For i = 0 To iLogCnt - 1
                 hd_indx = 180
                 ListLogData = New cls_ListLog
                 hd_indx = 190
@@ -638,12 +638,12 @@ Partial Module DllDXADVFileAccess
     Friend Function ConvertRecorderTimeInSecToDateTime(ByVal iTimeSec_IN As Integer, ByVal iTimeMsec_IN As Integer, ByRef dDateTime As Date, ByRef lDayLightSettingFlag As Integer, ByRef gxTimeZone As Integer, Optional ByRef sDate As String = "", Optional ByRef sTimeHHMMSSMM As String = "", Optional ByRef sTimeHHMMSS As String = "", Optional ByRef sDateTimeHHMMSS As String = "", Optional ByRef sMsec As String = "", Optional ByRef iDateTimeToUnixTimestamp As Integer = 0) As Integer
         Dim hd_indx As Integer = 10
         Dim sbErrorMsg As New StringBuilder
-        Dim ipos As Integer
+        Dim iReturn As Integer
 
         hd_indx = 20
         sbErrorMsg.Append("DLLGXFileAccessFkt.ConvertRecorderTimeInSecToDateTime").AppendLine()
         hd_indx = 30
-        ipos = 0
+        iReturn = 0
 
         hd_indx = 40
         ' sf stays 0 until the milliseconds are parsed, so any date built before that has zero
@@ -726,9 +726,9 @@ Partial Module DllDXADVFileAccess
             hd_indx = 320
         End Try
         hd_indx = 330
-        ' ipos is set to 0 and never changed, so the result is 0 on success and on failure alike.
+        ' iReturn is set to 0 and never changed, so the result is 0 on success and on failure alike.
         ' A failure is visible only in the event log.
-        Return ipos
+        Return iReturn
     End Function
 #End Region
 
