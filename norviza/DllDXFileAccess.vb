@@ -219,9 +219,6 @@ Module DllDXFileAccess
     ''' </summary>
     Friend Declare Sub DllDXtoDateTime Lib "DllDXFileAccess32.dll" Alias "DllDXtoDateTime" (ByVal time As Integer, ByRef pYear As Integer, ByRef pMonth As Integer, ByRef pDay As Integer, ByRef pHour As Integer, ByRef pMinute As Integer, ByRef pSecond As Integer)
 
-    Friend Sub sub_DXClearValues()
-    End Sub
-
     ''' <summary>
     ''' Closes a handle opened with DllDXopenReadFile. A handle of 0 or less makes no native
     ''' close call. The caller's variable is not reset and keeps the old value.
