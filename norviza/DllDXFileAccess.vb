@@ -52,10 +52,6 @@ Module DllDXFileAccess
 
     ' Alarm Definition
     Friend Const DllDX_FILE_ALARM_OFF As Short = 0              '; Alarm OFF
-    ''' <summary>
-    ''' Same numbering as the Select Case blocks in DXGetAlarmInfo and DXGetAlarmInfoEx, which
-    ''' use literals. Changing a value here does not change their text.
-    ''' </summary>
     Friend Const DllDX_FILE_ALARM_HIGH As Short = 1             '; Absolute value High
     Friend Const DllDX_FILE_ALARM_LOW As Short = 2              '; Absolute value LOW
     Friend Const DllDX_FILE_ALARM_DHIGH As Short = 3            '; Difference High
@@ -285,8 +281,7 @@ Module DllDXFileAccess
             dy_sbErrorInfo.Append(ex.ToString).AppendLine()
             intLocalErrLine = 270
             clsLog.Eventlog(dy_sbErrorInfo, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
-            ' 1 is the same value as DllDX_FILE_ERROR.
-            DXcloseReadFile = 1
+            DXcloseReadFile = DllDX_FILE_ERROR
         End Try
     End Function
 
@@ -498,7 +493,7 @@ Module DllDXFileAccess
             ' *****************************************************
             intLocalErrLine = 140
             intLocalErrLine = 150
-            Dim ch_32 As New FixedLengthString(32)
+            Dim ch_32 As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
             Dim crcStatus As Integer
 
             Dim blockNum As Integer
@@ -589,7 +584,7 @@ Module DllDXFileAccess
             intLocalErrLine = 480
             intLocalErrLine = 490
             intLocalErrLine = 500
-            Dim sComment32 As New FixedLengthString(32)
+            Dim sComment32 As New FixedLengthString(DllDX_FILE_COMMENT_NUM)
             intLocalErrLine = 510
             intLocalErrLine = 520
             Dim tStartUser As New FixedLengthString(DllDX_FILE_NAME_NUM)
@@ -801,38 +796,36 @@ Module DllDXFileAccess
             intLocalErrLine = 40
             iRet = DllDXgetTypeFile(sFileName)
             intLocalErrLine = 50
-            ' These literals mirror the DllDX_FILE_* type constants (16, 17, 18, 32, 48, 49,
-            ' 64, 65) and must be kept in step with them by hand.
             Select Case iRet
-                Case 16
+                Case DllDX_FILE_DARWIN16
                     DXgetTypeFile = "DARWIN16 file"
                     bEventfile = True
                     intLocalErrLine = 60
-                Case 17
+                Case DllDX_FILE_DARWIN32
                     DXgetTypeFile = "DARWIN32 file"
                     bEventfile = True
                     intLocalErrLine = 70
-                Case 18
+                Case DllDX_FILE_DAQ32_R2
                     DXgetTypeFile = "DAQ32 R2 file"
                     bEventfile = True
                     intLocalErrLine = 80
-                Case 32
+                Case DllDX_FILE_YOKOGAWA_DARWIN
                     DXgetTypeFile = "YOKOGAWA DARWIN file"
                     bEventfile = True
                     intLocalErrLine = 90
-                Case 48
+                Case DllDX_FILE_EVENT_DX
                     DXgetTypeFile = "Event file"
                     bEventfile = True
                     intLocalErrLine = 100
-                Case 49
+                Case DllDX_FILE_DISPLAY_DX
                     DXgetTypeFile = "Display File"
                     bEventfile = False
                     intLocalErrLine = 110
-                Case 64
+                Case DllDX_FILE_EVENT_DX_EXTCH
                     DXgetTypeFile = "Event file extended"
                     bEventfile = True
                     intLocalErrLine = 120
-                Case 65
+                Case DllDX_FILE_DISPLAY_DX_EXTCH
                     DXgetTypeFile = "Display file extended"
                     bEventfile = False
                     intLocalErrLine = 130
@@ -1184,7 +1177,7 @@ Module DllDXFileAccess
             intLocalErrLine = 240
             intLocalErrLine = 250
             intLocalErrLine = 260
-            Dim ch_32 As New FixedLengthString(32)
+            Dim ch_32 As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
 
             Dim measChNum As Integer
             Dim mathChNum As Integer
@@ -1271,7 +1264,7 @@ Module DllDXFileAccess
             intLocalErrLine = 440
             intLocalErrLine = 450
             intLocalErrLine = 460
-            Dim sComment32 As New FixedLengthString(32)
+            Dim sComment32 As New FixedLengthString(DllDX_FILE_COMMENT_NUM)
             intLocalErrLine = 470
             intLocalErrLine = 480
             intLocalErrLine = 490
@@ -1568,31 +1561,31 @@ Module DllDXFileAccess
             lAlarmEndNo = 0
             intLocalErrLine = 310
             Select Case alarmType
-                Case 0
+                Case DllDX_FILE_ALARM_OFF
                     sAlarmType = "OFF"
                     intLocalErrLine = 320
-                Case 1
+                Case DllDX_FILE_ALARM_HIGH
                     sAlarmType = "Absolute value High"
                     intLocalErrLine = 330
-                Case 2
+                Case DllDX_FILE_ALARM_LOW
                     sAlarmType = "Absolute value Low"
                     intLocalErrLine = 340
-                Case 3
+                Case DllDX_FILE_ALARM_DHIGH
                     sAlarmType = "Difference High"
                     intLocalErrLine = 350
-                Case 4
+                Case DllDX_FILE_ALARM_DLOW
                     sAlarmType = "Difference Low"
                     intLocalErrLine = 360
-                Case 5
+                Case DllDX_FILE_ALARM_RHIGH
                     sAlarmType = "Rate of change High"
                     intLocalErrLine = 370
-                Case 6
+                Case DllDX_FILE_ALARM_RLOW
                     sAlarmType = "Rate of change Low"
                     intLocalErrLine = 380
-                Case 7
+                Case DllDX_FILE_ALARM_DELAY_H
                     sAlarmType = "Delay High"
                     intLocalErrLine = 390
-                Case 8
+                Case DllDX_FILE_ALARM_DELAY_L
                     sAlarmType = "Delay Low"
                     intLocalErrLine = 400
                 Case Else
@@ -1654,7 +1647,7 @@ Module DllDXFileAccess
         Dim alarmLevels As Integer
         Dim crcStatus As Integer
 
-        Dim ch_32 As New FixedLengthString(32)
+        Dim ch_32 As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
         Dim sTimeStr As String = ""
         Dim sTimeEasyStr As String = ""
 
@@ -1734,31 +1727,31 @@ Module DllDXFileAccess
             acls.sAlarmStartDate = sStartDate
 
             Select Case alarmType
-                Case 0
+                Case DllDX_FILE_ALARM_OFF
                     SAlarmType = "OFF"
                     sAlarmTypeShort = "O"
-                Case 1
+                Case DllDX_FILE_ALARM_HIGH
                     SAlarmType = "Absolute value High"
                     sAlarmTypeShort = "H"
-                Case 2
+                Case DllDX_FILE_ALARM_LOW
                     SAlarmType = "Absolute value Low"
                     sAlarmTypeShort = "L"
-                Case 3
+                Case DllDX_FILE_ALARM_DHIGH
                     SAlarmType = "Difference High"
                     sAlarmTypeShort = "dH"
-                Case 4
+                Case DllDX_FILE_ALARM_DLOW
                     SAlarmType = "Difference Low"
                     sAlarmTypeShort = "dL"
-                Case 5
+                Case DllDX_FILE_ALARM_RHIGH
                     SAlarmType = "Rate of change High"
                     sAlarmTypeShort = "rH"
-                Case 6
+                Case DllDX_FILE_ALARM_RLOW
                     SAlarmType = "Rate of change Low"
                     sAlarmTypeShort = "rL"
-                Case 7
+                Case DllDX_FILE_ALARM_DELAY_H
                     SAlarmType = "Delay High"
                     sAlarmTypeShort = "tH"
-                Case 8
+                Case DllDX_FILE_ALARM_DELAY_L
                     SAlarmType = "Delay Low"
                     sAlarmTypeShort = "tL"
                 Case Else
@@ -1861,9 +1854,9 @@ Module DllDXFileAccess
             intLocalErrLine = 170
             intLocalErrLine = 180
             intLocalErrLine = 190
-            Dim eventStr_16 As New FixedLengthString(16)
+            Dim eventStr_16 As New FixedLengthString(DllDX_FILE_EVENT_BUF_NUM)
             intLocalErrLine = 200
-            Dim userName_16 As New FixedLengthString(16)
+            Dim userName_16 As New FixedLengthString(DllDX_FILE_NAME_NUM)
             intLocalErrLine = 210
 
             Call DllDXgetEventInfoFile(handle, EventNo, eventScanNo, eventDataTime, eventTime125, eventStr_16.Value, mssgNo, userInfo, userName_16.Value)
@@ -1985,7 +1978,7 @@ Module DllDXFileAccess
         intLocalErrLine = 260
         intLocalErrLine = 270
         intLocalErrLine = 280
-        Dim ch_32 As New FixedLengthString(32)
+        Dim ch_32 As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
         intLocalErrLine = 290
 
         Dim iEventNum As Integer
@@ -2342,7 +2335,7 @@ Module DllDXFileAccess
             intLocalErrLine = 350
             intLocalErrLine = 360
             intLocalErrLine = 370
-            Dim ch_32 As New FixedLengthString(32)
+            Dim ch_32 As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
             intLocalErrLine = 380
 
             Call DllDXgetInfoFile(iHandle, measChNum, mathChNum, validNum, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, ch_32.Value, DLLGXFileAccess.crcStatus, DLLGXFileAccess.alarmNum, extChNum)
@@ -3296,7 +3289,7 @@ Module DllDXFileAccess
         intLocalErrLine = 280
         intLocalErrLine = 290
         intLocalErrLine = 300
-        ch_32 = New FixedLengthString(32)
+        ch_32 = New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
         intLocalErrLine = 310
 
         Dim bEventFile As Boolean
