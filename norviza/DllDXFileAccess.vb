@@ -340,9 +340,6 @@ Module DllDXFileAccess
 
             'Group
             Dim dy_iGroupChannels As Integer
-            Dim dy_iGroup As Integer
-            Dim dy_iChannel As Integer
-            Dim iGroupChannel As Integer
             Dim chNo As Integer
 
             intLocalErrLine = 170
@@ -393,23 +390,20 @@ Module DllDXFileAccess
                 intLocalErrLine = 410
                 arGroupChannelCount(iGroup) = dy_iGroupChannels
 
-                dy_iGroup = iGroup
                 intLocalErrLine = 420
                 ' Each group is probed for 10 channel slots, whatever dy_iGroupChannels says.
                 ' A slot counts only when the library returns a channel index of 0 or more.
                 For iChannel As Integer = 0 To 9
 
                     intLocalErrLine = 430
-                    dy_iChannel = iChannel
                     intLocalErrLine = 440
-                    Call DllDXgetGroupChInfoFile(handle, dy_iGroup, dy_iChannel, chNo, show, min, max, minPos, maxPos, tripASw, tripBSw, tripA, tripB, Color, yaxisShow, yAxis)
+                    Call DllDXgetGroupChInfoFile(handle, iGroup, iChannel, chNo, show, min, max, minPos, maxPos, tripASw, tripBSw, tripA, tripB, Color, yaxisShow, yAxis)
                     intLocalErrLine = 450
                     If chNo >= 0 Then
 
                         intLocalErrLine = 460
-                        iGroupChannel = chNo
                         intLocalErrLine = 470
-                        Call DllDXgetChDataInfoFile(handle, iGroupChannel, dy_iChannelType, dy_iChannelDataType, sChId.Value, sTag.Value, sTagID.Value, sUnit.Value, deciPos)
+                        Call DllDXgetChDataInfoFile(handle, chNo, dy_iChannelType, dy_iChannelDataType, sChId.Value, sTag.Value, sTagID.Value, sUnit.Value, deciPos)
 
                         intLocalErrLine = 480
                         ' Keeps letters, digits and cSigns characters of the channel ID. The
@@ -881,9 +875,7 @@ Module DllDXFileAccess
         ' throws FormatException out of this function.
         dtStartDate = Convert.ToDateTime(sDateTime)
 
-        Dim lTimeInSec As Integer
-        lTimeInSec = cls_convert.DateTimeToUnixTimestamp(dtStartDate)
-        DisplayTime = lTimeInSec
+        DisplayTime = cls_convert.DateTimeToUnixTimestamp(dtStartDate)
 
     End Function
 
@@ -929,7 +921,6 @@ Module DllDXFileAccess
                         dy_intLocalErrLine = 110
                         fkt_StrFilter &= Mid(sText, Start, 1)
                         dy_intLocalErrLine = 120
-                        fkt_StrFilter = fkt_StrFilter
 
                         dy_intLocalErrLine = 130
                     End If
@@ -2268,7 +2259,6 @@ Module DllDXFileAccess
         intLocalErrLine = 60
         intLocalErrLine = 70
 
-        Dim dy_iChannel As Integer
         Dim dy_iChannelType As Integer
         Dim dy_iChannelDataType As Integer
         Dim iDecPoint As Integer
@@ -2358,14 +2348,13 @@ Module DllDXFileAccess
                 acls = New cls_ListChannelInfo
 
                 intLocalErrLine = 460
-                dy_iChannel = i
                 intLocalErrLine = 470
 
-                Call DllDXgetChDataInfoFile(iHandle, dy_iChannel, dy_iChannelType, dy_iChannelDataType, sChId.Value, sTag.Value,
+                Call DllDXgetChDataInfoFile(iHandle, i, dy_iChannelType, dy_iChannelDataType, sChId.Value, sTag.Value,
                                             sTagID.Value, sUnit.Value, iDecPoint)
 
                 intLocalErrLine = 480
-                Call DllDXgetChDataInfo2File(iHandle, dy_iChannel, dy_iChannelType, dy_iChannelDataType, sChId.Value, sTag.Value, sTagID.Value, sUnit.Value, iDecPoint, dMinVal, dMaxVal, iColor, iYAxis, ilinScl, iLogMin, iLogMax)
+                Call DllDXgetChDataInfo2File(iHandle, i, dy_iChannelType, dy_iChannelDataType, sChId.Value, sTag.Value, sTagID.Value, sUnit.Value, iDecPoint, dMinVal, dMaxVal, iColor, iYAxis, ilinScl, iLogMin, iLogMax)
 
                 intLocalErrLine = 490
                 acls.iChannelType = dy_iChannelType
@@ -3631,7 +3620,6 @@ Module DllDXFileAccess
                 intLocalErrLine = 1910
                 Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(stimeSec(j), stime125(j) * 125, dystartDataDateTime_Date, 0, timeAdjust, sDate(j), sTime(j), sTimeEasy(j), sDateTime(j), sTimeMsec(j), lTimeInSec(j))
                 intLocalErrLine = 1920
-                stime125(j) = stime125(j)
                 intLocalErrLine = 1930
             Next
             iDataChIndx = 0
