@@ -3049,7 +3049,7 @@ Module DllDXFileAccess
             intLocalErrLine = 1080
             For Each sline As String In arErrormsg
                 intLocalErrLine = 1090
-                objListItems.Add(sline.ToString)
+                objListItems.Add(sline)
                 intLocalErrLine = 1100
             Next
             intLocalErrLine = 1110
