@@ -181,7 +181,7 @@ Module DllDXFileAccess
     ''' extChNum can come back negative, and callers clamp it to 0 before adding it to the
     ''' channel total.
     ''' </summary>
-    Friend Declare Function DllDXgetInfoFile Lib "DllDXFileAccess32.dll" Alias "DllDXgetInfoFile" (ByVal handle As Integer, ByRef measChNum As Integer, ByRef mathChNum As Integer, ByRef validNum As Integer, ByRef blockNum As Integer, ByRef rate_Renamed As Integer, ByRef rate125ms As Integer, ByRef triggerNo As Integer, ByRef triggerTime As Integer, ByRef trigTime125ms As Integer, ByRef alarmON As Integer, ByRef alarmLevels As Integer, ByRef eventNum As Integer, ByVal hardName As String, ByRef crcStatus As Integer, ByRef alarmNum As Integer, ByRef extChNum As Integer) As Integer
+    Friend Declare Function DllDXgetInfoFile Lib "DllDXFileAccess32.dll" Alias "DllDXgetInfoFile" (ByVal handle As Integer, ByRef measChNum As Integer, ByRef mathChNum As Integer, ByRef validNum As Integer, ByRef blockNum As Integer, ByRef rate As Integer, ByRef rate125ms As Integer, ByRef triggerNo As Integer, ByRef triggerTime As Integer, ByRef trigTime125ms As Integer, ByRef alarmON As Integer, ByRef alarmLevels As Integer, ByRef eventNum As Integer, ByVal hardName As String, ByRef crcStatus As Integer, ByRef alarmNum As Integer, ByRef extChNum As Integer) As Integer
     Friend Declare Function DllDXgetInfo2File Lib "DllDXFileAccess32.dll" Alias "DllDXgetInfo2File" (ByVal handle As Integer, ByRef fileType As Short, ByVal serialNo As String, ByRef preLastNo As Integer, ByRef thisLastNo As Integer, ByRef localLastNo As Integer, ByRef convertFlag As Integer, ByVal comment As String, ByRef timeChange As Integer, ByRef startFactor As Integer, ByRef stopFactor As Integer, ByRef userInfo As Integer, ByRef startFlag As Integer, ByVal startUser As String, ByRef stopFlag As Integer, ByVal stopUser As String, ByRef batchFlag As Integer, ByVal application As String, ByVal supervisor As String, ByVal manager As String, ByVal batchName As String, ByRef batchNo As Integer, ByVal btCmmntUser As String, ByRef btCmmntTime As Integer, ByRef btCmmntTime125ms As Integer, ByVal btComment1 As String, ByVal btComment2 As String, ByVal btComment3 As String, ByRef tagFlag As Integer, ByRef logDigit As Integer, ByRef circleTime As Integer, ByRef circleTime125ms As Integer) As Integer
     Friend Declare Function DllDXgetChDataInfoFile Lib "DllDXFileAccess32.dll" Alias "DllDXgetChDataInfoFile" (ByVal handle As Integer, ByVal chIndx As Integer, ByRef chType As Integer, ByRef dataType As Integer, ByVal ChId As String, ByVal tag As String, ByVal TagID As String, ByVal Unit As String, ByRef decPnt As Integer) As Integer
     Friend Declare Function DllDXgetChDataInfo2File Lib "DllDXFileAccess32.dll" Alias "DllDXgetChDataInfo2File" (ByVal handle As Integer, ByVal chIndx As Integer, ByRef chType As Integer, ByRef dataType As Integer, ByVal ChId As String, ByVal tag As String, ByVal TagID As String, ByVal Unit As String, ByRef decPnt As Integer, ByRef min As Double, ByRef max As Double, ByRef Color As Integer, ByRef yAxis As Integer, ByRef linScl As Integer, ByRef logMin As Integer, ByRef logMax As Integer) As Integer
@@ -1174,7 +1174,7 @@ Module DllDXFileAccess
             Dim mathChNum As Integer
             Dim validNum As Integer
             Dim blockNum As Integer
-            Dim rate_Renamed As Integer
+            Dim rate As Integer
             Dim rate125ms As Integer
             Dim triggerNo As Integer
             Dim triggerTime As Integer
@@ -1246,7 +1246,7 @@ Module DllDXFileAccess
             intLocalErrLine = 380
             Call DisplayTime(endDataTime, end125ms, sEndTime, "", "", "", "")
             intLocalErrLine = 390
-            Call DllDXgetInfoFile(handle, measChNum, mathChNum, validNum, blockNum, rate_Renamed, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, ch_32.Value, crcStatus, alarmNum, extChNum)
+            Call DllDXgetInfoFile(handle, measChNum, mathChNum, validNum, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, ch_32.Value, crcStatus, alarmNum, extChNum)
             intLocalErrLine = 400
             Dim ch_16 As New FixedLengthString(16)
             intLocalErrLine = 410
@@ -2476,7 +2476,7 @@ Module DllDXFileAccess
         Dim timeAdjust As Integer
         Dim startFactor As Integer
         Dim stopFactor As Integer
-        Dim sMaxMinAnz_Renamed As String
+        Dim sSign As String
         Dim dystartDataDateTime_Date As Date
         Dim iValidRead As Integer
 
@@ -2636,7 +2636,7 @@ Module DllDXFileAccess
                         If Left(dDatamin(j + 1, iChN), 1) = "-" Then
 
                             intLocalErrLine = 780
-                            sMaxMinAnz_Renamed = "-"
+                            sSign = "-"
                             intLocalErrLine = 790
                             ' Str gives "-1234" for a negative value, and Right(…, Len − 1)
                             ' drops the sign, leaving "1234".
@@ -2646,7 +2646,7 @@ Module DllDXFileAccess
                         Else
 
                             intLocalErrLine = 810
-                            sMaxMinAnz_Renamed = ""
+                            sSign = ""
                             intLocalErrLine = 820
                             ' Twenty leading zeros give enough digits on the left of the
                             ' separator. For example, 5 with 3 decimal places still ends up as
@@ -2668,7 +2668,7 @@ Module DllDXFileAccess
                         ' culture, so gl_sDecSeparator must be the separator that culture
                         ' reads. The net effect is raw ÷ 10^places; for example, 1234 with 2
                         ' places becomes 12.34.
-                        dDatamin(j + 1, iChN) = sMaxMinAnz_Renamed & sValue
+                        dDatamin(j + 1, iChN) = sSign & sValue
 
                         intLocalErrLine = 870
                         ' The max column goes through the same sign, padding and separator
@@ -2676,14 +2676,14 @@ Module DllDXFileAccess
                         If Left(dDatamax(j + 1, iChN), 1) = "-" Then
 
                             intLocalErrLine = 880
-                            sMaxMinAnz_Renamed = "-"
+                            sSign = "-"
                             intLocalErrLine = 890
                             sValue = "00000000000000000000" & Trim(Right(Str(dDatamax(j + 1, iChN)), Len(Str(dDatamax(j + 1, iChN))) - 1))
 
                             intLocalErrLine = 900
                         Else
                             intLocalErrLine = 910
-                            sMaxMinAnz_Renamed = ""
+                            sSign = ""
                             intLocalErrLine = 920
                             sValue = "00000000000000000000" & Trim(Str(dDatamax(j + 1, iChN)))
                             intLocalErrLine = 930
@@ -2694,7 +2694,7 @@ Module DllDXFileAccess
                         sValue = fkt_TrimNull(sValue)
 
                         intLocalErrLine = 960
-                        dDatamax(j + 1, iChN) = sMaxMinAnz_Renamed & sValue
+                        dDatamax(j + 1, iChN) = sSign & sValue
 
                         intLocalErrLine = 970
                     End If
@@ -2742,7 +2742,7 @@ Module DllDXFileAccess
         Dim sEndTime As String
         Dim sStartTimeEasy As String
         Dim sEndTimeEasy As String
-        Dim SampleRate_Renamed As String
+        Dim sSampleRate As String
         Dim sTimeCorrect As String
         Dim sTriggerDateTime As String
         Dim sTriggerDate As String
@@ -2808,7 +2808,7 @@ Module DllDXFileAccess
         intLocalErrLine = 170
         sEndTimeEasy = ""
         intLocalErrLine = 180
-        SampleRate_Renamed = ""
+        sSampleRate = ""
         intLocalErrLine = 190
         sTimeCorrect = ""
         intLocalErrLine = 200
@@ -2869,7 +2869,7 @@ Module DllDXFileAccess
             If iRet <> DllDX_FILE_OK Then Throw New IO.IOException("DllDXopenReadFile returned " & CStr(iRet))
 
             intLocalErrLine = 520
-            Call DXGetInfo(iHandle, sFileName, crcStatus, sFileType, sDeviceType, sSerialNo, sFileMessage, lMeasChannelCount, lMathChannelCount, lExtChannelCount, lValidDataCount, sStartTime, sEndTime, SampleRate_Renamed, sTimeCorrect, sTriggerDateTime, sTriggerDate, sTriggerTime, lTriggerNo, lUserInfo, sStartUser, sStopUser, sStartedBy, sStoppedBy, sStartingCond, sDividingCond, lGroupNum, lChInGrpNum, sGroupName, lAlarmNum, lEventNum, lBlockNum, lAlarmON, lAlarmLevels, lBatchFlag, sBatchApplication, sBatchSupervisor, sBatchManager, sBatchName, lBatchNo, sBatchCommentUser, sBatchCommentTime, sBatchComment1, sBatchComment2, sBatchComment3, sStartTimeEasy, sEndTimeEasy)
+            Call DXGetInfo(iHandle, sFileName, crcStatus, sFileType, sDeviceType, sSerialNo, sFileMessage, lMeasChannelCount, lMathChannelCount, lExtChannelCount, lValidDataCount, sStartTime, sEndTime, sSampleRate, sTimeCorrect, sTriggerDateTime, sTriggerDate, sTriggerTime, lTriggerNo, lUserInfo, sStartUser, sStopUser, sStartedBy, sStoppedBy, sStartingCond, sDividingCond, lGroupNum, lChInGrpNum, sGroupName, lAlarmNum, lEventNum, lBlockNum, lAlarmON, lAlarmLevels, lBatchFlag, sBatchApplication, sBatchSupervisor, sBatchManager, sBatchName, lBatchNo, sBatchCommentUser, sBatchCommentTime, sBatchComment1, sBatchComment2, sBatchComment3, sStartTimeEasy, sEndTimeEasy)
 
             intLocalErrLine = 530
             Call DXcloseReadFile(iHandle)
@@ -2921,7 +2921,7 @@ Module DllDXFileAccess
             intLocalErrLine = 700
             objListItems.Add("Event Num.: " & vbTab & lEventNum.ToString)
             intLocalErrLine = 710
-            objListItems.Add("Sampling Int.: " & vbTab & SampleRate_Renamed)
+            objListItems.Add("Sampling Int.: " & vbTab & sSampleRate)
             intLocalErrLine = 720
             objListItems.Add("Time Correct.: " & vbTab & sTimeCorrect)
             intLocalErrLine = 730
@@ -3002,7 +3002,7 @@ Module DllDXFileAccess
                 {"lAlarmNum", lAlarmNum.ToString},
                 {"alarmLevels", lAlarmLevels.ToString},
                 {"lEventNum", lEventNum.ToString},
-                {"sSampleRate", SampleRate_Renamed},
+                {"sSampleRate", sSampleRate},
                 {"sTimeCorrect", sTimeCorrect},
                 {"sTriggerTime", sTriggerTime},
                 {"lTriggerNo", lTriggerNo.ToString},
