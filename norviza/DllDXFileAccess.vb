@@ -299,7 +299,7 @@ Module DllDXFileAccess
         Try
             intLocalErrLine = 30
 
-            Dim dy_i As Short
+            Dim dy_iChannelNo As Short
             Dim dy_sChannelName As String
 
             Dim dy_iChannelType As Integer
@@ -413,14 +413,14 @@ Module DllDXFileAccess
                         dy_sChannelName = fkt_StrFilter(sChId.Value, cNumbers & cLetters & cSigns, True)
 
                         intLocalErrLine = 490
-                        dy_i = Val(fkt_StrFilter(dy_sChannelName, cNumbers, True))
+                        dy_iChannelNo = Val(fkt_StrFilter(dy_sChannelName, cNumbers, True))
 
                         intLocalErrLine = 500
                         ' The list is appended to whatever the element already holds, so the
                         ' caller's array should start empty. A result looks like "1,2,5," with
                         ' a trailing comma. A new element starts as Nothing and stays Nothing
                         ' when no slot of that group has a channel.
-                        arGroupChannel(iGroup) &= dy_i & ","
+                        arGroupChannel(iGroup) &= dy_iChannelNo & ","
 
                         intLocalErrLine = 510
                     End If
@@ -1133,7 +1133,7 @@ Module DllDXFileAccess
     ''' </summary>
     Friend Function DXGetFileElements(ByVal lhandle As Long, ByVal sFileName As String) As Array
 
-        Dim arProgressValues(,) As String
+        Dim arTagValues(,) As String
         Dim handle As Integer
 
         Dim intLocalErrLine As Integer = 10
@@ -1390,7 +1390,7 @@ Module DllDXFileAccess
             intLocalErrLine = 1100
             ' Each row is {tag name, value}. Row positions are fixed by this literal, so
             ' inserting a row shifts every later index.
-            arProgressValues = {
+            arTagValues = {
                 {"ti_O", ti_O},
                 {"ti_B", ti_B},
                 {"ti_C", ti_C},
@@ -1459,11 +1459,11 @@ Module DllDXFileAccess
             intLocalErrLine = 1140
             ' On failure only two rows come back, so a caller cannot assume the full tag list
             ' or fixed row indexes.
-            arProgressValues = {{"ti_O", ti_O}, {"ti_B", ti_B}}
+            arTagValues = {{"ti_O", ti_O}, {"ti_B", ti_B}}
             intLocalErrLine = 1150
         End Try
         intLocalErrLine = 1160
-        Return arProgressValues
+        Return arTagValues
     End Function
 
     ''' <summary>
@@ -2285,7 +2285,7 @@ Module DllDXFileAccess
         Dim iLogMax As Integer
         Dim iYAxis As Integer
         Dim ilinScl As Integer
-        Dim dy_iChannelNo As Integer
+        Dim dy_iChannelCount As Integer
         Try
             intLocalErrLine = 80
             intLocalErrLine = 90
@@ -2340,9 +2340,9 @@ Module DllDXFileAccess
             Dim iExtChannels As Integer = IIf(extChNum >= 0, extChNum, 0)
             intLocalErrLine = 420
             intLocalErrLine = 430
-            dy_iChannelNo = iMeasChannels + iMathChannels + iExtChannels
+            dy_iChannelCount = iMeasChannels + iMathChannels + iExtChannels
             intLocalErrLine = 440
-            For i As Integer = 0 To dy_iChannelNo - 1
+            For i As Integer = 0 To dy_iChannelCount - 1
 
                 intLocalErrLine = 450
                 acls = New cls_ListChannelInfo
@@ -2876,7 +2876,7 @@ Module DllDXFileAccess
 
             intLocalErrLine = 540
 
-            Dim arProgressValues(,) As String
+            Dim arInfoValues(,) As String
             Dim objListItems As ListBox.ObjectCollection
             objListItems = obj_lstview.Items
 
@@ -2986,7 +2986,7 @@ Module DllDXFileAccess
             intLocalErrLine = 990
             ' Keys are the names of the values. blockNum and alarmLevels are keyed without the
             ' l prefix their variables have.
-            arProgressValues = {
+            arInfoValues = {
                 {"sFileType", sFileType},
                 {"sDeviceType", sDeviceType},
                 {"sSerialNo", sSerialNo},
@@ -3025,7 +3025,7 @@ Module DllDXFileAccess
                 {"sBatchComment3", sBatchComment3}}
 
             intLocalErrLine = 1000
-            Return arProgressValues
+            Return arInfoValues
         Catch ex As Exception
             intLocalErrLine = 1020
             If iHandle = 0 Then
