@@ -487,7 +487,7 @@ Module DllDXFileAccess
             ' *****************************************************
             intLocalErrLine = 140
             intLocalErrLine = 150
-            Dim ch_32 As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
+            Dim tHardName As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
             Dim crcStatus As Integer
 
             Dim blockNum As Integer
@@ -564,14 +564,14 @@ Module DllDXFileAccess
             Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(endDataTime, end125ms, dystartDataTime_Time, 0, timeAdjust, tiDateStr, tiTimeStr, sEndTimeEasy, sEndTime, "", 0)
             intLocalErrLine = 430
 
-            Call DllDXgetInfoFile(handle, lMeasChannelCount, lMathChannelCount, lValidDataCount, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, ch_32.Value, crcStatus, alarmNum, lExtChannelCount)
+            Call DllDXgetInfoFile(handle, lMeasChannelCount, lMathChannelCount, lValidDataCount, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, tHardName.Value, crcStatus, alarmNum, lExtChannelCount)
             intLocalErrLine = 440
             ' A negative extended-channel count is reported as 0, so callers can add it to the
             ' measured and math counts.
             lExtChannelCount = IIf(lExtChannelCount >= 0, lExtChannelCount, 0)
             intLocalErrLine = 450
 
-            Dim ch_16 As New FixedLengthString(16)
+            Dim tSerialNo As New FixedLengthString(16)
 
             intLocalErrLine = 460
             intLocalErrLine = 470
@@ -621,7 +621,7 @@ Module DllDXFileAccess
             ' timeAdjust, startFactor and endFactor are overwritten by this call. "Time
             ' Correct." and the start/stop texts below use these values, while the start and
             ' end times above were converted with the connection-info timeAdjust.
-            Call DllDXgetInfo2File(handle, fileType, ch_16.Value, lastNoBefore, lastNoAfter, lastNoLocal, convertDone, sComment32.Value, timeAdjust, startFactor, endFactor, lUserInfo, startFlag, tStartUser.Value, stopFlag, tStopUser.Value, lBatchFlag, tBatchApplication.Value, tBatchSupervisor.Value, tBatchManager.Value, tBatchName.Value, batchNo, tBtCmmntUser.Value, tBtCmmntTime, tBtCmmntTime125ms, tBtComment1.Value, tBtComment2.Value, tBtComment3.Value, tagEnabled, logDigit, circleTime, circleMilSec)
+            Call DllDXgetInfo2File(handle, fileType, tSerialNo.Value, lastNoBefore, lastNoAfter, lastNoLocal, convertDone, sComment32.Value, timeAdjust, startFactor, endFactor, lUserInfo, startFlag, tStartUser.Value, stopFlag, tStopUser.Value, lBatchFlag, tBatchApplication.Value, tBatchSupervisor.Value, tBatchManager.Value, tBatchName.Value, batchNo, tBtCmmntUser.Value, tBtCmmntTime, tBtCmmntTime125ms, tBtComment1.Value, tBtComment2.Value, tBtComment3.Value, tagEnabled, logDigit, circleTime, circleMilSec)
 
             intLocalErrLine = 740
             Call DllDXgetGroupNumFile(handle, groupNum, chNumInGrp)
@@ -635,10 +635,10 @@ Module DllDXFileAccess
             intLocalErrLine = 770
             ' Unlike the serial number on the next step, the device type is filtered but not
             ' trimmed.
-            sDeviceType = fkt_StrFilter(ch_32.Value, cNumbers & cLetters & cSigns, True)
+            sDeviceType = fkt_StrFilter(tHardName.Value, cNumbers & cLetters & cSigns, True)
 
             intLocalErrLine = 780
-            sSerialNo = Trim(fkt_StrFilter(ch_16.Value, cNumbers & cLetters & cSigns, True))
+            sSerialNo = Trim(fkt_StrFilter(tSerialNo.Value, cNumbers & cLetters & cSigns, True))
 
             intLocalErrLine = 790
             sFileMessage = fkt_StrFilter(sComment32.Value, cNumbers & cLetters & cSigns, True)
@@ -1168,7 +1168,7 @@ Module DllDXFileAccess
             intLocalErrLine = 240
             intLocalErrLine = 250
             intLocalErrLine = 260
-            Dim ch_32 As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
+            Dim tHardName As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
 
             Dim measChNum As Integer
             Dim mathChNum As Integer
@@ -1246,9 +1246,9 @@ Module DllDXFileAccess
             intLocalErrLine = 380
             Call DisplayTime(endDataTime, end125ms, sEndTime, "", "", "", "")
             intLocalErrLine = 390
-            Call DllDXgetInfoFile(handle, measChNum, mathChNum, validNum, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, ch_32.Value, crcStatus, alarmNum, extChNum)
+            Call DllDXgetInfoFile(handle, measChNum, mathChNum, validNum, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, tHardName.Value, crcStatus, alarmNum, extChNum)
             intLocalErrLine = 400
-            Dim ch_16 As New FixedLengthString(16)
+            Dim tSerialNo As New FixedLengthString(16)
             intLocalErrLine = 410
             intLocalErrLine = 420
             intLocalErrLine = 430
@@ -1285,13 +1285,13 @@ Module DllDXFileAccess
             intLocalErrLine = 630
             intLocalErrLine = 640
             intLocalErrLine = 650
-            Call DllDXgetInfo2File(handle, fileType, ch_16.Value, lastNoBefore, lastNoAfter, lastNoLocal, convertDone, sComment32.Value, timeAdjust, startFactor, stopFactor, userInfo, startFlag, tStartUser.Value, stopFlag, tStopUser.Value, batchFlag, tBatchApplication.Value, tBatchSupervisor.Value, tBatchManager.Value, tBatchName.Value, batchNo, tBtCmmntUser.Value, tBtCmmntTime, tBtCmmntTime125ms, tBtComment1.Value, tBtComment2.Value, tBtComment3.Value, tagEnabled, logDigit, circleTime, circleMilSec)
+            Call DllDXgetInfo2File(handle, fileType, tSerialNo.Value, lastNoBefore, lastNoAfter, lastNoLocal, convertDone, sComment32.Value, timeAdjust, startFactor, stopFactor, userInfo, startFlag, tStartUser.Value, stopFlag, tStopUser.Value, batchFlag, tBatchApplication.Value, tBatchSupervisor.Value, tBatchManager.Value, tBatchName.Value, batchNo, tBtCmmntUser.Value, tBtCmmntTime, tBtCmmntTime125ms, tBtComment1.Value, tBtComment2.Value, tBtComment3.Value, tagEnabled, logDigit, circleTime, circleMilSec)
             intLocalErrLine = 660
             ' cNumbersSigns has no space, so spaces disappear from these tag values; for
             ' example, "AB 12" becomes "AB12".
             ti_F = Trim(fkt_StrFilter(sComment32.Value, cNumbers & cLetters & cNumbersSigns, True))
             intLocalErrLine = 670
-            ti_S = Trim(fkt_StrFilter(ch_16.Value, cNumbers & cLetters & cNumbersSigns, True))
+            ti_S = Trim(fkt_StrFilter(tSerialNo.Value, cNumbers & cLetters & cNumbersSigns, True))
             intLocalErrLine = 680
             ' Group names are read for indexes 0 to 3 without checking the group count.
             ti_1 = DXGetGroupInfo(handle, 0, groupChannelNum)
@@ -1304,7 +1304,7 @@ Module DllDXFileAccess
             intLocalErrLine = 720
             ' The device tag is filtered with cSigns and so keeps its spaces, unlike the other
             ' text tags.
-            ti_R = fkt_StrFilter(ch_32.Value, cNumbers & cLetters & cSigns, True)
+            ti_R = fkt_StrFilter(tHardName.Value, cNumbers & cLetters & cSigns, True)
             intLocalErrLine = 730
             intLocalErrLine = 740
             intLocalErrLine = 750
@@ -1638,7 +1638,7 @@ Module DllDXFileAccess
         Dim alarmLevels As Integer
         Dim crcStatus As Integer
 
-        Dim ch_32 As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
+        Dim tHardName As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
         Dim sTimeStr As String = ""
         Dim sTimeEasyStr As String = ""
 
@@ -1679,7 +1679,7 @@ Module DllDXFileAccess
         Dim sStartTimeWithMsec As String
         Dim dystartDataDateTime_Date As Date
 
-        Call DllDXgetInfoFile(handle, measChNum, mathChNum, iValidNum, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, ch_32.Value, crcStatus, alarmNum, extChNum)
+        Call DllDXgetInfoFile(handle, measChNum, mathChNum, iValidNum, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, tHardName.Value, crcStatus, alarmNum, extChNum)
         iAlarmCount = alarmNum
 
         Call DllDXgetFileCnctInfoHandle(handle, fileId, startDataNo, endDataNo, startDataTime, start125ms, endDataTime, end125ms, timeAdjust, startFactor, stopFactor)
@@ -1969,7 +1969,7 @@ Module DllDXFileAccess
         intLocalErrLine = 260
         intLocalErrLine = 270
         intLocalErrLine = 280
-        Dim ch_32 As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
+        Dim tHardName As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
         intLocalErrLine = 290
 
         Dim iEventNum As Integer
@@ -2009,7 +2009,7 @@ Module DllDXFileAccess
             intLocalErrLine = 440
             Call DllDXgetInfoFile(iHandle, measChNum, mathChNum, validNum, blockNum, rate, rate125ms,
                                   triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels,
-                                  eventNum, ch_32.Value, crcStatus, alarmNum, extChNum)
+                                  eventNum, tHardName.Value, crcStatus, alarmNum, extChNum)
             intLocalErrLine = 450
             iEventNum = eventNum
             intLocalErrLine = 460
@@ -2325,10 +2325,10 @@ Module DllDXFileAccess
             intLocalErrLine = 350
             intLocalErrLine = 360
             intLocalErrLine = 370
-            Dim ch_32 As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
+            Dim tHardName As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
             intLocalErrLine = 380
 
-            Call DllDXgetInfoFile(iHandle, measChNum, mathChNum, validNum, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, ch_32.Value, DLLGXFileAccess.crcStatus, DLLGXFileAccess.alarmNum, extChNum)
+            Call DllDXgetInfoFile(iHandle, measChNum, mathChNum, validNum, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, tHardName.Value, DLLGXFileAccess.crcStatus, DLLGXFileAccess.alarmNum, extChNum)
 
             intLocalErrLine = 390
             Dim iMeasChannels As Integer = measChNum
@@ -3242,7 +3242,7 @@ Module DllDXFileAccess
         Dim alarmON As Integer
         Dim alarmLevels As Integer
         Dim crcStatus As Integer
-        Dim ch_32 As FixedLengthString
+        Dim tHardName As FixedLengthString
 
         Dim intLocalErrLine As Integer = 10
         sb_errorInfo = New StringBuilder
@@ -3278,7 +3278,7 @@ Module DllDXFileAccess
         intLocalErrLine = 280
         intLocalErrLine = 290
         intLocalErrLine = 300
-        ch_32 = New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
+        tHardName = New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
         intLocalErrLine = 310
 
         Dim bEventFile As Boolean
@@ -3370,7 +3370,7 @@ Module DllDXFileAccess
             intLocalErrLine = 660
             Call DllDXgetFileCnctInfoHandle(handle, fileId, startDataNo, endDataNo, startDataTime, start125ms, endDataTime, end125ms, timeAdjust, startFactor, stopFactor)
             intLocalErrLine = 670
-            Call DllDXgetInfoFile(handle, measChNum, mathChNum, validNum, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, ch_32.Value, crcStatus, alarmNum, extChNum)
+            Call DllDXgetInfoFile(handle, measChNum, mathChNum, validNum, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, tHardName.Value, crcStatus, alarmNum, extChNum)
             intLocalErrLine = 680
             iValidNum = validNum
             intLocalErrLine = 690
