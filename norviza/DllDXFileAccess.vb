@@ -52,10 +52,6 @@ Module DllDXFileAccess
 
     ' Alarm Definition
     Friend Const DllDX_FILE_ALARM_OFF As Short = 0              '; Alarm OFF
-    ''' <summary>
-    ''' Same numbering as the Select Case blocks in DXGetAlarmInfo and DXGetAlarmInfoEx, which
-    ''' use literals. Changing a value here does not change their text.
-    ''' </summary>
     Friend Const DllDX_FILE_ALARM_HIGH As Short = 1             '; Absolute value High
     Friend Const DllDX_FILE_ALARM_LOW As Short = 2              '; Absolute value LOW
     Friend Const DllDX_FILE_ALARM_DHIGH As Short = 3            '; Difference High
@@ -185,7 +181,7 @@ Module DllDXFileAccess
     ''' extChNum can come back negative, and callers clamp it to 0 before adding it to the
     ''' channel total.
     ''' </summary>
-    Friend Declare Function DllDXgetInfoFile Lib "DllDXFileAccess32.dll" Alias "DllDXgetInfoFile" (ByVal handle As Integer, ByRef measChNum As Integer, ByRef mathChNum As Integer, ByRef validNum As Integer, ByRef blockNum As Integer, ByRef rate_Renamed As Integer, ByRef rate125ms As Integer, ByRef triggerNo As Integer, ByRef triggerTime As Integer, ByRef trigTime125ms As Integer, ByRef alarmON As Integer, ByRef alarmLevels As Integer, ByRef eventNum As Integer, ByVal hardName As String, ByRef crcStatus As Integer, ByRef alarmNum As Integer, ByRef extChNum As Integer) As Integer
+    Friend Declare Function DllDXgetInfoFile Lib "DllDXFileAccess32.dll" Alias "DllDXgetInfoFile" (ByVal handle As Integer, ByRef measChNum As Integer, ByRef mathChNum As Integer, ByRef validNum As Integer, ByRef blockNum As Integer, ByRef rate As Integer, ByRef rate125ms As Integer, ByRef triggerNo As Integer, ByRef triggerTime As Integer, ByRef trigTime125ms As Integer, ByRef alarmON As Integer, ByRef alarmLevels As Integer, ByRef eventNum As Integer, ByVal hardName As String, ByRef crcStatus As Integer, ByRef alarmNum As Integer, ByRef extChNum As Integer) As Integer
     Friend Declare Function DllDXgetInfo2File Lib "DllDXFileAccess32.dll" Alias "DllDXgetInfo2File" (ByVal handle As Integer, ByRef fileType As Short, ByVal serialNo As String, ByRef preLastNo As Integer, ByRef thisLastNo As Integer, ByRef localLastNo As Integer, ByRef convertFlag As Integer, ByVal comment As String, ByRef timeChange As Integer, ByRef startFactor As Integer, ByRef stopFactor As Integer, ByRef userInfo As Integer, ByRef startFlag As Integer, ByVal startUser As String, ByRef stopFlag As Integer, ByVal stopUser As String, ByRef batchFlag As Integer, ByVal application As String, ByVal supervisor As String, ByVal manager As String, ByVal batchName As String, ByRef batchNo As Integer, ByVal btCmmntUser As String, ByRef btCmmntTime As Integer, ByRef btCmmntTime125ms As Integer, ByVal btComment1 As String, ByVal btComment2 As String, ByVal btComment3 As String, ByRef tagFlag As Integer, ByRef logDigit As Integer, ByRef circleTime As Integer, ByRef circleTime125ms As Integer) As Integer
     Friend Declare Function DllDXgetChDataInfoFile Lib "DllDXFileAccess32.dll" Alias "DllDXgetChDataInfoFile" (ByVal handle As Integer, ByVal chIndx As Integer, ByRef chType As Integer, ByRef dataType As Integer, ByVal ChId As String, ByVal tag As String, ByVal TagID As String, ByVal Unit As String, ByRef decPnt As Integer) As Integer
     Friend Declare Function DllDXgetChDataInfo2File Lib "DllDXFileAccess32.dll" Alias "DllDXgetChDataInfo2File" (ByVal handle As Integer, ByVal chIndx As Integer, ByRef chType As Integer, ByRef dataType As Integer, ByVal ChId As String, ByVal tag As String, ByVal TagID As String, ByVal Unit As String, ByRef decPnt As Integer, ByRef min As Double, ByRef max As Double, ByRef Color As Integer, ByRef yAxis As Integer, ByRef linScl As Integer, ByRef logMin As Integer, ByRef logMax As Integer) As Integer
@@ -218,9 +214,6 @@ Module DllDXFileAccess
     ''' and callers handle it separately.
     ''' </summary>
     Friend Declare Sub DllDXtoDateTime Lib "DllDXFileAccess32.dll" Alias "DllDXtoDateTime" (ByVal time As Integer, ByRef pYear As Integer, ByRef pMonth As Integer, ByRef pDay As Integer, ByRef pHour As Integer, ByRef pMinute As Integer, ByRef pSecond As Integer)
-
-    Friend Sub sub_DXClearValues()
-    End Sub
 
     ''' <summary>
     ''' Closes a handle opened with DllDXopenReadFile. A handle of 0 or less makes no native
@@ -288,8 +281,7 @@ Module DllDXFileAccess
             dy_sbErrorInfo.Append(ex.ToString).AppendLine()
             intLocalErrLine = 270
             clsLog.Eventlog(dy_sbErrorInfo, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
-            ' 1 is the same value as DllDX_FILE_ERROR.
-            DXcloseReadFile = 1
+            DXcloseReadFile = DllDX_FILE_ERROR
         End Try
     End Function
 
@@ -307,7 +299,7 @@ Module DllDXFileAccess
         Try
             intLocalErrLine = 30
 
-            Dim dy_i As Short
+            Dim dy_iChannelNo As Short
             Dim dy_sChannelName As String
 
             Dim dy_iChannelType As Integer
@@ -348,9 +340,6 @@ Module DllDXFileAccess
 
             'Group
             Dim dy_iGroupChannels As Integer
-            Dim dy_iGroup As Integer
-            Dim dy_iChannel As Integer
-            Dim iGroupChannel As Integer
             Dim chNo As Integer
 
             intLocalErrLine = 170
@@ -401,23 +390,20 @@ Module DllDXFileAccess
                 intLocalErrLine = 410
                 arGroupChannelCount(iGroup) = dy_iGroupChannels
 
-                dy_iGroup = iGroup
                 intLocalErrLine = 420
                 ' Each group is probed for 10 channel slots, whatever dy_iGroupChannels says.
                 ' A slot counts only when the library returns a channel index of 0 or more.
                 For iChannel As Integer = 0 To 9
 
                     intLocalErrLine = 430
-                    dy_iChannel = iChannel
                     intLocalErrLine = 440
-                    Call DllDXgetGroupChInfoFile(handle, dy_iGroup, dy_iChannel, chNo, show, min, max, minPos, maxPos, tripASw, tripBSw, tripA, tripB, Color, yaxisShow, yAxis)
+                    Call DllDXgetGroupChInfoFile(handle, iGroup, iChannel, chNo, show, min, max, minPos, maxPos, tripASw, tripBSw, tripA, tripB, Color, yaxisShow, yAxis)
                     intLocalErrLine = 450
                     If chNo >= 0 Then
 
                         intLocalErrLine = 460
-                        iGroupChannel = chNo
                         intLocalErrLine = 470
-                        Call DllDXgetChDataInfoFile(handle, iGroupChannel, dy_iChannelType, dy_iChannelDataType, sChId.Value, sTag.Value, sTagID.Value, sUnit.Value, deciPos)
+                        Call DllDXgetChDataInfoFile(handle, chNo, dy_iChannelType, dy_iChannelDataType, sChId.Value, sTag.Value, sTagID.Value, sUnit.Value, deciPos)
 
                         intLocalErrLine = 480
                         ' Keeps letters, digits and cSigns characters of the channel ID. The
@@ -427,14 +413,14 @@ Module DllDXFileAccess
                         dy_sChannelName = fkt_StrFilter(sChId.Value, cNumbers & cLetters & cSigns, True)
 
                         intLocalErrLine = 490
-                        dy_i = Val(fkt_StrFilter(dy_sChannelName, cNumbers, True))
+                        dy_iChannelNo = Val(fkt_StrFilter(dy_sChannelName, cNumbers, True))
 
                         intLocalErrLine = 500
                         ' The list is appended to whatever the element already holds, so the
                         ' caller's array should start empty. A result looks like "1,2,5," with
                         ' a trailing comma. A new element starts as Nothing and stays Nothing
                         ' when no slot of that group has a channel.
-                        arGroupChannel(iGroup) &= dy_i & ","
+                        arGroupChannel(iGroup) &= dy_iChannelNo & ","
 
                         intLocalErrLine = 510
                     End If
@@ -501,7 +487,7 @@ Module DllDXFileAccess
             ' *****************************************************
             intLocalErrLine = 140
             intLocalErrLine = 150
-            Dim ch_32 As New FixedLengthString(32)
+            Dim tHardName As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
             Dim crcStatus As Integer
 
             Dim blockNum As Integer
@@ -578,21 +564,21 @@ Module DllDXFileAccess
             Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(endDataTime, end125ms, dystartDataTime_Time, 0, timeAdjust, tiDateStr, tiTimeStr, sEndTimeEasy, sEndTime, "", 0)
             intLocalErrLine = 430
 
-            Call DllDXgetInfoFile(handle, lMeasChannelCount, lMathChannelCount, lValidDataCount, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, ch_32.Value, crcStatus, alarmNum, lExtChannelCount)
+            Call DllDXgetInfoFile(handle, lMeasChannelCount, lMathChannelCount, lValidDataCount, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, tHardName.Value, crcStatus, alarmNum, lExtChannelCount)
             intLocalErrLine = 440
             ' A negative extended-channel count is reported as 0, so callers can add it to the
             ' measured and math counts.
             lExtChannelCount = IIf(lExtChannelCount >= 0, lExtChannelCount, 0)
             intLocalErrLine = 450
 
-            Dim ch_16 As New FixedLengthString(16)
+            Dim tSerialNo As New FixedLengthString(16)
 
             intLocalErrLine = 460
             intLocalErrLine = 470
             intLocalErrLine = 480
             intLocalErrLine = 490
             intLocalErrLine = 500
-            Dim sComment32 As New FixedLengthString(32)
+            Dim sComment32 As New FixedLengthString(DllDX_FILE_COMMENT_NUM)
             intLocalErrLine = 510
             intLocalErrLine = 520
             Dim tStartUser As New FixedLengthString(DllDX_FILE_NAME_NUM)
@@ -635,7 +621,7 @@ Module DllDXFileAccess
             ' timeAdjust, startFactor and endFactor are overwritten by this call. "Time
             ' Correct." and the start/stop texts below use these values, while the start and
             ' end times above were converted with the connection-info timeAdjust.
-            Call DllDXgetInfo2File(handle, fileType, ch_16.Value, lastNoBefore, lastNoAfter, lastNoLocal, convertDone, sComment32.Value, timeAdjust, startFactor, endFactor, lUserInfo, startFlag, tStartUser.Value, stopFlag, tStopUser.Value, lBatchFlag, tBatchApplication.Value, tBatchSupervisor.Value, tBatchManager.Value, tBatchName.Value, batchNo, tBtCmmntUser.Value, tBtCmmntTime, tBtCmmntTime125ms, tBtComment1.Value, tBtComment2.Value, tBtComment3.Value, tagEnabled, logDigit, circleTime, circleMilSec)
+            Call DllDXgetInfo2File(handle, fileType, tSerialNo.Value, lastNoBefore, lastNoAfter, lastNoLocal, convertDone, sComment32.Value, timeAdjust, startFactor, endFactor, lUserInfo, startFlag, tStartUser.Value, stopFlag, tStopUser.Value, lBatchFlag, tBatchApplication.Value, tBatchSupervisor.Value, tBatchManager.Value, tBatchName.Value, batchNo, tBtCmmntUser.Value, tBtCmmntTime, tBtCmmntTime125ms, tBtComment1.Value, tBtComment2.Value, tBtComment3.Value, tagEnabled, logDigit, circleTime, circleMilSec)
 
             intLocalErrLine = 740
             Call DllDXgetGroupNumFile(handle, groupNum, chNumInGrp)
@@ -649,10 +635,10 @@ Module DllDXFileAccess
             intLocalErrLine = 770
             ' Unlike the serial number on the next step, the device type is filtered but not
             ' trimmed.
-            sDeviceType = fkt_StrFilter(ch_32.Value, cNumbers & cLetters & cSigns, True)
+            sDeviceType = fkt_StrFilter(tHardName.Value, cNumbers & cLetters & cSigns, True)
 
             intLocalErrLine = 780
-            sSerialNo = Trim(fkt_StrFilter(ch_16.Value, cNumbers & cLetters & cSigns, True))
+            sSerialNo = Trim(fkt_StrFilter(tSerialNo.Value, cNumbers & cLetters & cSigns, True))
 
             intLocalErrLine = 790
             sFileMessage = fkt_StrFilter(sComment32.Value, cNumbers & cLetters & cSigns, True)
@@ -804,38 +790,36 @@ Module DllDXFileAccess
             intLocalErrLine = 40
             iRet = DllDXgetTypeFile(sFileName)
             intLocalErrLine = 50
-            ' These literals mirror the DllDX_FILE_* type constants (16, 17, 18, 32, 48, 49,
-            ' 64, 65) and must be kept in step with them by hand.
             Select Case iRet
-                Case 16
+                Case DllDX_FILE_DARWIN16
                     DXgetTypeFile = "DARWIN16 file"
                     bEventfile = True
                     intLocalErrLine = 60
-                Case 17
+                Case DllDX_FILE_DARWIN32
                     DXgetTypeFile = "DARWIN32 file"
                     bEventfile = True
                     intLocalErrLine = 70
-                Case 18
+                Case DllDX_FILE_DAQ32_R2
                     DXgetTypeFile = "DAQ32 R2 file"
                     bEventfile = True
                     intLocalErrLine = 80
-                Case 32
+                Case DllDX_FILE_YOKOGAWA_DARWIN
                     DXgetTypeFile = "YOKOGAWA DARWIN file"
                     bEventfile = True
                     intLocalErrLine = 90
-                Case 48
+                Case DllDX_FILE_EVENT_DX
                     DXgetTypeFile = "Event file"
                     bEventfile = True
                     intLocalErrLine = 100
-                Case 49
+                Case DllDX_FILE_DISPLAY_DX
                     DXgetTypeFile = "Display File"
                     bEventfile = False
                     intLocalErrLine = 110
-                Case 64
+                Case DllDX_FILE_EVENT_DX_EXTCH
                     DXgetTypeFile = "Event file extended"
                     bEventfile = True
                     intLocalErrLine = 120
-                Case 65
+                Case DllDX_FILE_DISPLAY_DX_EXTCH
                     DXgetTypeFile = "Display file extended"
                     bEventfile = False
                     intLocalErrLine = 130
@@ -891,9 +875,7 @@ Module DllDXFileAccess
         ' throws FormatException out of this function.
         dtStartDate = Convert.ToDateTime(sDateTime)
 
-        Dim lTimeInSec As Integer
-        lTimeInSec = cls_convert.DateTimeToUnixTimestamp(dtStartDate)
-        DisplayTime = lTimeInSec
+        DisplayTime = cls_convert.DateTimeToUnixTimestamp(dtStartDate)
 
     End Function
 
@@ -939,7 +921,6 @@ Module DllDXFileAccess
                         dy_intLocalErrLine = 110
                         fkt_StrFilter &= Mid(sText, Start, 1)
                         dy_intLocalErrLine = 120
-                        fkt_StrFilter = fkt_StrFilter
 
                         dy_intLocalErrLine = 130
                     End If
@@ -1152,7 +1133,7 @@ Module DllDXFileAccess
     ''' </summary>
     Friend Function DXGetFileElements(ByVal lhandle As Long, ByVal sFileName As String) As Array
 
-        Dim arProgressValues(,) As String
+        Dim arTagValues(,) As String
         Dim handle As Integer
 
         Dim intLocalErrLine As Integer = 10
@@ -1187,13 +1168,13 @@ Module DllDXFileAccess
             intLocalErrLine = 240
             intLocalErrLine = 250
             intLocalErrLine = 260
-            Dim ch_32 As New FixedLengthString(32)
+            Dim tHardName As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
 
             Dim measChNum As Integer
             Dim mathChNum As Integer
             Dim validNum As Integer
             Dim blockNum As Integer
-            Dim rate_Renamed As Integer
+            Dim rate As Integer
             Dim rate125ms As Integer
             Dim triggerNo As Integer
             Dim triggerTime As Integer
@@ -1265,16 +1246,16 @@ Module DllDXFileAccess
             intLocalErrLine = 380
             Call DisplayTime(endDataTime, end125ms, sEndTime, "", "", "", "")
             intLocalErrLine = 390
-            Call DllDXgetInfoFile(handle, measChNum, mathChNum, validNum, blockNum, rate_Renamed, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, ch_32.Value, crcStatus, alarmNum, extChNum)
+            Call DllDXgetInfoFile(handle, measChNum, mathChNum, validNum, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, tHardName.Value, crcStatus, alarmNum, extChNum)
             intLocalErrLine = 400
-            Dim ch_16 As New FixedLengthString(16)
+            Dim tSerialNo As New FixedLengthString(16)
             intLocalErrLine = 410
             intLocalErrLine = 420
             intLocalErrLine = 430
             intLocalErrLine = 440
             intLocalErrLine = 450
             intLocalErrLine = 460
-            Dim sComment32 As New FixedLengthString(32)
+            Dim sComment32 As New FixedLengthString(DllDX_FILE_COMMENT_NUM)
             intLocalErrLine = 470
             intLocalErrLine = 480
             intLocalErrLine = 490
@@ -1304,13 +1285,13 @@ Module DllDXFileAccess
             intLocalErrLine = 630
             intLocalErrLine = 640
             intLocalErrLine = 650
-            Call DllDXgetInfo2File(handle, fileType, ch_16.Value, lastNoBefore, lastNoAfter, lastNoLocal, convertDone, sComment32.Value, timeAdjust, startFactor, stopFactor, userInfo, startFlag, tStartUser.Value, stopFlag, tStopUser.Value, batchFlag, tBatchApplication.Value, tBatchSupervisor.Value, tBatchManager.Value, tBatchName.Value, batchNo, tBtCmmntUser.Value, tBtCmmntTime, tBtCmmntTime125ms, tBtComment1.Value, tBtComment2.Value, tBtComment3.Value, tagEnabled, logDigit, circleTime, circleMilSec)
+            Call DllDXgetInfo2File(handle, fileType, tSerialNo.Value, lastNoBefore, lastNoAfter, lastNoLocal, convertDone, sComment32.Value, timeAdjust, startFactor, stopFactor, userInfo, startFlag, tStartUser.Value, stopFlag, tStopUser.Value, batchFlag, tBatchApplication.Value, tBatchSupervisor.Value, tBatchManager.Value, tBatchName.Value, batchNo, tBtCmmntUser.Value, tBtCmmntTime, tBtCmmntTime125ms, tBtComment1.Value, tBtComment2.Value, tBtComment3.Value, tagEnabled, logDigit, circleTime, circleMilSec)
             intLocalErrLine = 660
             ' cNumbersSigns has no space, so spaces disappear from these tag values; for
             ' example, "AB 12" becomes "AB12".
             ti_F = Trim(fkt_StrFilter(sComment32.Value, cNumbers & cLetters & cNumbersSigns, True))
             intLocalErrLine = 670
-            ti_S = Trim(fkt_StrFilter(ch_16.Value, cNumbers & cLetters & cNumbersSigns, True))
+            ti_S = Trim(fkt_StrFilter(tSerialNo.Value, cNumbers & cLetters & cNumbersSigns, True))
             intLocalErrLine = 680
             ' Group names are read for indexes 0 to 3 without checking the group count.
             ti_1 = DXGetGroupInfo(handle, 0, groupChannelNum)
@@ -1323,7 +1304,7 @@ Module DllDXFileAccess
             intLocalErrLine = 720
             ' The device tag is filtered with cSigns and so keeps its spaces, unlike the other
             ' text tags.
-            ti_R = fkt_StrFilter(ch_32.Value, cNumbers & cLetters & cSigns, True)
+            ti_R = fkt_StrFilter(tHardName.Value, cNumbers & cLetters & cSigns, True)
             intLocalErrLine = 730
             intLocalErrLine = 740
             intLocalErrLine = 750
@@ -1409,7 +1390,7 @@ Module DllDXFileAccess
             intLocalErrLine = 1100
             ' Each row is {tag name, value}. Row positions are fixed by this literal, so
             ' inserting a row shifts every later index.
-            arProgressValues = {
+            arTagValues = {
                 {"ti_O", ti_O},
                 {"ti_B", ti_B},
                 {"ti_C", ti_C},
@@ -1478,11 +1459,11 @@ Module DllDXFileAccess
             intLocalErrLine = 1140
             ' On failure only two rows come back, so a caller cannot assume the full tag list
             ' or fixed row indexes.
-            arProgressValues = {{"ti_O", ti_O}, {"ti_B", ti_B}}
+            arTagValues = {{"ti_O", ti_O}, {"ti_B", ti_B}}
             intLocalErrLine = 1150
         End Try
         intLocalErrLine = 1160
-        Return arProgressValues
+        Return arTagValues
     End Function
 
     ''' <summary>
@@ -1571,31 +1552,31 @@ Module DllDXFileAccess
             lAlarmEndNo = 0
             intLocalErrLine = 310
             Select Case alarmType
-                Case 0
+                Case DllDX_FILE_ALARM_OFF
                     sAlarmType = "OFF"
                     intLocalErrLine = 320
-                Case 1
+                Case DllDX_FILE_ALARM_HIGH
                     sAlarmType = "Absolute value High"
                     intLocalErrLine = 330
-                Case 2
+                Case DllDX_FILE_ALARM_LOW
                     sAlarmType = "Absolute value Low"
                     intLocalErrLine = 340
-                Case 3
+                Case DllDX_FILE_ALARM_DHIGH
                     sAlarmType = "Difference High"
                     intLocalErrLine = 350
-                Case 4
+                Case DllDX_FILE_ALARM_DLOW
                     sAlarmType = "Difference Low"
                     intLocalErrLine = 360
-                Case 5
+                Case DllDX_FILE_ALARM_RHIGH
                     sAlarmType = "Rate of change High"
                     intLocalErrLine = 370
-                Case 6
+                Case DllDX_FILE_ALARM_RLOW
                     sAlarmType = "Rate of change Low"
                     intLocalErrLine = 380
-                Case 7
+                Case DllDX_FILE_ALARM_DELAY_H
                     sAlarmType = "Delay High"
                     intLocalErrLine = 390
-                Case 8
+                Case DllDX_FILE_ALARM_DELAY_L
                     sAlarmType = "Delay Low"
                     intLocalErrLine = 400
                 Case Else
@@ -1657,7 +1638,7 @@ Module DllDXFileAccess
         Dim alarmLevels As Integer
         Dim crcStatus As Integer
 
-        Dim ch_32 As New FixedLengthString(32)
+        Dim tHardName As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
         Dim sTimeStr As String = ""
         Dim sTimeEasyStr As String = ""
 
@@ -1698,7 +1679,7 @@ Module DllDXFileAccess
         Dim sStartTimeWithMsec As String
         Dim dystartDataDateTime_Date As Date
 
-        Call DllDXgetInfoFile(handle, measChNum, mathChNum, iValidNum, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, ch_32.Value, crcStatus, alarmNum, extChNum)
+        Call DllDXgetInfoFile(handle, measChNum, mathChNum, iValidNum, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, tHardName.Value, crcStatus, alarmNum, extChNum)
         iAlarmCount = alarmNum
 
         Call DllDXgetFileCnctInfoHandle(handle, fileId, startDataNo, endDataNo, startDataTime, start125ms, endDataTime, end125ms, timeAdjust, startFactor, stopFactor)
@@ -1737,31 +1718,31 @@ Module DllDXFileAccess
             acls.sAlarmStartDate = sStartDate
 
             Select Case alarmType
-                Case 0
+                Case DllDX_FILE_ALARM_OFF
                     SAlarmType = "OFF"
                     sAlarmTypeShort = "O"
-                Case 1
+                Case DllDX_FILE_ALARM_HIGH
                     SAlarmType = "Absolute value High"
                     sAlarmTypeShort = "H"
-                Case 2
+                Case DllDX_FILE_ALARM_LOW
                     SAlarmType = "Absolute value Low"
                     sAlarmTypeShort = "L"
-                Case 3
+                Case DllDX_FILE_ALARM_DHIGH
                     SAlarmType = "Difference High"
                     sAlarmTypeShort = "dH"
-                Case 4
+                Case DllDX_FILE_ALARM_DLOW
                     SAlarmType = "Difference Low"
                     sAlarmTypeShort = "dL"
-                Case 5
+                Case DllDX_FILE_ALARM_RHIGH
                     SAlarmType = "Rate of change High"
                     sAlarmTypeShort = "rH"
-                Case 6
+                Case DllDX_FILE_ALARM_RLOW
                     SAlarmType = "Rate of change Low"
                     sAlarmTypeShort = "rL"
-                Case 7
+                Case DllDX_FILE_ALARM_DELAY_H
                     SAlarmType = "Delay High"
                     sAlarmTypeShort = "tH"
-                Case 8
+                Case DllDX_FILE_ALARM_DELAY_L
                     SAlarmType = "Delay Low"
                     sAlarmTypeShort = "tL"
                 Case Else
@@ -1864,9 +1845,9 @@ Module DllDXFileAccess
             intLocalErrLine = 170
             intLocalErrLine = 180
             intLocalErrLine = 190
-            Dim eventStr_16 As New FixedLengthString(16)
+            Dim eventStr_16 As New FixedLengthString(DllDX_FILE_EVENT_BUF_NUM)
             intLocalErrLine = 200
-            Dim userName_16 As New FixedLengthString(16)
+            Dim userName_16 As New FixedLengthString(DllDX_FILE_NAME_NUM)
             intLocalErrLine = 210
 
             Call DllDXgetEventInfoFile(handle, EventNo, eventScanNo, eventDataTime, eventTime125, eventStr_16.Value, mssgNo, userInfo, userName_16.Value)
@@ -1988,7 +1969,7 @@ Module DllDXFileAccess
         intLocalErrLine = 260
         intLocalErrLine = 270
         intLocalErrLine = 280
-        Dim ch_32 As New FixedLengthString(32)
+        Dim tHardName As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
         intLocalErrLine = 290
 
         Dim iEventNum As Integer
@@ -2028,7 +2009,7 @@ Module DllDXFileAccess
             intLocalErrLine = 440
             Call DllDXgetInfoFile(iHandle, measChNum, mathChNum, validNum, blockNum, rate, rate125ms,
                                   triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels,
-                                  eventNum, ch_32.Value, crcStatus, alarmNum, extChNum)
+                                  eventNum, tHardName.Value, crcStatus, alarmNum, extChNum)
             intLocalErrLine = 450
             iEventNum = eventNum
             intLocalErrLine = 460
@@ -2278,7 +2259,6 @@ Module DllDXFileAccess
         intLocalErrLine = 60
         intLocalErrLine = 70
 
-        Dim dy_iChannel As Integer
         Dim dy_iChannelType As Integer
         Dim dy_iChannelDataType As Integer
         Dim iDecPoint As Integer
@@ -2305,7 +2285,7 @@ Module DllDXFileAccess
         Dim iLogMax As Integer
         Dim iYAxis As Integer
         Dim ilinScl As Integer
-        Dim dy_iChannelNo As Integer
+        Dim dy_iChannelCount As Integer
         Try
             intLocalErrLine = 80
             intLocalErrLine = 90
@@ -2345,10 +2325,10 @@ Module DllDXFileAccess
             intLocalErrLine = 350
             intLocalErrLine = 360
             intLocalErrLine = 370
-            Dim ch_32 As New FixedLengthString(32)
+            Dim tHardName As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
             intLocalErrLine = 380
 
-            Call DllDXgetInfoFile(iHandle, measChNum, mathChNum, validNum, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, ch_32.Value, DLLGXFileAccess.crcStatus, DLLGXFileAccess.alarmNum, extChNum)
+            Call DllDXgetInfoFile(iHandle, measChNum, mathChNum, validNum, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, tHardName.Value, DLLGXFileAccess.crcStatus, DLLGXFileAccess.alarmNum, extChNum)
 
             intLocalErrLine = 390
             Dim iMeasChannels As Integer = measChNum
@@ -2360,22 +2340,21 @@ Module DllDXFileAccess
             Dim iExtChannels As Integer = IIf(extChNum >= 0, extChNum, 0)
             intLocalErrLine = 420
             intLocalErrLine = 430
-            dy_iChannelNo = iMeasChannels + iMathChannels + iExtChannels
+            dy_iChannelCount = iMeasChannels + iMathChannels + iExtChannels
             intLocalErrLine = 440
-            For i As Integer = 0 To dy_iChannelNo - 1
+            For i As Integer = 0 To dy_iChannelCount - 1
 
                 intLocalErrLine = 450
                 acls = New cls_ListChannelInfo
 
                 intLocalErrLine = 460
-                dy_iChannel = i
                 intLocalErrLine = 470
 
-                Call DllDXgetChDataInfoFile(iHandle, dy_iChannel, dy_iChannelType, dy_iChannelDataType, sChId.Value, sTag.Value,
+                Call DllDXgetChDataInfoFile(iHandle, i, dy_iChannelType, dy_iChannelDataType, sChId.Value, sTag.Value,
                                             sTagID.Value, sUnit.Value, iDecPoint)
 
                 intLocalErrLine = 480
-                Call DllDXgetChDataInfo2File(iHandle, dy_iChannel, dy_iChannelType, dy_iChannelDataType, sChId.Value, sTag.Value, sTagID.Value, sUnit.Value, iDecPoint, dMinVal, dMaxVal, iColor, iYAxis, ilinScl, iLogMin, iLogMax)
+                Call DllDXgetChDataInfo2File(iHandle, i, dy_iChannelType, dy_iChannelDataType, sChId.Value, sTag.Value, sTagID.Value, sUnit.Value, iDecPoint, dMinVal, dMaxVal, iColor, iYAxis, ilinScl, iLogMin, iLogMax)
 
                 intLocalErrLine = 490
                 acls.iChannelType = dy_iChannelType
@@ -2497,7 +2476,7 @@ Module DllDXFileAccess
         Dim timeAdjust As Integer
         Dim startFactor As Integer
         Dim stopFactor As Integer
-        Dim sMaxMinAnz_Renamed As String
+        Dim sSign As String
         Dim dystartDataDateTime_Date As Date
         Dim iValidRead As Integer
 
@@ -2657,7 +2636,7 @@ Module DllDXFileAccess
                         If Left(dDatamin(j + 1, iChN), 1) = "-" Then
 
                             intLocalErrLine = 780
-                            sMaxMinAnz_Renamed = "-"
+                            sSign = "-"
                             intLocalErrLine = 790
                             ' Str gives "-1234" for a negative value, and Right(…, Len − 1)
                             ' drops the sign, leaving "1234".
@@ -2667,7 +2646,7 @@ Module DllDXFileAccess
                         Else
 
                             intLocalErrLine = 810
-                            sMaxMinAnz_Renamed = ""
+                            sSign = ""
                             intLocalErrLine = 820
                             ' Twenty leading zeros give enough digits on the left of the
                             ' separator. For example, 5 with 3 decimal places still ends up as
@@ -2689,7 +2668,7 @@ Module DllDXFileAccess
                         ' culture, so gl_sDecSeparator must be the separator that culture
                         ' reads. The net effect is raw ÷ 10^places; for example, 1234 with 2
                         ' places becomes 12.34.
-                        dDatamin(j + 1, iChN) = sMaxMinAnz_Renamed & sValue
+                        dDatamin(j + 1, iChN) = sSign & sValue
 
                         intLocalErrLine = 870
                         ' The max column goes through the same sign, padding and separator
@@ -2697,14 +2676,14 @@ Module DllDXFileAccess
                         If Left(dDatamax(j + 1, iChN), 1) = "-" Then
 
                             intLocalErrLine = 880
-                            sMaxMinAnz_Renamed = "-"
+                            sSign = "-"
                             intLocalErrLine = 890
                             sValue = "00000000000000000000" & Trim(Right(Str(dDatamax(j + 1, iChN)), Len(Str(dDatamax(j + 1, iChN))) - 1))
 
                             intLocalErrLine = 900
                         Else
                             intLocalErrLine = 910
-                            sMaxMinAnz_Renamed = ""
+                            sSign = ""
                             intLocalErrLine = 920
                             sValue = "00000000000000000000" & Trim(Str(dDatamax(j + 1, iChN)))
                             intLocalErrLine = 930
@@ -2715,7 +2694,7 @@ Module DllDXFileAccess
                         sValue = fkt_TrimNull(sValue)
 
                         intLocalErrLine = 960
-                        dDatamax(j + 1, iChN) = sMaxMinAnz_Renamed & sValue
+                        dDatamax(j + 1, iChN) = sSign & sValue
 
                         intLocalErrLine = 970
                     End If
@@ -2763,7 +2742,7 @@ Module DllDXFileAccess
         Dim sEndTime As String
         Dim sStartTimeEasy As String
         Dim sEndTimeEasy As String
-        Dim SampleRate_Renamed As String
+        Dim sSampleRate As String
         Dim sTimeCorrect As String
         Dim sTriggerDateTime As String
         Dim sTriggerDate As String
@@ -2829,7 +2808,7 @@ Module DllDXFileAccess
         intLocalErrLine = 170
         sEndTimeEasy = ""
         intLocalErrLine = 180
-        SampleRate_Renamed = ""
+        sSampleRate = ""
         intLocalErrLine = 190
         sTimeCorrect = ""
         intLocalErrLine = 200
@@ -2890,14 +2869,14 @@ Module DllDXFileAccess
             If iRet <> DllDX_FILE_OK Then Throw New IO.IOException("DllDXopenReadFile returned " & CStr(iRet))
 
             intLocalErrLine = 520
-            Call DXGetInfo(iHandle, sFileName, crcStatus, sFileType, sDeviceType, sSerialNo, sFileMessage, lMeasChannelCount, lMathChannelCount, lExtChannelCount, lValidDataCount, sStartTime, sEndTime, SampleRate_Renamed, sTimeCorrect, sTriggerDateTime, sTriggerDate, sTriggerTime, lTriggerNo, lUserInfo, sStartUser, sStopUser, sStartedBy, sStoppedBy, sStartingCond, sDividingCond, lGroupNum, lChInGrpNum, sGroupName, lAlarmNum, lEventNum, lBlockNum, lAlarmON, lAlarmLevels, lBatchFlag, sBatchApplication, sBatchSupervisor, sBatchManager, sBatchName, lBatchNo, sBatchCommentUser, sBatchCommentTime, sBatchComment1, sBatchComment2, sBatchComment3, sStartTimeEasy, sEndTimeEasy)
+            Call DXGetInfo(iHandle, sFileName, crcStatus, sFileType, sDeviceType, sSerialNo, sFileMessage, lMeasChannelCount, lMathChannelCount, lExtChannelCount, lValidDataCount, sStartTime, sEndTime, sSampleRate, sTimeCorrect, sTriggerDateTime, sTriggerDate, sTriggerTime, lTriggerNo, lUserInfo, sStartUser, sStopUser, sStartedBy, sStoppedBy, sStartingCond, sDividingCond, lGroupNum, lChInGrpNum, sGroupName, lAlarmNum, lEventNum, lBlockNum, lAlarmON, lAlarmLevels, lBatchFlag, sBatchApplication, sBatchSupervisor, sBatchManager, sBatchName, lBatchNo, sBatchCommentUser, sBatchCommentTime, sBatchComment1, sBatchComment2, sBatchComment3, sStartTimeEasy, sEndTimeEasy)
 
             intLocalErrLine = 530
             Call DXcloseReadFile(iHandle)
 
             intLocalErrLine = 540
 
-            Dim arProgressValues(,) As String
+            Dim arInfoValues(,) As String
             Dim objListItems As ListBox.ObjectCollection
             objListItems = obj_lstview.Items
 
@@ -2942,7 +2921,7 @@ Module DllDXFileAccess
             intLocalErrLine = 700
             objListItems.Add("Event Num.: " & vbTab & lEventNum.ToString)
             intLocalErrLine = 710
-            objListItems.Add("Sampling Int.: " & vbTab & SampleRate_Renamed)
+            objListItems.Add("Sampling Int.: " & vbTab & sSampleRate)
             intLocalErrLine = 720
             objListItems.Add("Time Correct.: " & vbTab & sTimeCorrect)
             intLocalErrLine = 730
@@ -3007,7 +2986,7 @@ Module DllDXFileAccess
             intLocalErrLine = 990
             ' Keys are the names of the values. blockNum and alarmLevels are keyed without the
             ' l prefix their variables have.
-            arProgressValues = {
+            arInfoValues = {
                 {"sFileType", sFileType},
                 {"sDeviceType", sDeviceType},
                 {"sSerialNo", sSerialNo},
@@ -3023,7 +3002,7 @@ Module DllDXFileAccess
                 {"lAlarmNum", lAlarmNum.ToString},
                 {"alarmLevels", lAlarmLevels.ToString},
                 {"lEventNum", lEventNum.ToString},
-                {"sSampleRate", SampleRate_Renamed},
+                {"sSampleRate", sSampleRate},
                 {"sTimeCorrect", sTimeCorrect},
                 {"sTriggerTime", sTriggerTime},
                 {"lTriggerNo", lTriggerNo.ToString},
@@ -3046,7 +3025,7 @@ Module DllDXFileAccess
                 {"sBatchComment3", sBatchComment3}}
 
             intLocalErrLine = 1000
-            Return arProgressValues
+            Return arInfoValues
         Catch ex As Exception
             intLocalErrLine = 1020
             If iHandle = 0 Then
@@ -3070,7 +3049,7 @@ Module DllDXFileAccess
             intLocalErrLine = 1080
             For Each sline As String In arErrormsg
                 intLocalErrLine = 1090
-                objListItems.Add(sline.ToString)
+                objListItems.Add(sline)
                 intLocalErrLine = 1100
             Next
             intLocalErrLine = 1110
@@ -3263,7 +3242,7 @@ Module DllDXFileAccess
         Dim alarmON As Integer
         Dim alarmLevels As Integer
         Dim crcStatus As Integer
-        Dim ch_32 As FixedLengthString
+        Dim tHardName As FixedLengthString
 
         Dim intLocalErrLine As Integer = 10
         sb_errorInfo = New StringBuilder
@@ -3299,7 +3278,7 @@ Module DllDXFileAccess
         intLocalErrLine = 280
         intLocalErrLine = 290
         intLocalErrLine = 300
-        ch_32 = New FixedLengthString(32)
+        tHardName = New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
         intLocalErrLine = 310
 
         Dim bEventFile As Boolean
@@ -3391,7 +3370,7 @@ Module DllDXFileAccess
             intLocalErrLine = 660
             Call DllDXgetFileCnctInfoHandle(handle, fileId, startDataNo, endDataNo, startDataTime, start125ms, endDataTime, end125ms, timeAdjust, startFactor, stopFactor)
             intLocalErrLine = 670
-            Call DllDXgetInfoFile(handle, measChNum, mathChNum, validNum, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, ch_32.Value, crcStatus, alarmNum, extChNum)
+            Call DllDXgetInfoFile(handle, measChNum, mathChNum, validNum, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, tHardName.Value, crcStatus, alarmNum, extChNum)
             intLocalErrLine = 680
             iValidNum = validNum
             intLocalErrLine = 690
@@ -3641,7 +3620,6 @@ Module DllDXFileAccess
                 intLocalErrLine = 1910
                 Call DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(stimeSec(j), stime125(j) * 125, dystartDataDateTime_Date, 0, timeAdjust, sDate(j), sTime(j), sTimeEasy(j), sDateTime(j), sTimeMsec(j), lTimeInSec(j))
                 intLocalErrLine = 1920
-                stime125(j) = stime125(j)
                 intLocalErrLine = 1930
             Next
             iDataChIndx = 0
