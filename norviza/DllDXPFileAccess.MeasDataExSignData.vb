@@ -213,15 +213,15 @@ Partial Module DllDXPFileAccess
 600:
                     ReDim Preserve strChannelTAG(iChNum)
 610:
-                    strChannelTAG(iChNum) = CType(strTag.Value, System.String)
+                    strChannelTAG(iChNum) = strTag.Value
 620:
                     ReDim Preserve sChannelTAGBlank(iChNum)
 630:
-                    sChannelTAGBlank(iChNum) = CType(strTag.Value, System.String)
+                    sChannelTAGBlank(iChNum) = strTag.Value
 640:
                     ReDim Preserve sChannelUnit(iChNum)
 650:
-                    sChannelUnit(iChNum) = CType(strUnit.Value, System.String)
+                    sChannelUnit(iChNum) = strUnit.Value
 660:
                 Next index
 670:
@@ -271,15 +271,15 @@ Partial Module DllDXPFileAccess
 880:
                         ReDim Preserve strChannelTAG(iChNum)
 890:
-                        strChannelTAG(iChNum) = CType(strTag.Value, System.String)
+                        strChannelTAG(iChNum) = strTag.Value
 900:
                         ReDim Preserve sChannelTAGBlank(iChNum)
 910:
-                        sChannelTAGBlank(iChNum) = CType(strTag.Value, System.String)
+                        sChannelTAGBlank(iChNum) = strTag.Value
 920:
                         ReDim Preserve sChannelUnit(iChNum)
 930:
-                        sChannelUnit(iChNum) = CType(strUnit.Value, System.String)
+                        sChannelUnit(iChNum) = strUnit.Value
 940:
                     End If
 950:
@@ -331,15 +331,15 @@ Partial Module DllDXPFileAccess
 1170:
                         ReDim Preserve strChannelTAG(iChNum)
 1180:
-                        strChannelTAG(iChNum) = CType(strTag.Value, System.String)
+                        strChannelTAG(iChNum) = strTag.Value
 1190:
                         ReDim Preserve sChannelTAGBlank(iChNum)
 1200:
-                        sChannelTAGBlank(iChNum) = CType(strTag.Value, System.String)
+                        sChannelTAGBlank(iChNum) = strTag.Value
 1210:
                         ReDim Preserve sChannelUnit(iChNum)
 1220:
-                        sChannelUnit(iChNum) = CType(strUnit.Value, System.String)
+                        sChannelUnit(iChNum) = strUnit.Value
 1230:
                     End If
 1240:

@@ -232,7 +232,7 @@ Partial Module DllDXPFileAccess
             Dim arErrormsg() As String
             arErrormsg = Split(sbErrorInfo.ToString(), vbLf)
             For Each sline As String In arErrormsg
-                objListItems.Add(sline.ToString)
+                objListItems.Add(sline)
             Next
             objListItems = Nothing
             Return Nothing
