@@ -589,7 +589,6 @@ Partial Module DllDXPFileAccess
                         ByRef sSignHard As String)
         ' Reads the sign-in status of level lSignLevelNo and fills the ByRef outputs. On error
         ' they keep whatever had been set, and the error is only logged.
-        Dim signseq As Integer
         Dim iMaxChNo As Integer
         Dim iHandle As Integer
         Dim sttime As Date
@@ -630,9 +629,8 @@ Partial Module DllDXPFileAccess
             lError = DllDXPgetSigninSts(iHandle, levelNum)
 120:
             ' lSignLevelNo selects which sign-in level's status is read.
-            signseq = lSignLevelNo
 130:
-            lError = DllDXPgetEachSigninSts(iHandle, signseq, signSts, signUserName.Value, signComment.Value, signTime, signTime125, signHard.Value)
+            lError = DllDXPgetEachSigninSts(iHandle, lSignLevelNo, signSts, signUserName.Value, signComment.Value, signTime, signTime125, signHard.Value)
             '
 140:
             ' The status codes are -1 for not signed in, 0 for pass and 1 for fail. Any other

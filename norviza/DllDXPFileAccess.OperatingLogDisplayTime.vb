@@ -427,19 +427,14 @@ Partial Module DllDXPFileAccess
         Dim hour As Integer
         Dim minute As Integer
         Dim second As Integer
-        Dim dateTimePicker As Date
         Dim dateTimeUnix As Integer
 
         'Get date / time
         DllDXADVtoDateTime(timeSec, year, month, day, hour, minute, second)
 
-        Dim vtemp As Object
-
         ' CDate parses the "year/month/day" text using the current culture.
-        vtemp = CDate(CStr(year) & "/" & CStr(month) & "/" & CStr(day))
-
         ' The date is converted with gl_CultureOriginal and then formatted as a short date string.
-        sDate = System.Convert.ToDateTime(vtemp, gl_CultureOriginal).ToShortDateString
+        sDate = System.Convert.ToDateTime(CDate(CStr(year) & "/" & CStr(month) & "/" & CStr(day)), gl_CultureOriginal).ToShortDateString
         ' For example, timemsec 4 gives "500" and timemsec 0 gives "0".
         sTimeMsec = Trim(Str(timemsec * 125))
         sTimeMsec = String.Format(sTimeMsec, "000")
@@ -450,9 +445,8 @@ Partial Module DllDXPFileAccess
         sDateTime = sDate & " " & sTime
         ' The composed text is parsed back with CDate, so sDate and sTime must stay in a form the
         ' current culture can read.
-        dateTimePicker = CDate(sDateTime)
         'Umwandeln in Unixzeit
-        dateTimeUnix = cls_convert.DateTimeToUnixTimestamp(dateTimePicker)
+        dateTimeUnix = cls_convert.DateTimeToUnixTimestamp(CDate(sDateTime))
 
         ' The return value is the Unix time from cls_convert.DateTimeToUnixTimestamp, held as an
         ' Integer. The ByRef strings carry the display forms.

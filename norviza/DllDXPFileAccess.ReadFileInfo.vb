@@ -229,9 +229,7 @@ Partial Module DllDXPFileAccess
 
             Dim objListItems As ListBox.ObjectCollection
             objListItems = obj_lstview.Items
-            Dim arErrormsg() As String
-            arErrormsg = Split(sbErrorInfo.ToString(), vbLf)
-            For Each sline As String In arErrormsg
+            For Each sline As String In Split(sbErrorInfo.ToString(), vbLf)
                 objListItems.Add(sline)
             Next
             objListItems = Nothing
