@@ -277,8 +277,8 @@ Partial Module DllDXPFileAccess
 		Dim iChannel As Short
 		Dim sChannelName As String
 		
-		Dim thisIndex As Integer
-		Dim otherIndex As Integer
+		Dim iSlot As Integer
+		Dim iGroupIndex As Integer
 		Dim iChIndex As Integer
 		Dim iDataChIndex As Integer
 		' Group channel details land in these locals and are then dropped. Of that call's outputs,
@@ -343,10 +343,10 @@ Partial Module DllDXPFileAccess
 				' entry with no channels stays Nothing, which the caller sees as empty text. ReDim
 				' Preserve keeps existing entries, so text already in a passed-in arGroupChannel
 				' is appended to. With groupNum 0 the arrays are left as passed.
-				otherIndex = i
-310:			For thisIndex = 0 To 9
-320:				iChIndex = thisIndex
-330:				DllDXPgetGroupChInfo(intHandle, otherIndex, iChIndex, iDataChIndex, show, min, max, minPos, maxPos, tripASw, tripBSw, tripA, tripB, trendColor, yaxisShow, yAxis)
+				iGroupIndex = i
+310:			For iSlot = 0 To 9
+320:				iChIndex = iSlot
+330:				DllDXPgetGroupChInfo(intHandle, iGroupIndex, iChIndex, iDataChIndex, show, min, max, minPos, maxPos, tripASw, tripBSw, tripA, tripB, trendColor, yaxisShow, yAxis)
 340:				If iDataChIndex >= 0 Then
 350:					chIndex = iDataChIndex 'get data set info
 360:					lError = DllDXPgetChDataInfo(intHandle, chIndex, chType, dataType, strChName.Value, strTag.Value, strUnit.Value, decPoint)
@@ -356,7 +356,7 @@ Partial Module DllDXPFileAccess
 400:
 					End If
 410:
-				Next thisIndex
+				Next iSlot
 420:
 			Next i
 430:		If lhandle = 0 Then

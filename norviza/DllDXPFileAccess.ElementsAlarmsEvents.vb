@@ -18,11 +18,11 @@ Partial Module DllDXPFileAccess
         ' ti_YY "23" and ti_YYYY "2023", while 1998 gives "98" and "1998". Years 2070 and later
         ' come out as 19xx.
         Dim TmpYear As Integer
-        Dim h As Integer
-        ' DllDXPtoDateTime fills h with the month, j with the day and n with the hour, as their
-        ' later use in ti_MM, ti_DD and ti_HH shows.
-        Dim j As Integer
-        Dim n As Integer
+        Dim TmpMonth As Integer
+        ' DllDXPtoDateTime fills TmpMonth with the month, TmpDay with the day and TmpHour with the
+        ' hour, as their later use in ti_MM, ti_DD and ti_HH shows.
+        Dim TmpDay As Integer
+        Dim TmpHour As Integer
         Dim TmpMinute As Integer
         Dim TmpSecond As Integer
 10:
@@ -89,15 +89,15 @@ Partial Module DllDXPFileAccess
 280:
 290:
 300:
-310:        Call DllDXPtoDateTime(startDataTime, TmpYear, h, j, n, TmpMinute, TmpSecond)
+310:        Call DllDXPtoDateTime(startDataTime, TmpYear, TmpMonth, TmpDay, TmpHour, TmpMinute, TmpSecond)
 
-320:        ti_DD = j.ToString("00")
+320:        ti_DD = TmpDay.ToString("00")
 
-330:        ti_MM = h.ToString("00")
+330:        ti_MM = TmpMonth.ToString("00")
 
 340:        ti_YY = Right(TmpYear.ToString("00"), 2)
 
-350:        ti_HH = n.ToString("00")
+350:        ti_HH = TmpHour.ToString("00")
 
 360:        ti__mm = TmpMinute.ToString("00")
 
