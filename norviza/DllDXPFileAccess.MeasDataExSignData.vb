@@ -20,11 +20,11 @@ Partial Module DllDXPFileAccess
         ' On any error it logs and returns the rows built so far.
         Dim iChanIndex As Integer
         Dim iHandle As Integer
-        Dim lMeasData() As Integer
-        Dim lMathData() As Integer
+        Dim lMathDataMin() As Integer
+        Dim lMathDataMax() As Integer
         Dim index As Integer
         Dim idxCurrent As Integer
-        Dim idxLast As Integer
+        Dim lStartTime As Integer
         '
         Dim myStrBuld As System.Text.StringBuilder
         Dim sHex As String
@@ -43,18 +43,18 @@ Partial Module DllDXPFileAccess
         '
         Dim iChNum As Integer
         Dim liChArrayIndex As Integer
-        Dim destSt As Integer
+        Dim cc1_opt As Integer
         '
         Dim sChName As String
-        Dim oldSc As Date
+        Dim dRecordDate As Date
         Dim iMeasChannel As Integer
         Dim iMathChannel As Integer
         Dim iChannelNo As Integer
         Dim myList As List(Of String)
         Dim nValidSeg As Short
         '
-        Dim sChannelName() As String
-        Dim iChannelIndex() As Integer
+        Dim sChannelIndex() As String
+        Dim iChannelDecPoint() As Integer
         Dim iChannelType() As Integer
         Dim iMeasDataChIndex() As Integer
         Dim strChannelNameIncludeUnit() As String
@@ -132,9 +132,9 @@ Partial Module DllDXPFileAccess
 240:
             ' The channel arrays start with one element and then grow by ReDim Preserve as
             ' channels are selected.
-            ReDim sChannelName(0)
+            ReDim sChannelIndex(0)
 250:
-            ReDim iChannelIndex(0)
+            ReDim iChannelDecPoint(0)
 260:
             ReDim iChannelType(0)
 270:
@@ -177,7 +177,7 @@ Partial Module DllDXPFileAccess
 450:
                     chIndex = index
 460:
-                    lError = DllDXPgetChDataInfo2(iHandle, chIndex, chType, dataType, strChName.Value, strTag.Value, strUnit.Value, decPoint, minVal, maxVal, Color, yAxis, linScl, logMin, logMax, destSt)
+                    lError = DllDXPgetChDataInfo2(iHandle, chIndex, chType, dataType, strChName.Value, strTag.Value, strUnit.Value, decPoint, minVal, maxVal, Color, yAxis, linScl, logMin, logMax, cc1_opt)
 470:
                     sChName = Trim(DllDXFileAccess.fkt_StrFilter(strChName.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True))
 480:
@@ -187,9 +187,9 @@ Partial Module DllDXPFileAccess
 490:
                     iChNum = iChNum + 1
 500:
-                    ReDim Preserve sChannelName(iChNum)
+                    ReDim Preserve sChannelIndex(iChNum)
 510:
-                    ReDim Preserve iChannelIndex(iChNum)
+                    ReDim Preserve iChannelDecPoint(iChNum)
 520:
                     ReDim Preserve iChannelType(iChNum)
 530:
@@ -199,13 +199,13 @@ Partial Module DllDXPFileAccess
 550:
                     ' The channel index is stored here as text and parsed back with Val when the
                     ' data is read.
-                    sChannelName(iChNum) = CStr(chIndex)
+                    sChannelIndex(iChNum) = CStr(chIndex)
 560:
                     iChannelType(iChNum) = chType
 570:
-                    ' iChannelIndex holds the decimal places, not an index. It is the power-of-ten
+                    ' iChannelDecPoint holds the decimal places, not an index. It is the power-of-ten
                     ' divisor used when scaling values.
-                    iChannelIndex(iChNum) = decPoint
+                    iChannelDecPoint(iChNum) = decPoint
 580:
                     ReDim Preserve strChannelNameIncludeUnit(iChNum)
 590:
@@ -237,7 +237,7 @@ Partial Module DllDXPFileAccess
 720:
                     chIndex = index - 1
 730:
-                    lError = DllDXPgetChDataInfo2(iHandle, chIndex, chType, dataType, strChName.Value, strTag.Value, strUnit.Value, decPoint, minVal, maxVal, Color, yAxis, linScl, logMin, logMax, destSt)
+                    lError = DllDXPgetChDataInfo2(iHandle, chIndex, chType, dataType, strChName.Value, strTag.Value, strUnit.Value, decPoint, minVal, maxVal, Color, yAxis, linScl, logMin, logMax, cc1_opt)
 740:
                     sChName = Trim(DllDXFileAccess.fkt_StrFilter(strChName.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True))
 750:
@@ -249,9 +249,9 @@ Partial Module DllDXPFileAccess
 770:
                         iChNum = iChNum + 1
 780:
-                        ReDim Preserve sChannelName(iChNum)
+                        ReDim Preserve sChannelIndex(iChNum)
 790:
-                        ReDim Preserve iChannelIndex(iChNum)
+                        ReDim Preserve iChannelDecPoint(iChNum)
 800:
                         ReDim Preserve iChannelType(iChNum)
 810:
@@ -259,11 +259,11 @@ Partial Module DllDXPFileAccess
 820:
                         iMeasDataChIndex(iChNum) = iChannelNo
 830:
-                        sChannelName(iChNum) = CStr(chIndex)
+                        sChannelIndex(iChNum) = CStr(chIndex)
 840:
                         iChannelType(iChNum) = chType
 850:
-                        iChannelIndex(iChNum) = decPoint
+                        iChannelDecPoint(iChNum) = decPoint
 860:
                         ReDim Preserve strChannelNameIncludeUnit(iChNum)
 870:
@@ -299,7 +299,7 @@ Partial Module DllDXPFileAccess
 1010:
                     chIndex = index - 1
 1020:
-                    lError = DllDXPgetChDataInfo2(iHandle, chIndex, chType, dataType, strChName.Value, strTag.Value, strUnit.Value, decPoint, minVal, maxVal, Color, yAxis, linScl, logMin, logMax, destSt)
+                    lError = DllDXPgetChDataInfo2(iHandle, chIndex, chType, dataType, strChName.Value, strTag.Value, strUnit.Value, decPoint, minVal, maxVal, Color, yAxis, linScl, logMin, logMax, cc1_opt)
 1030:
                     sChName = Trim(DllDXFileAccess.fkt_StrFilter(strChName.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True))
 1040:
@@ -309,9 +309,9 @@ Partial Module DllDXPFileAccess
 1060:
                         iChNum = iChNum + 1
 1070:
-                        ReDim Preserve sChannelName(iChNum)
+                        ReDim Preserve sChannelIndex(iChNum)
 1080:
-                        ReDim Preserve iChannelIndex(iChNum)
+                        ReDim Preserve iChannelDecPoint(iChNum)
 1090:
                         ReDim Preserve iChannelType(iChNum)
 1100:
@@ -319,11 +319,11 @@ Partial Module DllDXPFileAccess
 1110:
                         iMeasDataChIndex(iChNum) = iChannelNo
 1120:
-                        sChannelName(iChNum) = CStr(chIndex)
+                        sChannelIndex(iChNum) = CStr(chIndex)
 1130:
                         iChannelType(iChNum) = chType
 1140:
-                        iChannelIndex(iChNum) = decPoint
+                        iChannelDecPoint(iChNum) = decPoint
 1150:
                         ReDim Preserve strChannelNameIncludeUnit(iChNum)
 1160:
@@ -357,9 +357,9 @@ Partial Module DllDXPFileAccess
 1310:
             ReDim lMathValue(iReadValues)
 1320:
-            ReDim lMeasData(iReadValues)
+            ReDim lMathDataMin(iReadValues)
 1330:
-            ReDim lMathData(iReadValues)
+            ReDim lMathDataMax(iReadValues)
 1340:
             ReDim iMeasValue(iReadValues)
 1350:
@@ -383,7 +383,7 @@ Partial Module DllDXPFileAccess
 1450:
             ReDim bFlagData(iReadValues)
 1460:
-            iChanIndex = Val(sChannelName(0))
+            iChanIndex = Val(sChannelIndex(0))
 1470:
             totalNumTemp = iReadValues
 1480:
@@ -395,7 +395,7 @@ Partial Module DllDXPFileAccess
 1510:
                 ' Each record's seconds and 125 ms part are converted into the date and time texts
                 ' used by every channel's rows.
-                DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(lTime(idxCurrent), ltime125ms(idxCurrent) * 125, oldSc, 0, timeChange, sDate(idxCurrent), sTime(idxCurrent), sTimeEasy(idxCurrent), sFullText(idxCurrent), sTimeMsec(idxCurrent), lTime(idxCurrent))
+                DllDXADVFileAccess.ConvertRecorderTimeInSecToDateTime(lTime(idxCurrent), ltime125ms(idxCurrent) * 125, dRecordDate, 0, timeChange, sDate(idxCurrent), sTime(idxCurrent), sTimeEasy(idxCurrent), sFullText(idxCurrent), sTimeMsec(idxCurrent), lTime(idxCurrent))
 1520:
                 ltime125ms(idxCurrent) = ltime125ms(idxCurrent)
 1530:
@@ -404,7 +404,7 @@ Partial Module DllDXPFileAccess
 1540:
             For index = 0 To nValidSeg - 1
 1550:
-                iChanIndex = Val(sChannelName(index))
+                iChanIndex = Val(sChannelIndex(index))
 1560:
                 ' In the paired layout each channel takes two slots: index*2 for the first value
                 ' and index*2+1 for the second. For example, channel index 3 reads slots 6 and 7.
@@ -414,23 +414,23 @@ Partial Module DllDXPFileAccess
                 ' 32-bit math data. This limit must match the one in the second-value read below.
                 If iChanIndex <= 30 Then
 1580:
-                    lError = DllDXPgetMeasData(iHandle, iChannel, 0, totalNumTemp, idxLast, startTime125ms, iMeasValue(0), totalNumTemp)
+                    lError = DllDXPgetMeasData(iHandle, iChannel, 0, totalNumTemp, lStartTime, startTime125ms, iMeasValue(0), totalNumTemp)
 1590:
                     For idxCurrent = 0 To totalNumTemp - 1
 1600:
                         ' Raw values are scaled by the channel's decimal places. For example, a
                         ' raw 1234 with decPoint 2 gives 12.34.
-                        lMeasValue(idxCurrent) = iMeasValue(idxCurrent) / Math.Pow(10, iChannelIndex(index))
+                        lMeasValue(idxCurrent) = iMeasValue(idxCurrent) / Math.Pow(10, iChannelDecPoint(index))
 1610:
                     Next idxCurrent
 1620:
                 Else
 1630:
-                    lError = DllDXPgetMathData(iHandle, iChannel, 0, totalNumTemp, idxLast, startTime125ms, lMeasData(0), totalNumTemp)
+                    lError = DllDXPgetMathData(iHandle, iChannel, 0, totalNumTemp, lStartTime, startTime125ms, lMathDataMin(0), totalNumTemp)
 1640:
                     For idxCurrent = 0 To totalNumTemp - 1
 1650:
-                        lMeasValue(idxCurrent) = lMeasData(idxCurrent) / Math.Pow(10, iChannelIndex(index))
+                        lMeasValue(idxCurrent) = lMathDataMin(idxCurrent) / Math.Pow(10, iChannelDecPoint(index))
 1660:
                     Next idxCurrent
 1670:
@@ -443,21 +443,21 @@ Partial Module DllDXPFileAccess
 1690:
                     If iChanIndex <= 30 Then
 1700:
-                        lError = DllDXPgetMeasData(iHandle, (iChanIndex * 2) + 1, 0, totalNumTemp, idxLast, startTime125ms, iMeasValue(0), totalNumTemp)
+                        lError = DllDXPgetMeasData(iHandle, (iChanIndex * 2) + 1, 0, totalNumTemp, lStartTime, startTime125ms, iMeasValue(0), totalNumTemp)
 1710:
                         For idxCurrent = 0 To totalNumTemp - 1
 1720:
-                            lMathValue(idxCurrent) = iMeasValue(idxCurrent) / Math.Pow(10, iChannelIndex(index))
+                            lMathValue(idxCurrent) = iMeasValue(idxCurrent) / Math.Pow(10, iChannelDecPoint(index))
 1730:
                         Next idxCurrent
 1740:
                     Else
 1750:
-                        lError = DllDXPgetMathData(iHandle, (iChanIndex * 2) + 1, 0, totalNumTemp, idxLast, startTime125ms, lMathData(0), totalNumTemp)
+                        lError = DllDXPgetMathData(iHandle, (iChanIndex * 2) + 1, 0, totalNumTemp, lStartTime, startTime125ms, lMathDataMax(0), totalNumTemp)
 1760:
                         For idxCurrent = 0 To totalNumTemp - 1
 1770:
-                            lMathValue(idxCurrent) = lMathData(idxCurrent) / Math.Pow(10, iChannelIndex(index))
+                            lMathValue(idxCurrent) = lMathDataMax(idxCurrent) / Math.Pow(10, iChannelDecPoint(index))
 1780:
                         Next idxCurrent
 1790:
@@ -507,7 +507,7 @@ Partial Module DllDXPFileAccess
 1960:
                     myrow.ValueMax = lMathValue(idxCurrent)
 1970:
-                    myrow.DecPoint = iChannelIndex(index)
+                    myrow.DecPoint = iChannelDecPoint(index)
 1980:
                     myrow.lTimeInSec = lTime(idxCurrent)
 1990:
@@ -589,7 +589,7 @@ Partial Module DllDXPFileAccess
                         ByRef sSignHard As String)
         ' Reads the sign-in status of level lSignLevelNo and fills the ByRef outputs. On error
         ' they keep whatever had been set, and the error is only logged.
-        Dim iMaxChNo As Integer
+        Dim iSigninNo As Integer
         Dim iHandle As Integer
         Dim sttime As Date
         '
@@ -621,7 +621,7 @@ Partial Module DllDXPFileAccess
 90:
             lError = DllDXPgetSigninInf(iHandle, userNum, userIdFlag)
 100:
-            lError = DllDXPgetEachSigninInf(iHandle, iMaxChNo, flag, Level, userName.Value, userId.Value, pwdStatus, password.Value)
+            lError = DllDXPgetEachSigninInf(iHandle, iSigninNo, flag, Level, userName.Value, userId.Value, pwdStatus, password.Value)
             '
             '     read sign status  and revised comment
             '
