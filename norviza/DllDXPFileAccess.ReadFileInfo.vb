@@ -23,7 +23,7 @@ Partial Module DllDXPFileAccess
         Dim sEndTime As String = ""
         Dim sStartTimeEasy As String = ""
         Dim sEndTimeEasy As String = ""
-        Dim SampleRate_Renamed As String = ""
+        Dim sSampleRate As String = ""
         Dim sTimeCorrect As String = ""
         Dim sTriggerTime As String = ""
         Dim sStartUser As String = ""
@@ -113,7 +113,7 @@ Partial Module DllDXPFileAccess
 270:        Call DisplayTimeDXP(startDataTime, startDataTime125ms, sStartTime, "", "", sStartTimeEasy)
 280:        Call DisplayTimeDXP(endDataTime, endDataTime125ms, sEndTime, "", "", sEndTimeEasy)
             ' circleTime is the sampling interval in seconds, circleTime125ms its 125 ms part.
-290:        SampleRate_Renamed = Trim(Str(circleTime)) & gl_sDecSeparator & Trim(Str(circleTime125ms * 125)) & " sec"
+290:        sSampleRate = Trim(Str(circleTime)) & gl_sDecSeparator & Trim(Str(circleTime125ms * 125)) & " sec"
 300:        sTimeCorrect = IIf(timeChange = 0, "None", "YES")
 310:        Call DisplayTimeDXP(triggerTime, triggerTime125ms, "", "", sTriggerTime)
 320:        sStartUser = Trim(fkt_StrFilter(strStartUser.Value, cNumbers & cLetters & cSigns, True))
@@ -146,7 +146,7 @@ Partial Module DllDXPFileAccess
 540:        objListItems.Add("End Time: " & vbTab & sEndTime)
 550:        objListItems.Add("Alarm Num.: " & vbTab & alarmNum.ToString)
 560:        objListItems.Add("Event Num.: " & vbTab & messageNum.ToString)
-570:        objListItems.Add("Sampling Int.: " & vbTab & SampleRate_Renamed)
+570:        objListItems.Add("Sampling Int.: " & vbTab & sSampleRate)
 580:        objListItems.Add("Time Correct.: " & vbTab & sTimeCorrect)
 590:        objListItems.Add("Trigger Time: " & vbTab & sTriggerTime)
 600:        objListItems.Add("Trigger No: " & vbTab & triggerNo.ToString)
@@ -195,7 +195,7 @@ Partial Module DllDXPFileAccess
                 {"lAlarmNum", alarmNum.ToString},
                 {"alarmLevels", alarmLevels.ToString},
                 {"lEventNum", messageNum.ToString},
-                {"sSampleRate", SampleRate_Renamed},
+                {"sSampleRate", sSampleRate},
                 {"sTimeCorrect", sTimeCorrect},
                 {"sTriggerTime", sTriggerTime},
                 {"lTriggerNo", triggerNo.ToString},
