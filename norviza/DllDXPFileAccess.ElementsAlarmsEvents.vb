@@ -317,39 +317,39 @@ Partial Module DllDXPFileAccess
 360:        Select Case alrmtype
                 ' Alarm type codes 0 to 8 map to a long name and a short code: H, L, dH, dL, rH,
                 ' rL, tH and tL.
-                Case 0
+                Case DllDXP_FData_alarmOff
                     sAlarmType = "OFF"
                     sAlarmTypeShort = "OFF"
 370:
-                Case 1
+                Case DllDXP_FData_alarmHigh
                     sAlarmType = "Absolute value High"
                     sAlarmTypeShort = "H"
 380:
-                Case 2
+                Case DllDXP_FData_alarmLow
                     sAlarmType = "Absolute value Low"
                     sAlarmTypeShort = "L"
 390:
-                Case 3
+                Case DllDXP_FData_alarmDeltaHigh
                     sAlarmType = "Difference High"
                     sAlarmTypeShort = "dH"
 400:
-                Case 4
+                Case DllDXP_FData_alarmDeltaLow
                     sAlarmType = "Difference Low"
                     sAlarmTypeShort = "dL"
 410:
-                Case 5
+                Case DllDXP_FData_alarmRateHigh
                     sAlarmType = "Rate of change High"
                     sAlarmTypeShort = "rH"
 420:
-                Case 6
+                Case DllDXP_FData_alarmRateLow
                     sAlarmType = "Rate of change Low"
                     sAlarmTypeShort = "rL"
 430:
-                Case 7
+                Case DllDXP_FData_alarmDelayHigh
                     sAlarmType = "Delay High"
                     sAlarmTypeShort = "tH"
 440:
-                Case 8
+                Case DllDXP_FData_alarmDelayLow
                     sAlarmType = "Delay Low"
                     sAlarmTypeShort = "tL"
 450:

@@ -636,13 +636,13 @@ Partial Module DllDXPFileAccess
             ' The status codes are -1 for not signed in, 0 for pass and 1 for fail. Any other
             ' value is reported as "unknown".
             Select Case signSts
-                Case -1
+                Case DllDXP_FSgSts_unsignin
                     sSignSts = "unsignin"
 150:
-                Case 0
+                Case DllDXP_FSgSts_signinPass
                     sSignSts = "PASS"
 160:
-                Case 1
+                Case DllDXP_FSgSts_signinFail
                     sSignSts = "FAIL"
 170:
                 Case Else

@@ -119,16 +119,16 @@ Partial Module DllDXPFileAccess
                 ' Codes without a case, e.g. inputType 7, give the prefix plus "unknown -7" rather
                 ' than failing.
                 Select Case inputType
-                    Case 0
+                    Case DllDXP_FLog_kindKeyIn
                         sInputType(lLoop) = sTmp & "Key operation"
                         lStep = 290
-                    Case 1
+                    Case DllDXP_FLog_kindRemote
                         sInputType(lLoop) = sTmp & "Remote control"
                         lStep = 300
-                    Case 2
+                    Case DllDXP_FLog_kindUserKey
                         sInputType(lLoop) = sTmp & "User key"
                         lStep = 310
-                    Case 3
+                    Case DllDXP_FLog_kindCommu
                         sInputType(lLoop) = sTmp & "Comm. entry"
                         lStep = 320
                     Case 11

@@ -114,7 +114,7 @@ Partial Module DllDXPFileAccess
 280:        Call DisplayTimeDXP(endDataTime, endDataTime125ms, sEndTime, "", "", sEndTimeEasy)
             ' circleTime is the sampling interval in seconds, circleTime125ms its 125 ms part.
 290:        sSampleRate = Trim(Str(circleTime)) & gl_sDecSeparator & Trim(Str(circleTime125ms * 125)) & " sec"
-300:        sTimeCorrect = IIf(timeChange = 0, "None", "YES")
+300:        sTimeCorrect = IIf(timeChange = DllDXP_FFlag_timeNormal, "None", "YES")
 310:        Call DisplayTimeDXP(triggerTime, triggerTime125ms, "", "", sTriggerTime)
 320:        sStartUser = Trim(fkt_StrFilter(strStartUser.Value, cNumbers & cLetters & cSigns, True))
 330:        sStopUser = Trim(fkt_StrFilter(strEndUser.Value, cNumbers & cLetters & cSigns, True))
