@@ -18,11 +18,11 @@ Partial Module DllDXPFileAccess
         ' ti_YY "23" and ti_YYYY "2023", while 1998 gives "98" and "1998". Years 2070 and later
         ' come out as 19xx.
         Dim TmpYear As Integer
-        Dim h As Integer
-        ' DllDXPtoDateTime fills h with the month, j with the day and n with the hour, as their
-        ' later use in ti_MM, ti_DD and ti_HH shows.
-        Dim j As Integer
-        Dim n As Integer
+        Dim TmpMonth As Integer
+        ' DllDXPtoDateTime fills TmpMonth with the month, TmpDay with the day and TmpHour with the
+        ' hour, as their later use in ti_MM, ti_DD and ti_HH shows.
+        Dim TmpDay As Integer
+        Dim TmpHour As Integer
         Dim TmpMinute As Integer
         Dim TmpSecond As Integer
 10:
@@ -89,15 +89,15 @@ Partial Module DllDXPFileAccess
 280:
 290:
 300:
-310:        Call DllDXPtoDateTime(startDataTime, TmpYear, h, j, n, TmpMinute, TmpSecond)
+310:        Call DllDXPtoDateTime(startDataTime, TmpYear, TmpMonth, TmpDay, TmpHour, TmpMinute, TmpSecond)
 
-320:        ti_DD = j.ToString("00")
+320:        ti_DD = TmpDay.ToString("00")
 
-330:        ti_MM = h.ToString("00")
+330:        ti_MM = TmpMonth.ToString("00")
 
 340:        ti_YY = Right(TmpYear.ToString("00"), 2)
 
-350:        ti_HH = n.ToString("00")
+350:        ti_HH = TmpHour.ToString("00")
 
 360:        ti__mm = TmpMinute.ToString("00")
 
@@ -317,39 +317,39 @@ Partial Module DllDXPFileAccess
 360:        Select Case alrmtype
                 ' Alarm type codes 0 to 8 map to a long name and a short code: H, L, dH, dL, rH,
                 ' rL, tH and tL.
-                Case 0
+                Case DllDXP_FData_alarmOff
                     sAlarmType = "OFF"
                     sAlarmTypeShort = "OFF"
 370:
-                Case 1
+                Case DllDXP_FData_alarmHigh
                     sAlarmType = "Absolute value High"
                     sAlarmTypeShort = "H"
 380:
-                Case 2
+                Case DllDXP_FData_alarmLow
                     sAlarmType = "Absolute value Low"
                     sAlarmTypeShort = "L"
 390:
-                Case 3
+                Case DllDXP_FData_alarmDeltaHigh
                     sAlarmType = "Difference High"
                     sAlarmTypeShort = "dH"
 400:
-                Case 4
+                Case DllDXP_FData_alarmDeltaLow
                     sAlarmType = "Difference Low"
                     sAlarmTypeShort = "dL"
 410:
-                Case 5
+                Case DllDXP_FData_alarmRateHigh
                     sAlarmType = "Rate of change High"
                     sAlarmTypeShort = "rH"
 420:
-                Case 6
+                Case DllDXP_FData_alarmRateLow
                     sAlarmType = "Rate of change Low"
                     sAlarmTypeShort = "rL"
 430:
-                Case 7
+                Case DllDXP_FData_alarmDelayHigh
                     sAlarmType = "Delay High"
                     sAlarmTypeShort = "tH"
 440:
-                Case 8
+                Case DllDXP_FData_alarmDelayLow
                     sAlarmType = "Delay Low"
                     sAlarmTypeShort = "tL"
 450:
