@@ -1,7 +1,7 @@
 /* Stand-in for the maker's GX file-access library DllGXFileAccess (GX files GEV/GDS/GSE/GSD): the
  * functions that norviza's fkt_ReadGXFileInfo and GXGetMeasDataEx reach, over a plain-text
  * stand-in file (FORMAT.md) whose [header] has format=GX. Arguments follow the Declare statements
- * in norviza/DLLGXFileAccess.vb: ByVal Integer = int32_t, ByRef Integer = int32_t *,
+ * in norviza/DllGXFileAccess.vb: ByVal Integer = int32_t, ByRef Integer = int32_t *,
  * ByRef GXFATime64 = a {low, high} pair (seconds since 1970 in low), ByVal String = an ANSI buffer
  * the function writes into up to its current length (the caller pre-sizes it with blanks). */
 #include <stdio.h>
