@@ -5,7 +5,7 @@
 ''' String buffer, which the library fills up to the buffer's current length, so the text fields
 ''' below start pre-sized with blanks.
 ''' </summary>
-Module DLLGXFileAccess
+Module DllGXFileAccess
 
     ''' <summary>
     ''' A 64-bit value as two 32-bit halves, low first. Times are seconds since 1970 in low; the

@@ -1,4 +1,4 @@
-Partial Module DLLGXFileAccessFkt
+Partial Module DllGXFileAccessFkt
 
     Friend Sub GXGetAlarmInfo(ByVal lhandle As Integer, ByVal sFileName As String, ByVal alarmNo As Integer,
                              ByRef lAlarmChannelNo As Integer, ByRef lAlarmStartNo As Integer, ByRef sAlarmStartDate As String, ByRef sAlarmStartTime As String, ByRef sAlarmType As String, ByRef sAlarmTypeShort As String, ByRef lAlarmLevel As Integer, ByRef sAlarmAction As String, Optional ByRef lAlarmSerial As Integer = 0)

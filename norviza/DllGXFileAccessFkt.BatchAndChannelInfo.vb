@@ -4,7 +4,7 @@ Imports System.Collections.Generic
 Imports System.Text
 
 
-Partial Module DLLGXFileAccessFkt
+Partial Module DllGXFileAccessFkt
 
 #Region "Get Header Info"
 

@@ -4,7 +4,7 @@ Imports System.Threading
 Imports System.Math
 
 
-Partial Module DLLGXFileAccessFkt
+Partial Module DllGXFileAccessFkt
 #Region "Access to GX file from external (API) - subroutines"
 
 #End Region

@@ -1,4 +1,4 @@
-Partial Module DLLGXFileAccessFkt
+Partial Module DllGXFileAccessFkt
 
     ''' <summary>
     ''' Reads all events of one file into a list. With lhandle 0 the file is opened here and closed

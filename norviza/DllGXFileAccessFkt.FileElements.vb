@@ -3,7 +3,7 @@ Imports System.Text
 Imports System.Runtime
 Imports System.Runtime.InteropServices
 
-Partial Module DLLGXFileAccessFkt
+Partial Module DllGXFileAccessFkt
 
 #Region "Indexdaten und Index deklarationen zur GXFileReader Dll"
     ''' <summary>

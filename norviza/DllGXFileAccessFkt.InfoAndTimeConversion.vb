@@ -1,4 +1,4 @@
-Partial Module DLLGXFileAccessFkt
+Partial Module DllGXFileAccessFkt
 
     ''' <summary>
     '''  liest die File-Info Daten aus dem GX-File Kopf aus

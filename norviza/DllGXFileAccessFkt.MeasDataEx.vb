@@ -5,7 +5,7 @@ Imports System.Text
 #End Region
 
 
-Partial Module DLLGXFileAccessFkt
+Partial Module DllGXFileAccessFkt
 
 
     '################################################################################

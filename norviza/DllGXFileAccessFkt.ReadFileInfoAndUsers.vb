@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports System.Text
-Partial Module DLLGXFileAccessFkt
+Partial Module DllGXFileAccessFkt
 
 
    ''' <summary>

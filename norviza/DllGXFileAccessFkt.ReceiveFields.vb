@@ -1,6 +1,6 @@
-Partial Module DLLGXFileAccessFkt
+Partial Module DllGXFileAccessFkt
 
-    ' Receive fields of the alarm, message and sample calls of DLLGXFileAccess.
+    ' Receive fields of the alarm, message and sample calls of DllGXFileAccess.
 
     'GetAlarmInfo
     Private alarmSerial As Integer
@@ -9,17 +9,17 @@ Partial Module DLLGXFileAccessFkt
     Private level As Integer                    'Alarm-Level als Bit: 1, 2, 4, 8
     Private alarmType As Integer
     Private dataIndex As Integer
-    Private alarmTimeSec As DLLGXFileAccess.GXFATime64
+    Private alarmTimeSec As DllGXFileAccess.GXFATime64
     Private alarmTimeMsec As Integer
     Private mltBit As Integer
 
     'GetMessageInfo
     Private msgNo As Integer
     Private msgSerial As Integer
-    Private msgGroupID As DLLGXFileAccess.GXFATime64
-    Private actTimeSec As DLLGXFileAccess.GXFATime64
+    Private msgGroupID As DllGXFileAccess.GXFATime64
+    Private actTimeSec As DllGXFileAccess.GXFATime64
     Private actTimeMsec As Integer
-    Private dataTimeSec As DLLGXFileAccess.GXFATime64
+    Private dataTimeSec As DllGXFileAccess.GXFATime64
     Private dataTimeMsec As Integer
     Private messageUser As String = Space(32)
     Private message As String = Space(64)

@@ -1,4 +1,4 @@
-Partial Friend Module DLLGXFileAccessFkt
+Partial Friend Module DllGXFileAccessFkt
 
     ''' <summary>
     ''' Returns one entry per electronic signature, numbered from 1 while the DLL index starts at 0.

@@ -1,7 +1,7 @@
 Imports System.Text
 
 
-Partial Module DLLGXFileAccessFkt
+Partial Module DllGXFileAccessFkt
     Private dy_iErrStatus As Integer
     Private gl_lDayLightSettingFlag As Integer
     Private i As Integer

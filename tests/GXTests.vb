@@ -88,23 +88,23 @@ Public Class GXTests
         ' the array reader fills fresh arrays too: channel index 0 in slot 1, row 1 the first pair
         Dim sDates(9), sTimes(9), sTimesEasy(9), sTimesMsec(9) As String
         Dim dMin(10, 2), dMax(10, 2) As Double, sAlarms(10, 2) As String
-        DLLGXFileAccessFkt.GXGetMeasData(0, DataFile("sample.gds"), {Nothing, "0", Nothing}, 10, {0, 1, 0}, sDates, sTimes, sTimesEasy, sTimesMsec, dMin, dMax, {0, 2, 0}, sAlarms, Nothing)
+        DllGXFileAccessFkt.GXGetMeasData(0, DataFile("sample.gds"), {Nothing, "0", Nothing}, 10, {0, 1, 0}, sDates, sTimes, sTimesEasy, sTimesMsec, dMin, dMax, {0, 2, 0}, sAlarms, Nothing)
         Assert.Equal({215.0, 215.4}, {dMin(1, 1), dMax(1, 1)})
     End Sub
 
     <Fact>
     Public Sub DataReadsStartAtTheBeginIndex()
         Dim iHandle As Integer, iReal As Integer, lReal As Long
-        Assert.Equal(0, DLLGXFileAccess.DllGXFAOpenFile(SmallEventFile(), iHandle))
+        Assert.Equal(0, DllGXFileAccess.DllGXFAOpenFile(SmallEventFile(), iHandle))
         Try
             ' samples 2 to 4 of each series
-            Assert.Equal({5S, 6S, 7S}, DLLGXFileAccessFkt.DllGXFAGetShortDataEx(iHandle, 0, 2, 3, iReal).Take(3))
-            Assert.Equal({300, 400, 500}, DLLGXFileAccessFkt.DllGXFAGetLongDataEx(iHandle, 1, 2, 3, iReal).Take(3))
-            Assert.Equal(New Byte() {1, 1, 0}, DLLGXFileAccessFkt.DllGXFAGetAlarmDataEx(iHandle, 0, 2, 3, lReal))
-            Assert.Equal({3, 4, 5}, DLLGXFileAccessFkt.DllGXFAGetStatusEx(iHandle, 0, 2, 3, iReal).Take(3))
-            Assert.Equal({True, True, True}, DLLGXFileAccessFkt.DllGXFAGetBoolDataEx(iHandle, 0, 2, 3, iReal))
+            Assert.Equal({5S, 6S, 7S}, DllGXFileAccessFkt.DllGXFAGetShortDataEx(iHandle, 0, 2, 3, iReal).Take(3))
+            Assert.Equal({300, 400, 500}, DllGXFileAccessFkt.DllGXFAGetLongDataEx(iHandle, 1, 2, 3, iReal).Take(3))
+            Assert.Equal(New Byte() {1, 1, 0}, DllGXFileAccessFkt.DllGXFAGetAlarmDataEx(iHandle, 0, 2, 3, lReal))
+            Assert.Equal({3, 4, 5}, DllGXFileAccessFkt.DllGXFAGetStatusEx(iHandle, 0, 2, 3, iReal).Take(3))
+            Assert.Equal({True, True, True}, DllGXFileAccessFkt.DllGXFAGetBoolDataEx(iHandle, 0, 2, 3, iReal))
         Finally
-            DLLGXFileAccess.DllGXFACloseFile(iHandle)
+            DllGXFileAccess.DllGXFACloseFile(iHandle)
         End Try
     End Sub
 
@@ -112,22 +112,22 @@ Public Class GXTests
     Public Sub GroupChannelLists()
         Dim sFile As String = SmallEventFile()
         ' channel 3 after channel 13 is a channel of its own
-        Dim oGroup As cls_ListGroups = DLLGXFileAccessFkt.GXGetGroupInfoEx(0, sFile, False).Single
+        Dim oGroup As cls_ListGroups = DllGXFileAccessFkt.GXGetGroupInfoEx(0, sFile, False).Single
         Assert.Equal({"13,3", "2"}, {oGroup.sGroupChannelList, oGroup.lGroupChannelCount.ToString})
         ' an invalid first group does not end the read of the groups behind it
         Dim arName() As String = Nothing, arCount() As Integer = Nothing, arChannel() As String = Nothing
-        Assert.Equal(2, DLLGXFileAccessFkt.GXGetGroupInfo(0, sFile, arName, arCount, arChannel).Count)
+        Assert.Equal(2, DllGXFileAccessFkt.GXGetGroupInfo(0, sFile, arName, arCount, arChannel).Count)
         Assert.Equal({"3,", "13,3,"}, arChannel)
     End Sub
 
     <Fact>
     Public Sub EventTextUserAndActionType()
-        Dim oEvent As cls_ListEvents = DLLGXFileAccessFkt.GXGetEventInfoEx(0, DataFile("sample.gds"), False).Single
+        Dim oEvent As cls_ListEvents = DllGXFileAccessFkt.GXGetEventInfoEx(0, DataFile("sample.gds"), False).Single
         Assert.Equal({"Burner on", "OPERATOR1"}, {oEvent.sEventStr, oEvent.sEventUser})
         ' one event by its number also hands back its action data type
         Dim lScanNo, lMessageNo, lUserInfo As Integer
         Dim sDate, sTime, sDataType, sStr, sUser, sActDate, sActTime, sActDataType As String
-        DLLGXFileAccessFkt.GXGetEventInfo(0, DataFile("sample.gds"), 0, lScanNo, sDate, sTime, sDataType, lMessageNo, lUserInfo, sStr, sUser, sActDate, sActTime, sActDataType)
+        DllGXFileAccessFkt.GXGetEventInfo(0, DataFile("sample.gds"), 0, lScanNo, sDate, sTime, sDataType, lMessageNo, lUserInfo, sStr, sUser, sActDate, sActTime, sActDataType)
         Assert.Equal({"Burner on", "Remote entry", "Remote entry"}, {sStr, sDataType, sActDataType})
     End Sub
 
@@ -137,16 +137,16 @@ Public Class GXTests
         Environment.SetEnvironmentVariable("TZ", "Europe/Berlin")
         Globalization.CultureInfo.CurrentCulture.ClearCachedData()
         Try
-            DLLGXFileAccess.gxTimeZone = -60
+            DllGXFileAccess.gxTimeZone = -60
             Dim dt As Date
             ' 2024-07-01 10:00 UTC lies inside the PC's daylight-saving window: +1 h zone, +1 h
             For Each arCase As Object() In {New Object() {1719828000, 1, 12}, New Object() {1719828000, 0, 11}, New Object() {1705312800, 1, 11}}
-                Assert.Equal(0, DLLGXFileAccessFkt.ConvertSmartDacRecorderTimeInSecToDateTime(CInt(arCase(0)), 0, dt, CInt(arCase(1)), DLLGXFileAccess.gxTimeZone))
+                Assert.Equal(0, DllGXFileAccessFkt.ConvertSmartDacRecorderTimeInSecToDateTime(CInt(arCase(0)), 0, dt, CInt(arCase(1)), DllGXFileAccess.gxTimeZone))
                 Assert.Equal(CInt(arCase(2)), dt.Hour)
             Next
             ' under 10 seconds: test data, nothing is converted
             Dim sDate As String = "kept"
-            Assert.Equal(1, DLLGXFileAccessFkt.ConvertSmartDacRecorderTimeInSecToDateTime(9, 0, dt, 1, DLLGXFileAccess.gxTimeZone, sDate))
+            Assert.Equal(1, DllGXFileAccessFkt.ConvertSmartDacRecorderTimeInSecToDateTime(9, 0, dt, 1, DllGXFileAccess.gxTimeZone, sDate))
             Assert.Equal("kept", sDate)
         Finally
             Environment.SetEnvironmentVariable("TZ", sTZ)
@@ -157,10 +157,10 @@ Public Class GXTests
     <Fact>
     Public Sub IncludeAndExcludeListsChooseChannelsByNumber()
         Dim sDate() As String = Nothing, sTime() As String = Nothing, sTimeEasy() As String = Nothing, sTimeMsec() As String = Nothing
-        Dim lstInclude = DLLGXFileAccessFkt.GXGetMeasDataEx(0, DataFile("sample.gds"), sDate, sTime, sTimeEasy, sTimeMsec, {"1001"}, Nothing)
+        Dim lstInclude = DllGXFileAccessFkt.GXGetMeasDataEx(0, DataFile("sample.gds"), sDate, sTime, sTimeEasy, sTimeMsec, {"1001"}, Nothing)
         Assert.Equal({1001}, lstInclude.Select(Function(r) r.Channel).Distinct.ToArray)
         Assert.Equal(2, lstInclude(0).ChannelIndex)
-        Dim lstExclude = DLLGXFileAccessFkt.GXGetMeasDataEx(0, DataFile("sample.gds"), sDate, sTime, sTimeEasy, sTimeMsec, Nothing, {"2"})
+        Dim lstExclude = DllGXFileAccessFkt.GXGetMeasDataEx(0, DataFile("sample.gds"), sDate, sTime, sTimeEasy, sTimeMsec, Nothing, {"2"})
         Assert.Equal({1, 1001}, lstExclude.Select(Function(r) r.Channel).Distinct.ToArray)
     End Sub
 
