@@ -84,24 +84,18 @@ Partial Module DllGXFileAccessFkt
 270:
                 End If
 
-                Dim ii As Integer
-                ii = liGroupNo
                 Dim j As Integer
 
 280:
                 For j = 0 To DLLGXFileAccess.chNumInGrp - 1
 290:
-                    Dim k As Integer
-                    k = j
 300:
-                    dy_iErrStatus = DLLGXFileAccess.DllGXFAGetGroupChInfo(lHandleLocal, ii, k, DLLGXFileAccess.chIdxInFile, DLLGXFileAccess.chShow, DLLGXFileAccess.chMin, DLLGXFileAccess.chMax, DLLGXFileAccess.zoneMin, DLLGXFileAccess.zoneMax, DLLGXFileAccess.tripShow01, DLLGXFileAccess.tripColor01, DLLGXFileAccess.tripValue01, DLLGXFileAccess.tripShow02, DLLGXFileAccess.tripColor02, DLLGXFileAccess.tripValue02, DLLGXFileAccess.tripShow03, DLLGXFileAccess.tripColor03, DLLGXFileAccess.tripValue03, DLLGXFileAccess.tripShow04, DLLGXFileAccess.tripColor04, DLLGXFileAccess.tripValue04, DLLGXFileAccess.chColor, DLLGXFileAccess.yAxisShow, DLLGXFileAccess.yAxisType)
+                    dy_iErrStatus = DLLGXFileAccess.DllGXFAGetGroupChInfo(lHandleLocal, liGroupNo, j, DLLGXFileAccess.chIdxInFile, DLLGXFileAccess.chShow, DLLGXFileAccess.chMin, DLLGXFileAccess.chMax, DLLGXFileAccess.zoneMin, DLLGXFileAccess.zoneMax, DLLGXFileAccess.tripShow01, DLLGXFileAccess.tripColor01, DLLGXFileAccess.tripValue01, DLLGXFileAccess.tripShow02, DLLGXFileAccess.tripColor02, DLLGXFileAccess.tripValue02, DLLGXFileAccess.tripShow03, DLLGXFileAccess.tripColor03, DLLGXFileAccess.tripValue03, DLLGXFileAccess.tripShow04, DLLGXFileAccess.tripColor04, DLLGXFileAccess.tripValue04, DLLGXFileAccess.chColor, DLLGXFileAccess.yAxisShow, DLLGXFileAccess.yAxisType)
 
 310:
                     ' Slots with a negative file index are skipped without reading channel info.
                     If DLLGXFileAccess.chIdxInFile >= 0 Then
-                        Dim lchIndex As Int16
 320:
-                        lchIndex = DLLGXFileAccess.chIdxInFile
 
 330:
 
@@ -110,14 +104,14 @@ Partial Module DllGXFileAccessFkt
 340:
                         fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 
-                        Dim vchAuswahlform As Int16
+                        Dim iChannelNo As Int16
 350:
-                        vchAuswahlform = Val(fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789", True))
+                        iChannelNo = Val(fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789", True))
 
 360:
                         ' Appends to whatever the entry already holds, so arrays passed in with
                         ' content accumulate.
-                        arGroupChannel(liGroupNo) += vchAuswahlform & ","
+                        arGroupChannel(liGroupNo) += iChannelNo & ","
 370:
                     End If
 380:
@@ -186,11 +180,8 @@ Partial Module DllGXFileAccessFkt
             Dim sGroupChannels As String = ""
             Dim sGroupChannelsName As String = ""
             Dim liGroupNo As Integer
-            Dim liGroupIdx As Integer
-            Dim arrayGroupstream As String
-            Dim lchIndex As Int16
+            Dim sChannelName As String
             Dim liChannelsInGroup As Integer
-            Dim liChannelIdx As Integer
 
 130:
 
@@ -221,47 +212,43 @@ Partial Module DllGXFileAccessFkt
                     lGE.lGroupNo = DLLGXFileAccess.grpNo
 250:
                     lGE.sGroupName = fkt_StrFilter(DLLGXFileAccess.groupName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
-                    liGroupIdx = liGroupNo
                     lGE.lGroupChannelCount = 0
 280:
                     For liChannelsInGroup = 0 To DLLGXFileAccess.chNumInGrp - 1
 
-                        arrayGroupstream = ""
-                        lchIndex = 0
+                        sChannelName = ""
 290:
-                        liChannelIdx = liChannelsInGroup
 300:
-                        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetGroupChInfo(lHandleLocal, liGroupIdx, liChannelIdx, DLLGXFileAccess.chIdxInFile, DLLGXFileAccess.chShow, DLLGXFileAccess.chMin, DLLGXFileAccess.chMax, DLLGXFileAccess.zoneMin, DLLGXFileAccess.zoneMax, DLLGXFileAccess.tripShow01, DLLGXFileAccess.tripColor01, DLLGXFileAccess.tripValue01, DLLGXFileAccess.tripShow02, DLLGXFileAccess.tripColor02, DLLGXFileAccess.tripValue02, DLLGXFileAccess.tripShow03, DLLGXFileAccess.tripColor03, DLLGXFileAccess.tripValue03, DLLGXFileAccess.tripShow04, DLLGXFileAccess.tripColor04, DLLGXFileAccess.tripValue04, DLLGXFileAccess.chColor, DLLGXFileAccess.yAxisShow, DLLGXFileAccess.yAxisType)
+                        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetGroupChInfo(lHandleLocal, liGroupNo, liChannelsInGroup, DLLGXFileAccess.chIdxInFile, DLLGXFileAccess.chShow, DLLGXFileAccess.chMin, DLLGXFileAccess.chMax, DLLGXFileAccess.zoneMin, DLLGXFileAccess.zoneMax, DLLGXFileAccess.tripShow01, DLLGXFileAccess.tripColor01, DLLGXFileAccess.tripValue01, DLLGXFileAccess.tripShow02, DLLGXFileAccess.tripColor02, DLLGXFileAccess.tripValue02, DLLGXFileAccess.tripShow03, DLLGXFileAccess.tripColor03, DLLGXFileAccess.tripValue03, DLLGXFileAccess.tripShow04, DLLGXFileAccess.tripColor04, DLLGXFileAccess.tripValue04, DLLGXFileAccess.chColor, DLLGXFileAccess.yAxisShow, DLLGXFileAccess.yAxisType)
 
 310:
                         If DLLGXFileAccess.chIdxInFile >= 0 Then
 320:
-                            lchIndex = DLLGXFileAccess.chIdxInFile
 
 330:
 
                             dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(lHandleLocal, DLLGXFileAccess.chIdxInFile, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
 
 340:
-                            arrayGroupstream = fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+                            sChannelName = fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 
-                            Dim vchAuswahlform As Int16
+                            Dim iChannelNo As Int16
 350:
                             ' Val returns a Double, and the conversion to Int16 throws when the
                             ' number exceeds 32767; the exception is logged and the groups
                             ' collected so far are returned.
-                            vchAuswahlform = Val(fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789", True))
+                            iChannelNo = Val(fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789", True))
                             ' Val yields 0 when the filtered name has no leading number, so such
                             ' channels are left out of both lists.
-                            If vchAuswahlform > 0 Then
+                            If iChannelNo > 0 Then
                                 ' A number already in the list is not appended again, and the
                                 ' channel count grows only when a number is appended. The list is
                                 ' searched with a comma on both sides, so 3 is not found in "13,".
-                                If Not ("," & sGroupChannels).Contains("," & vchAuswahlform & ",") Then
+                                If Not ("," & sGroupChannels).Contains("," & iChannelNo & ",") Then
 360:
-                                    sGroupChannelsName &= arrayGroupstream & ","
+                                    sGroupChannelsName &= sChannelName & ","
 361:
-                                    sGroupChannels &= vchAuswahlform & ","
+                                    sGroupChannels &= iChannelNo & ","
                                     lGE.lGroupChannelCount += 1
                                 End If
 
