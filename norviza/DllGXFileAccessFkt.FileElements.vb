@@ -19,15 +19,14 @@ Partial Module DllGXFileAccessFkt
         ' degree sign, underscore, percent, brackets, slash, asterisk and at sign.
         Const remarkstring As String = "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ "
 
-        ' Outputs of DllDXADVtoDateTime in its argument order: gyyy year, mym month, mytt day,
-        ' myHh hour, myMM minute, mySs second. Note that myMM is the minute, not the month.
+        ' Outputs of DllDXADVtoDateTime, in its argument order.
         Dim myhandle As Integer
-        Dim myHh As Integer
-        Dim mym As Integer
-        Dim gyyy As Integer
-        Dim mytt As Integer
-        Dim myMM As Integer
-        Dim mySs As Integer
+        Dim myHour As Integer
+        Dim myMonth As Integer
+        Dim myYear As Integer
+        Dim myDay As Integer
+        Dim myMinute As Integer
+        Dim mySecond As Integer
 
 10:
         ' The log text starts with the function and file name, so an error entry shows which file
@@ -41,25 +40,25 @@ Partial Module DllGXFileAccessFkt
 80:
 90:
 50:
-        ' These receive the outputs of GXGetBatchInfo. Only the object, position, measuring chain,
-        ' battery and file size are read afterwards. The position is padded for ti_L to ti_LLLL,
-        ' so 7 gives "7", "07", "007" and "0007".
-        Dim myCurrentStringpos As Integer
-        Dim myCurrentYear As String
-        Dim myCurrentObjekt, myCurrentBatterie, myCurrentMessKette As String
-        Dim my_myBatteriefile As String
-        Dim myfilesize As String
-        Dim myfunction As String
-        Dim mywetter As String
-        Dim mylogger As String
-        Dim mybatteriedircomplete, mybatteriefilecomplete, mybatteriefilenamecomplete As String
-        Dim myoldlhandle As String
-        Dim myBatchYear As String
-        Dim myBatterieroot As String
-        Dim myday, mymonth, myyyyy, myhour, mymin, mysecond As String
-        Dim myticks As String
-        Dim myticks1 As String
-        Dim myticks2 As String
+        ' These receive the outputs of GXGetBatchInfo. Only the batch flag, batch name, batch
+        ' number and the three comments are read afterwards. The batch number is padded for ti_L
+        ' to ti_LLLL, so 7 gives "7", "07", "007" and "0007".
+        Dim myBatchNo As Integer
+        Dim myBatchFlag As String
+        Dim myBatchName, myBatchComment2, myBatchComment1 As String
+        Dim myBatchApplication As String
+        Dim myBatchComment3 As String
+        Dim myStartAction As String
+        Dim myStartUser As String
+        Dim myStopAction As String
+        Dim myStopUser, myBatchText1, myBatchText2 As String
+        Dim myBatchText3 As String
+        Dim myBatchText4 As String
+        Dim myBatchText5 As String
+        Dim myBatchText6, myBatchText7, myBatchText8, myCommentUser1, myCommentTime1, myCommentUser2 As String
+        Dim myCommentTime2 As String
+        Dim myCommentUser3 As String
+        Dim myCommentTime3 As String
 
         ' The numeric line labels are there so that Err.Erl in the Catch block can report the last
         ' label reached before the failure.
@@ -87,13 +86,13 @@ Partial Module DllGXFileAccessFkt
             ' Only the low part of the start time is converted. The year is reduced to two digits
             ' and then widened again with a pivot at 70. For example, 2023 gives ti_YY "23" and
             ' ti_YYYY "2023", while 1995 gives "95" and "1995".
-            DllDXADVFileAccess.DllDXADVtoDateTime(DLLGXFileAccess.startTimeSec.low, gyyy, mym, mytt, myHh, myMM, mySs)
-190:        ti_DD = mytt.ToString("00")
-200:        ti_MM = mym.ToString("00")
-210:        ti_YY = Right(gyyy.ToString("00"), 2)
-220:        ti_HH = myHh.ToString("00")
-230:        ti__mm = myMM.ToString("00")
-240:        ti_SS = mySs.ToString("00")
+            DllDXADVFileAccess.DllDXADVtoDateTime(DLLGXFileAccess.startTimeSec.low, myYear, myMonth, myDay, myHour, myMinute, mySecond)
+190:        ti_DD = myDay.ToString("00")
+200:        ti_MM = myMonth.ToString("00")
+210:        ti_YY = Right(myYear.ToString("00"), 2)
+220:        ti_HH = myHour.ToString("00")
+230:        ti__mm = myMinute.ToString("00")
+240:        ti_SS = mySecond.ToString("00")
 250:        ti_YYYY = IIf(Val(ti_YY) >= 70, "19" & ti_YY, "20" & ti_YY)
 260:        ti_C = Trim(DLLGXFileAccess.fileSerial.ToString)
 270:        ti_S = Trim(DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.hardwareID, textstring, True))
@@ -226,17 +225,17 @@ Partial Module DllGXFileAccessFkt
             Next
 730:
 740:
-750:        GXGetBatchInfo(lhandle, sFileName, myCurrentYear, myCurrentObjekt, myCurrentStringpos, my_myBatteriefile, myCurrentMessKette, myCurrentBatterie, myfilesize, myfunction, mywetter, mylogger, mybatteriedircomplete, mybatteriefilecomplete, mybatteriefilenamecomplete, myoldlhandle, myBatchYear, myBatterieroot, myday, mymonth, myyyyy, myhour, mymin, mysecond, myticks, myticks1, myticks2)
+750:        GXGetBatchInfo(lhandle, sFileName, myBatchFlag, myBatchName, myBatchNo, myBatchApplication, myBatchComment1, myBatchComment2, myBatchComment3, myStartAction, myStartUser, myStopAction, myStopUser, myBatchText1, myBatchText2, myBatchText3, myBatchText4, myBatchText5, myBatchText6, myBatchText7, myBatchText8, myCommentUser1, myCommentTime1, myCommentUser2, myCommentTime2, myCommentUser3, myCommentTime3)
 
-760:        If myCurrentYear Then
-770:            ti_B = DllDXFileAccess.fkt_StrFilter(myCurrentObjekt, textstring, True)
-780:            ti_L = Trim(Str(myCurrentStringpos))
-790:            ti_LL = myCurrentStringpos.ToString("00")
-800:            ti_LLL = myCurrentStringpos.ToString("000")
-810:            ti_LLLL = myCurrentStringpos.ToString("0000")
-820:            ti_C1 = myCurrentMessKette
-830:            ti_C2 = myCurrentBatterie
-840:            ti_C3 = myfilesize
+760:        If myBatchFlag Then
+770:            ti_B = DllDXFileAccess.fkt_StrFilter(myBatchName, textstring, True)
+780:            ti_L = Trim(Str(myBatchNo))
+790:            ti_LL = myBatchNo.ToString("00")
+800:            ti_LLL = myBatchNo.ToString("000")
+810:            ti_LLLL = myBatchNo.ToString("0000")
+820:            ti_C1 = myBatchComment1
+830:            ti_C2 = myBatchComment2
+840:            ti_C3 = myBatchComment3
 
 850:
             Else
