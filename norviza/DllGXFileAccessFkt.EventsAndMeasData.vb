@@ -248,10 +248,8 @@ Partial Module DllGXFileAccessFkt
             xStep = 110
             sec = Val(sTime(0))
             xStep = 120
-            Dim nRow As Integer = 9
             xStep = 130
 
-            Dim nCol As Integer = 9
             Dim row As Integer
             Dim col As Integer
 
@@ -268,7 +266,7 @@ Partial Module DllGXFileAccessFkt
 
             xStep = 180
 
-            Dim dechappen As Integer
+            Dim iRowCount As Integer
 
             xStep = 440
             lFileHandle = lhandle
@@ -280,9 +278,7 @@ Partial Module DllGXFileAccessFkt
                              logDigit, crcStatus, trigIdx, trigTimeSec, trigTimeMsec)
 
             xStep = 190
-            Dim mCookie As Long = 0
             xStep = 200
-            Dim mStatus As Long = 0
 
             xStep = 210
 
@@ -321,41 +317,31 @@ Partial Module DllGXFileAccessFkt
             xStep = 300
             ' The row count is passed to every Get*DataEx call. Arrays sized with it have upper
             ' bound iValidNum.
-            dechappen = iValidNum
+            iRowCount = iValidNum
 
             xStep = 310
-            Dim iCIndexInFile() As Integer
 
             xStep = 320
-            ReDim iCIndexInFile(dechappen)
-            Dim lStatusValue() As Long
 
             xStep = 330
             'Vereinbart Array zur Übergabe an dlldxfileaccess.
-            Dim adDataValueS() As Integer, adDataQualityS() As Short
-            Dim alAlarmStatus() As Byte
             Dim adStatusDyn() As Integer
             'Array zur Entgegennahme der Messdaten
             Dim adDatenX() As Long 'dimensionieren
 
             xStep = 340
-            ReDim adDataValueS(dechappen)
             xStep = 350
             xStep = 360
-            ReDim adDataQualityS(dechappen)
             xStep = 370
             ReDim adDatenX(iValidNum)
             xStep = 380
-            ReDim lStatusValue(iValidNum)
             xStep = 390
-            ReDim adDatenX(dechappen)
+            ReDim adDatenX(iRowCount)
             xStep = 400
-            ReDim lStatusValue(dechappen)
             xStep = 410
             xStep = 420
-            ReDim alAlarmStatus(dechappen)
             xStep = 430
-            ReDim adStatusDyn(dechappen)
+            ReDim adStatusDyn(iRowCount)
 
             xStep = 460
             xStep = 470
@@ -383,10 +369,10 @@ Partial Module DllGXFileAccessFkt
                     xStep = 560
                     If (lChannelDataType(ch) = 1) Then
 
-                        'DT_BOOL: dechappen ist es die Zeile, die eingelsen wird
+                        'DT_BOOL: iRowCount ist es die Zeile, die eingelsen wird
                         xStep = 570
 
-                        Dim oValueS As Array = DllGXFAGetBoolDataEx(lFileHandle, chIdxInFile, 0, dechappen, realNum, bEventFile)
+                        Dim oValueS As Array = DllGXFAGetBoolDataEx(lFileHandle, chIdxInFile, 0, iRowCount, realNum, bEventFile)
                         xStep = 580
 
                         For row = 0 To iValidNum - 1
@@ -399,7 +385,7 @@ Partial Module DllGXFileAccessFkt
                         xStep = 620
                     ElseIf (lChannelDataType(ch) = 2) Then
                         xStep = 630
-                        Dim oValueS As Array = DllGXFAGetShortDataEx(lFileHandle, chIdxInFile, 0, dechappen, realNum, bEventFile)
+                        Dim oValueS As Array = DllGXFAGetShortDataEx(lFileHandle, chIdxInFile, 0, iRowCount, realNum, bEventFile)
                         xStep = 640
                         For row = 0 To iValidNum - 1
                             xStep = 650
@@ -415,7 +401,7 @@ Partial Module DllGXFileAccessFkt
                     Else
                         xStep = 690
 
-                        Dim oValueS As Array = DllGXFAGetLongDataEx(lFileHandle, chIdxInFile, 0, dechappen, realNum, bEventFile)
+                        Dim oValueS As Array = DllGXFAGetLongDataEx(lFileHandle, chIdxInFile, 0, iRowCount, realNum, bEventFile)
                         xStep = 700
                         For row = 0 To iValidNum - 1
                             xStep = 710
@@ -436,7 +422,7 @@ Partial Module DllGXFileAccessFkt
                     If (lChannelDataType(ch) = 1) Then
 
                         xStep = 780
-                        Dim oValueS As Array = DllGXFAGetBoolDataEx(lFileHandle, chIdxInFile, 0, dechappen, realNum, bEventFile)
+                        Dim oValueS As Array = DllGXFAGetBoolDataEx(lFileHandle, chIdxInFile, 0, iRowCount, realNum, bEventFile)
                         xStep = 790
                         For row = 0 To iValidNum - 1
                             xStep = 800
@@ -450,7 +436,7 @@ Partial Module DllGXFileAccessFkt
                         xStep = 840
                     ElseIf (lChannelDataType(ch) = 2) Then
                         xStep = 850
-                        Dim oValueS As Array = DllGXFAGetShortDataEx(lFileHandle, chIdxInFile, 0, dechappen, realNum, bEventFile)
+                        Dim oValueS As Array = DllGXFAGetShortDataEx(lFileHandle, chIdxInFile, 0, iRowCount, realNum, bEventFile)
                         xStep = 860
                         For row = 0 To iValidNum - 1
                             xStep = 870
@@ -464,7 +450,7 @@ Partial Module DllGXFileAccessFkt
                         xStep = 910
                     Else
                         xStep = 920
-                        Dim oValueS As Array = DllGXFAGetLongDataEx(lFileHandle, chIdxInFile, 0, dechappen, realNum, bEventFile)
+                        Dim oValueS As Array = DllGXFAGetLongDataEx(lFileHandle, chIdxInFile, 0, iRowCount, realNum, bEventFile)
                         xStep = 930
                         For row = 0 To iValidNum - 1
                             xStep = 940
@@ -483,7 +469,7 @@ Partial Module DllGXFileAccessFkt
                 xStep = 1010
                 Dim oAlarmS As Array
                 ' Alarm data has one entry per row in both file types and is stored as text.
-                oAlarmS = DllGXFAGetAlarmDataEx(lFileHandle, chIdxInFile, 0, dechappen, realNum, bEventFile)
+                oAlarmS = DllGXFAGetAlarmDataEx(lFileHandle, chIdxInFile, 0, iRowCount, realNum, bEventFile)
                 xStep = 1020
                 For row = 0 To iValidNum - 1
                     xStep = 1030
@@ -493,7 +479,7 @@ Partial Module DllGXFileAccessFkt
                 xStep = 1050
 
                 xStep = 1060
-                Dim oStatusS As Array = DllGXFAGetStatusEx(lFileHandle, chIdxInFile, 0, dechappen, realNum, bEventFile)
+                Dim oStatusS As Array = DllGXFAGetStatusEx(lFileHandle, chIdxInFile, 0, iRowCount, realNum, bEventFile)
                 xStep = 1070
                 For row = 0 To iValidNum - 1
                     xStep = 1080
@@ -510,9 +496,9 @@ Partial Module DllGXFileAccessFkt
             Next
 
             xStep = 1160
-            Dim Mintime As Long
+            Dim lTimeSec As Long
             xStep = 1170
-            Dim Sectime As Long
+            Dim lTimeMsec As Long
             Dim dtMeasTime As DateTime
 
             xStep = 1180
@@ -521,12 +507,12 @@ Partial Module DllGXFileAccessFkt
             adDatenX(0) = CLng((MemInfoInFile.tsTime_Sec.ToString) + (MemInfoInFile.tsTime_Msec.ToString("000")))
 
             xStep = 1200
-            Mintime = MemInfoInFile.tsTime_Sec
+            lTimeSec = MemInfoInFile.tsTime_Sec
             xStep = 1210
-            Sectime = MemInfoInFile.tsTime_Msec
+            lTimeMsec = MemInfoInFile.tsTime_Msec
 
             xStep = 1220
-            dtMeasTime = DllMXFileAccess.DisplayTimeMX(CInt(Mintime), CInt(Sectime), "", "", "", "", "")
+            dtMeasTime = DllMXFileAccess.DisplayTimeMX(CInt(lTimeSec), CInt(lTimeMsec), "", "", "", "", "")
             xStep = 1230
             ' ToShortDateString and ToLongTimeString follow the current culture.
             sDate(0) = dtMeasTime.ToShortDateString
@@ -536,7 +522,7 @@ Partial Module DllGXFileAccessFkt
 
             xStep = 1250
             ' Padded to three digits, e.g. 5 becomes "005".
-            sTimeMsec(0) = Sectime.ToString("000")
+            sTimeMsec(0) = lTimeMsec.ToString("000")
             xStep = 1260
             sTime(0) = sTimeEasy(0) & "." & sTimeMsec(0)
 
@@ -551,21 +537,21 @@ Partial Module DllGXFileAccessFkt
                 ' Splits the count back: the last three digits are milliseconds and the rest is
                 ' seconds. 1600000000505 gives 1600000000 s and 505 ms. The number needs at least
                 ' four digits, so the start seconds must not be 0.
-                Mintime = CLng(Microsoft.VisualBasic.Left(adDatenX(j).ToString, (adDatenX(j).ToString.Length - 3)))
+                lTimeSec = CLng(Microsoft.VisualBasic.Left(adDatenX(j).ToString, (adDatenX(j).ToString.Length - 3)))
                 xStep = 1300
-                Sectime = CLng(Microsoft.VisualBasic.Right(adDatenX(j).ToString, 3))
+                lTimeMsec = CLng(Microsoft.VisualBasic.Right(adDatenX(j).ToString, 3))
 
                 xStep = 1310
-                dtMeasTime = DllMXFileAccess.DisplayTimeMX(CInt(Mintime), CInt(Sectime), "", "", "", "", "")
+                dtMeasTime = DllMXFileAccess.DisplayTimeMX(CInt(lTimeSec), CInt(lTimeMsec), "", "", "", "", "")
                 xStep = 1320
                 sDate(j) = dtMeasTime.ToShortDateString
                 xStep = 1330
                 sTimeEasy(j) = dtMeasTime.ToLongTimeString
                 xStep = 1340
-                sTimeMsec(j) = Sectime.ToString("000")
+                sTimeMsec(j) = lTimeMsec.ToString("000")
 
                 xStep = 1350
-                sTime(j) = sTimeEasy(j).ToString & "." & (Sectime.ToString("000"))
+                sTime(j) = sTimeEasy(j) & "." & (lTimeMsec.ToString("000"))
 
                 xStep = 1370
             Next
