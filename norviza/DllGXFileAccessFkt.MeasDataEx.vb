@@ -21,7 +21,7 @@ Partial Module DllGXFileAccessFkt
 20:     slog.Append("DLLGXFileAccessFkt.GXGetMeasDataEx").AppendLine()
 30:     slog.Append(sFileName).AppendLine()
 
-40:     Dim iOpen As Integer = 0
+40:     Dim iFileHandle As Integer = 0
 
         'ziel datentabelle
 50:
@@ -47,28 +47,28 @@ Partial Module DllGXFileAccessFkt
             ' '' ''                          　　　┣●GetCommonInfo　共通情報の取得
             ' '' ''                          　　　┗●GetChannelNumInfo　チャネル数の取得　
             ' '' ''--------------------------------------------------------------------------------
-150:        iOpen = lhandle
+150:        iFileHandle = lhandle
 160:        If lhandle = 0 Then
                 ' The handle is opened only in this case. The close at the end uses the same test,
                 ' so a handle passed in by the caller is never closed here.
-                dy_iErrStatus = DLLGXFileAccess.DllGXFAOpenFile(sFileName, iOpen)
+                dy_iErrStatus = DLLGXFileAccess.DllGXFAOpenFile(sFileName, iFileHandle)
             End If
 
             ' Receive variables
 170:
-180:        Dim datetimefactor As Integer
+180:        Dim iStartTimeMsec As Integer
 190:
 200:        Dim scaninterval As Long = 0
 210:        Dim startTimeISec As Long = 0
 220:        Dim startTimeIMsec As Long = 0
             ' SmartDAC Recoder
-230:        Dim DR_datahasExtendedRes As Boolean = False
+230:        Dim bEventFile As Boolean = False
 
             'Common
             'GetConnectInfo
-240:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetConnectInfo(iOpen, DLLGXFileAccess.fileSerial, DLLGXFileAccess.fileType, DLLGXFileAccess.guid(0), DLLGXFileAccess.fileguid(0), DLLGXFileAccess.hardwareID, DLLGXFileAccess.timeChangeFlag, DLLGXFileAccess.startSerial, DLLGXFileAccess.endSerial, DLLGXFileAccess.startTimeSec, datetimefactor, DLLGXFileAccess.endTimeSec, DLLGXFileAccess.endTimeMsec, DLLGXFileAccess.startFactor, DLLGXFileAccess.endFactor)
+240:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetConnectInfo(iFileHandle, DLLGXFileAccess.fileSerial, DLLGXFileAccess.fileType, DLLGXFileAccess.guid(0), DLLGXFileAccess.fileguid(0), DLLGXFileAccess.hardwareID, DLLGXFileAccess.timeChangeFlag, DLLGXFileAccess.startSerial, DLLGXFileAccess.endSerial, DLLGXFileAccess.startTimeSec, iStartTimeMsec, DLLGXFileAccess.endTimeSec, DLLGXFileAccess.endTimeMsec, DLLGXFileAccess.startFactor, DLLGXFileAccess.endFactor)
             'GetCommonInfo
-250:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetCommonInfo(iOpen, DLLGXFileAccess.modeCode, DLLGXFileAccess.fileHeader, DLLGXFileAccess.dataNum, DLLGXFileAccess.scanInterval, DLLGXFileAccess.dstFlag, DLLGXFileAccess.gxTimeZone, DLLGXFileAccess.logDigit, DLLGXFileAccess.crcStatus, DLLGXFileAccess.trigIdx, DLLGXFileAccess.trigTimeSec, DLLGXFileAccess.trigTimeMsec)
+250:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetCommonInfo(iFileHandle, DLLGXFileAccess.modeCode, DLLGXFileAccess.fileHeader, DLLGXFileAccess.dataNum, DLLGXFileAccess.scanInterval, DLLGXFileAccess.dstFlag, DLLGXFileAccess.gxTimeZone, DLLGXFileAccess.logDigit, DLLGXFileAccess.crcStatus, DLLGXFileAccess.trigIdx, DLLGXFileAccess.trigTimeSec, DLLGXFileAccess.trigTimeMsec)
 
             ' Each sample takes the first event whose lEventStartIndex equals startSerial.low + j.
             ' List.Find stops at the first match, so further events on the same serial are not
@@ -99,7 +99,7 @@ Partial Module DllGXFileAccessFkt
                 ' index 2j, max at 2j + 1. For example, sample 3 reads elements 6 and 7. Linear
                 ' channels read the min of each pair (index 2j), and min and max are set equal.
                 Case 1
-                    DR_datahasExtendedRes = False
+                    bEventFile = False
 270:
                 ' With fileType 2 every channel type gives one value per sample, and min equals
                 ' max. The boolean and non-linear loops stop at realNum - 1, while the linear
@@ -107,7 +107,7 @@ Partial Module DllGXFileAccessFkt
                 Case 2
                     ' Any fileType other than 1 or 2 leaves this flag at its initial False, so
                     ' such files are read like fileType 1.
-                    DR_datahasExtendedRes = True
+                    bEventFile = True
 280:
             End Select
 
@@ -115,10 +115,10 @@ Partial Module DllGXFileAccessFkt
 
 300:        startTimeISec = DLLGXFileAccess.startTimeSec.low
 
-310:        startTimeIMsec = datetimefactor
+310:        startTimeIMsec = iStartTimeMsec
 
             'GetChannelNumInfo
-320:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelNumInfo(iOpen, DLLGXFileAccess.measNum, DLLGXFileAccess.mathNum, DLLGXFileAccess.commNum)
+320:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelNumInfo(iFileHandle, DLLGXFileAccess.measNum, DLLGXFileAccess.mathNum, DLLGXFileAccess.commNum)
 
 330:        Dim measNum As Integer = DLLGXFileAccess.measNum
 
@@ -156,7 +156,7 @@ Partial Module DllGXFileAccessFkt
 430:            For i = 0 To (mathNum + measNum + commNum) - 1  'Die Arraystruktur in VB beginnt mit ‚0‘
 440:                channelindex = i
 
-450:                dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(iOpen, channelindex, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+450:                dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(iFileHandle, channelindex, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
 
 460:                chnlName = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 
@@ -202,7 +202,7 @@ Partial Module DllGXFileAccessFkt
 
 750:            For i = 1 To (mathNum + measNum + commNum)
 760:                channelindex = i - 1
-770:                dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(iOpen, channelindex, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+770:                dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(iFileHandle, channelindex, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
 
 780:                chnlName = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 790:                If chnlName.StartsWith("CHA") Then
@@ -253,7 +253,7 @@ Partial Module DllGXFileAccessFkt
 
 1090:           For i = 1 To (mathNum + measNum + commNum)
 1100:               channelindex = i - 1
-1110:               dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(iOpen, channelindex, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+1110:               dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(iFileHandle, channelindex, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
 
 1120:               chnlName = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 1130:               If chnlName.StartsWith("CHA") Then
@@ -379,10 +379,10 @@ Partial Module DllGXFileAccessFkt
 1850:           DLLGXFileAccess.chIdxInFile = gxMeasInfos(i).iChannelIndex
 
 1860:           gxMeasInfo = gxMeasInfos.FindLast(Function(value) value.iChannelIndex = DLLGXFileAccess.chIdxInFile)
-1870:           If DR_datahasExtendedRes Then
+1870:           If bEventFile Then
 
 1880:               If gxMeasInfo.iChannelTyp = 1 Then
-1890:                   getcollected = DllGXFAGetBoolDataEx(iOpen, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, DR_datahasExtendedRes)
+1890:                   getcollected = DllGXFAGetBoolDataEx(iFileHandle, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, bEventFile)
                         '---
 1900:                   For j = 0 To DLLGXFileAccess.realNum - 1
 1910:                       rMeasDatasMin(j) = Convert.ToInt32(getcollected.GetValue(j))
@@ -394,7 +394,7 @@ Partial Module DllGXFileAccessFkt
 1960:
                     ElseIf gxMeasInfo.iChannelTyp = 2 Then
 
-1970:                   gliData = DllGXFAGetShortDataEx(iOpen, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, DR_datahasExtendedRes)
+1970:                   gliData = DllGXFAGetShortDataEx(iFileHandle, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, bEventFile)
 
 1980:                   If gxMeasInfo.ilinScale = 1 Then
 1990:                       For j = 0 To dataNum - 1
@@ -419,7 +419,7 @@ Partial Module DllGXFileAccessFkt
 2130:
                     Else
 
-2140:                   glData = DllGXFAGetLongDataEx(iOpen, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, DR_datahasExtendedRes)
+2140:                   glData = DllGXFAGetLongDataEx(iFileHandle, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, bEventFile)
 
 2150:                   If gxMeasInfo.ilinScale = 1 Then
 2160:                       For j = 0 To dataNum - 1
@@ -448,7 +448,7 @@ Partial Module DllGXFileAccessFkt
 2320:               k = 0
 
 2330:               If gxMeasInfo.iChannelTyp = 1 Then
-2340:                   getcollected = DllGXFAGetBoolDataEx(iOpen, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, DR_datahasExtendedRes)
+2340:                   getcollected = DllGXFAGetBoolDataEx(iFileHandle, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, bEventFile)
                         '---
 2350:                   For j = 0 To dataNum - 1
 2360:                       k = j * 2
@@ -460,7 +460,7 @@ Partial Module DllGXFileAccessFkt
                         Next
 2420:
                     ElseIf gxMeasInfo.iChannelTyp = 2 Then
-2430:                   gliData = DllGXFAGetShortDataEx(iOpen, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, DR_datahasExtendedRes)
+2430:                   gliData = DllGXFAGetShortDataEx(iFileHandle, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, bEventFile)
 2440:                   If gxMeasInfo.ilinScale = 1 Then
 2450:                       For j = 0 To dataNum - 1
 2460:                           rMeasDatasMin(j) = Convert.ToInt32(gliData.GetValue(j * 2)) / gxMeasInfo.dDecPoint
@@ -483,7 +483,7 @@ Partial Module DllGXFileAccessFkt
                         End If
 2600:
                     Else
-2610:                   glData = DllGXFAGetLongDataEx(iOpen, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, DR_datahasExtendedRes)
+2610:                   glData = DllGXFAGetLongDataEx(iFileHandle, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, bEventFile)
 
 2620:                   If gxMeasInfo.ilinScale = 1 Then
 2630:                       For j = 0 To dataNum - 1
@@ -514,7 +514,7 @@ Partial Module DllGXFileAccessFkt
 2800:
 
                 'Alarm Daten abholen
-2810:           getcollected = DllGXFAGetAlarmDataEx(iOpen, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, DR_datahasExtendedRes)
+2810:           getcollected = DllGXFAGetAlarmDataEx(iFileHandle, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, bEventFile)
 
 2820:           For j = 0 To dataNum - 1
 2830:               iAlarmStatus(j) = Convert.ToString(getcollected.GetValue(j))
@@ -522,7 +522,7 @@ Partial Module DllGXFileAccessFkt
                 Next
 2850:
 
-2860:           getcollected = DllGXFAGetStatusEx(iOpen, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, DR_datahasExtendedRes)
+2860:           getcollected = DllGXFAGetStatusEx(iFileHandle, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, bEventFile)
 2870:           For j = 0 To dataNum - 1
 2880:               iAlarmStatusTEMP(j) = Convert.ToInt32(getcollected.GetValue(j))
 2890:
@@ -639,7 +639,7 @@ Partial Module DllGXFileAccessFkt
 3680:   If lhandle = 0 Then
             ' This runs after the Try block, so a handle opened here is also closed when reading
             ' failed part way.
-            DLLGXFileAccess.DllGXFACloseFile(iOpen)
+            DLLGXFileAccess.DllGXFACloseFile(iFileHandle)
         End If
 
 3690:   Return gxMeasDatas
