@@ -43,7 +43,7 @@ Partial Module DllGXFileAccessFkt
       Dim sFileType As String, dy_sDeviceType As String, dy_sSerialNo As String, sFileMessage As String
       Dim lMeasChannelCount As Integer, lMathChannelCount As Integer, lExtChannelCount As Integer, lValidDataCount As Integer
       Dim sStartTime As String, sEndTime As String, sStartTimeEasy As String, sEndTimeEasy As String
-      Dim sSampleRate As String, sTimeCorrect As String, sTriggerDateTime As String, sTriggerTime As String, sTriggerInfo As String
+      Dim sSampleRate As String, sTimeCorrect As String, sTriggerDateTime As String, sTriggerDate As String, sTriggerTime As String
       Dim lTriggerNo As Integer, lLoginUserNum As Integer
       Dim sStartUserName As String, sStopUserName As String, sStartedBy As String, sStoppedBy As String, sStartingCond As String, sDividingCond As String
       Dim lAux1 As Integer, lAux2 As Integer
@@ -53,9 +53,9 @@ Partial Module DllGXFileAccessFkt
       Dim sBatchComment1 As String, sBatchComment2 As String, sBatchComment3 As String
       Dim sBatchText1 As String, sBatchText2 As String, sBatchText3 As String, sBatchText4 As String, sBatchText5 As String, sBatchText6 As String, sBatchText7 As String, sBatchText8 As String
       Dim sBatchAux1 As String, sBatchAux2 As String, sBatchAux3 As String, sBatchAux4 As String, sBatchAux5 As String, sBatchAux6 As String, sBatchAux7 As String, sBatchAux8 As String, sBatchAux9 As String, sBatchAux10 As String
-      Dim sStartTimeDispEasy As String, sStartTimeDisp As String, sEndTimeDisp As String, sEndTimeDispEasy As String
+      Dim sStartTimeMsec As String, sStartDate As String, sEndDate As String, sEndTimeMsec As String
       Dim lStartSerial As Integer, lEndSerial As Integer, lTimeZone As Integer, lLogDigit As Integer, lLogNum As Integer, lSignatureNum As Integer
-      Dim sProcessType As String, sCalibrationMode As String, sDateTime As String
+      Dim sProcessType As String, sCalibrationMode As String, sTriggerTimeMsec As String
       Dim cCls_ListSign As cls_ListSign
       Dim dt_Sign As List(Of cls_ListSign)
       Dim sSplitList() As String
@@ -92,9 +92,9 @@ Partial Module DllGXFileAccessFkt
 220:
          sTriggerDateTime = ""
 230:
-         sTriggerTime = ""
+         sTriggerDate = ""
 240:
-         sTriggerInfo = ""
+         sTriggerTime = ""
 250:
 260:
 270:
@@ -170,9 +170,9 @@ Partial Module DllGXFileAccessFkt
 680:
          sBatchAux10 = ""
 690:
-         sStartTimeDispEasy = ""
+         sStartTimeMsec = ""
 700:
-         sStartTimeDisp = ""
+         sStartDate = ""
 710:
 720:
 730:
@@ -182,15 +182,14 @@ Partial Module DllGXFileAccessFkt
 760:
          sCalibrationMode = ""
 770:
-         sDateTime = ""
+         sTriggerTimeMsec = ""
 780:
          ' iFileID stays the handle for the two reads below and is closed once they are done.
          dy_iErrStatus = DllGXFAOpenFile(sFileName, iFileID)
 
 790:
-         ' All outputs are ByRef and positional. The display and "Easy" time strings are
-         ' interleaved in the callee's order, not in the order they are declared here.
-         GXGetInfo(iFileID, sFileName, lFileStatus, sFileType, dy_sDeviceType, dy_sSerialNo, sFileMessage, lMeasChannelCount, lMathChannelCount, lExtChannelCount, lValidDataCount, sStartTime, sEndTime, sSampleRate, sTimeCorrect, sTriggerDateTime, sTriggerTime, sTriggerInfo, lTriggerNo, lLoginUserNum, sStartUserName, sStopUserName, sStartedBy, sStoppedBy, sStartingCond, sDividingCond, lAux1, lAux2, dy_sGroupName, lAlarmNum, lEventNum, lAux3, lAux4, lAux5, sStartTimeDisp, sStartTimeDispEasy, sStartTimeEasy, sEndTimeEasy, sEndTimeDisp, sEndTimeDispEasy, lStartSerial, lEndSerial, lTimeZone, lLogDigit, lImageNum, lDayLightSetting, lLogNum, lSignatureNum, sProcessType, sCalibrationMode, sDateTime)
+         ' All outputs are ByRef and positional.
+         GXGetInfo(iFileID, sFileName, lFileStatus, sFileType, dy_sDeviceType, dy_sSerialNo, sFileMessage, lMeasChannelCount, lMathChannelCount, lExtChannelCount, lValidDataCount, sStartTime, sEndTime, sSampleRate, sTimeCorrect, sTriggerDateTime, sTriggerDate, sTriggerTime, lTriggerNo, lLoginUserNum, sStartUserName, sStopUserName, sStartedBy, sStoppedBy, sStartingCond, sDividingCond, lAux1, lAux2, dy_sGroupName, lAlarmNum, lEventNum, lAux3, lAux4, lAux5, sStartDate, sStartTimeMsec, sStartTimeEasy, sEndTimeEasy, sEndDate, sEndTimeMsec, lStartSerial, lEndSerial, lTimeZone, lLogDigit, lImageNum, lDayLightSetting, lLogNum, lSignatureNum, sProcessType, sCalibrationMode, sTriggerTimeMsec)
 
 800:
          ' Positional ByRef outputs: the aux strings go in the order 7 to 10, then 1, 4, 2, 5, 3,
@@ -241,9 +240,9 @@ Partial Module DllGXFileAccessFkt
 960:
          oitems.Add("Data Count: " & vbTab & Trim(Str(lValidDataCount)))
 970:
-         oitems.Add("Start Time: " & vbTab & sStartTimeDisp & " " & sStartTimeDispEasy)
+         oitems.Add("Start Time: " & vbTab & sStartDate & " " & sStartTimeMsec)
 980:
-         oitems.Add("End Time: " & vbTab & sEndTimeDisp & " " & sEndTimeDispEasy)
+         oitems.Add("End Time: " & vbTab & sEndDate & " " & sEndTimeMsec)
 990:
          oitems.Add("Start Serial: " & vbTab & lStartSerial)
 1000:
@@ -267,7 +266,7 @@ Partial Module DllGXFileAccessFkt
 1090:
          oitems.Add("Time Correct.: " & vbTab & sTimeCorrect)
 1100:
-         oitems.Add("Trigger Time: " & vbTab & sTriggerTime & " " & sDateTime)
+         oitems.Add("Trigger Time: " & vbTab & sTriggerDate & " " & sTriggerTimeMsec)
 1110:
          oitems.Add("Trigger No: " & vbTab & Trim(Str(lTriggerNo)))
 1120:
@@ -546,7 +545,7 @@ Partial Module DllGXFileAccessFkt
 50:
          Dim iFileID, lLoginUserNum, ilevel, lUserID, lUseridLen As Integer
          Dim sUserShortname As String
-         Dim sPwd, sPwdLEN As Integer
+         Dim lPwd, lPwdLen As Integer
 60:
 70:
 80:
@@ -575,7 +574,7 @@ Partial Module DllGXFileAccessFkt
 220:
          For i = 0 To lLoginUserNum - 1
 230:
-            DllGXFAGetLoginUserInfo(iFileID, i, ilevel, lUserID, sUserShortname, sPwd, sPwdLEN)
+            DllGXFAGetLoginUserInfo(iFileID, i, ilevel, lUserID, sUserShortname, lPwd, lPwdLen)
 240:
             sUserName(i) = sUserShortname
 250:
