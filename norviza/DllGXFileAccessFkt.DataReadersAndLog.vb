@@ -136,7 +136,7 @@ Partial Module DllGXFileAccessFkt
 90:         k = beginDataIdx
 100:        j = 0
 110:        While (k < beginDataIdx + dataNum)
-120:            DllGXFAGetBoolData(CInt(handle), CInt(chIdx), CInt(k), CInt(rng), buf(0), realNum)
+120:            DllGXFAGetBoolData(CInt(handle), CInt(chIdx), k, rng, buf(0), realNum)
 130:            If (bEventfile = True) Then
 140:                boolData(j) = buf(0)
 150:            Else
@@ -275,7 +275,7 @@ Partial Module DllGXFileAccessFkt
                 'Send data to array longData
 170:            For j = 0 To (realNum * rng - 1)
 180:                bufIdx = j + nOrg * rng
-190:                longData(bufIdx) = CType((tmpData(j)), Integer)
+190:                longData(bufIdx) = tmpData(j)
 200:            Next
 210:            nOrg = nOrg + num
 220:        End While
@@ -373,7 +373,7 @@ Partial Module DllGXFileAccessFkt
         Dim output As List(Of cls_ListLog)
         Dim logSerial As Integer
         Dim logTime As DLLGXFileAccess.GXFATime64
-        Dim timeSecond As Integer
+        Dim logTimeMsec As Integer
         Dim logFactor As Integer
         Dim subLogNum As Integer
         Dim logUser As String
@@ -426,7 +426,7 @@ Partial Module DllGXFileAccessFkt
 220:        For tmpI = 0 To logNum - 1
 230:            logInfo = New cls_ListLog
 240:            DLLGXFileAccess.DllGXFAGetLogInfo(tempHandle, tmpI, logSerial, _
-                                                  logTime, timeSecond, logFactor, _
+                                                  logTime, logTimeMsec, logFactor, _
                                                   DLLGXFileAccess.action, _
                                                   logUser, subLogNum, _
                                                   0)
@@ -621,12 +621,12 @@ Partial Module DllGXFileAccessFkt
 
 1240:           End Select
 
-                ' timeSecond holds the milliseconds of the entry; its seconds are logTime.low.
+                ' logTimeMsec holds the milliseconds of the entry; its seconds are logTime.low.
 1260:           logInfo.lTimeInSec = logTime.low
 
-1270:           logInfo.lTimeInMSec = CLng(logTime.low.ToString & timeSecond.ToString("000"))
+1270:           logInfo.lTimeInMSec = CLng(logTime.low.ToString & logTimeMsec.ToString("000"))
 
-1280:           Call ConvertSmartDacRecorderTimeInSecToDateTime(logTime.low, timeSecond, dtLogTime, dstFlag, gxTimeZone, logInfo.sLogDate,
+1280:           Call ConvertSmartDacRecorderTimeInSecToDateTime(logTime.low, logTimeMsec, dtLogTime, dstFlag, gxTimeZone, logInfo.sLogDate,
                         logInfo.sLogTimeWithMsec, logInfo.sLogTime, "", "", 0)
 
 1290:           output.Add(logInfo)
