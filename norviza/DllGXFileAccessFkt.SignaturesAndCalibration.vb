@@ -8,24 +8,24 @@ Partial Friend Module DllGXFileAccessFkt
     ''' </summary>
     Friend Function GXGetSignEx(ByVal lhandle As Integer, ByVal sFileName As String, Optional ByRef bDemoVersion As Boolean = True) As List(Of cls_ListSign)
 
-        Dim GetSignatureByte As Integer
+        Dim iSignatureIdx As Integer
         Dim lSignatureNum As Integer
         Dim lSignatureStatus As Integer
         Dim SignatureUser As String
         Dim SignatureKommentar As String
         Dim SignatureGroup As String
-        Dim lSignatureDate As DLLGXFileAccess.GXFATime64
-        Dim lSignatureTime As Integer
+        Dim lSignatureTimeSec As DLLGXFileAccess.GXFATime64
+        Dim lSignatureTimeMsec As Integer
         Dim dSignatureDateTime As Date
 
         Dim ls_SignInfo As cls_ListSign
 
-        Dim Lieseinstellung As List(Of cls_ListSign)
+        Dim lstSignInfo As List(Of cls_ListSign)
         Dim sError As System.Text.StringBuilder
-        Dim z As Integer
+        Dim lFileHandle As Integer
 
 10:
-20:     Lieseinstellung = New List(Of cls_ListSign)
+20:     lstSignInfo = New List(Of cls_ListSign)
 30:
 40:     SignatureUser = ""
 50:     SignatureKommentar = ""
@@ -40,23 +40,24 @@ Partial Friend Module DllGXFileAccessFkt
 140:
         ' An exception ends the loop, and the signatures read before it stay in the result.
         Try
-150:        z = lhandle
+150:        lFileHandle = lhandle
 160:        If lhandle = 0 Then
-                ' z now holds the handle opened here, and the close after the Try uses it.
-                DLLGXFileAccess.DllGXFAOpenFile(sFileName, z)
+                ' lFileHandle now holds the handle opened here, and the close after the Try uses
+                ' it.
+                DLLGXFileAccess.DllGXFAOpenFile(sFileName, lFileHandle)
             Else
             End If
 
             ' Fills the shared dstFlag and gxTimeZone fields that the time conversion in the loop
             ' reads, so it has to run before the loop.
-            dy_iErrStatus = DLLGXFileAccess.DllGXFAGetCommonInfo(z, DLLGXFileAccess.modeCode, DLLGXFileAccess.fileHeader, DLLGXFileAccess.dataNum, DLLGXFileAccess.scanInterval, DLLGXFileAccess.dstFlag, DLLGXFileAccess.gxTimeZone, DLLGXFileAccess.logDigit, DLLGXFileAccess.crcStatus, DLLGXFileAccess.trigIdx, DLLGXFileAccess.trigTimeSec, DLLGXFileAccess.trigTimeMsec)
-170:        DLLGXFileAccess.DllGXFAGetSignatureNum(z, lSignatureNum)
-180:        Lieseinstellung.Clear()
+            dy_iErrStatus = DLLGXFileAccess.DllGXFAGetCommonInfo(lFileHandle, DLLGXFileAccess.modeCode, DLLGXFileAccess.fileHeader, DLLGXFileAccess.dataNum, DLLGXFileAccess.scanInterval, DLLGXFileAccess.dstFlag, DLLGXFileAccess.gxTimeZone, DLLGXFileAccess.logDigit, DLLGXFileAccess.crcStatus, DLLGXFileAccess.trigIdx, DLLGXFileAccess.trigTimeSec, DLLGXFileAccess.trigTimeMsec)
+170:        DLLGXFileAccess.DllGXFAGetSignatureNum(lFileHandle, lSignatureNum)
+180:        lstSignInfo.Clear()
 190:        If lSignatureNum > 0 Then
-200:            For GetSignatureByte = 0 To lSignatureNum - 1
-210:                Call DLLGXFileAccess.DllGXFAGetSignatureInfo(z, GetSignatureByte, lSignatureStatus, SignatureUser, SignatureGroup, SignatureKommentar, lSignatureDate, lSignatureTime)
+200:            For iSignatureIdx = 0 To lSignatureNum - 1
+210:                Call DLLGXFileAccess.DllGXFAGetSignatureInfo(lFileHandle, iSignatureIdx, lSignatureStatus, SignatureUser, SignatureGroup, SignatureKommentar, lSignatureTimeSec, lSignatureTimeMsec)
 220:                ls_SignInfo = New cls_ListSign()
-230:                ls_SignInfo.SignNo = GetSignatureByte + 1
+230:                ls_SignInfo.SignNo = iSignatureIdx + 1
 240:                ls_SignInfo.lSignStatus = lSignatureStatus
 250:                Select Case lSignatureStatus
                         ' Status codes are -1 unsigned, 1 pass and 2 fail. Any other value, 0
@@ -77,25 +78,26 @@ Partial Friend Module DllGXFileAccessFkt
 300:                ls_SignInfo.sSignComment = SignatureKommentar
 310:                ls_SignInfo.sSignUser = SignatureUser
 320:
-330:                Call ConvertSmartDacRecorderTimeInSecToDateTime(lSignatureDate.low, lSignatureTime, dSignatureDateTime, DLLGXFileAccess.dstFlag, DLLGXFileAccess.gxTimeZone, ls_SignInfo.sSignDate, ls_SignInfo.sSignTimeWithMsec, ls_SignInfo.sSignTime, "", "", 0)
+330:                Call ConvertSmartDacRecorderTimeInSecToDateTime(lSignatureTimeSec.low, lSignatureTimeMsec, dSignatureDateTime, DLLGXFileAccess.dstFlag, DLLGXFileAccess.gxTimeZone, ls_SignInfo.sSignDate, ls_SignInfo.sSignTimeWithMsec, ls_SignInfo.sSignTime, "", "", 0)
 
 370:
-                    ' lSignatureTime holds the milliseconds, lSignatureDate.low the seconds. The
-                    ' time in ms is the seconds followed by the milliseconds padded to three digits,
-                    ' so 1700000000 s and 42 ms give 1700000000042. A negative millisecond value
-                    ' gives text that is no number; then both fields fall back to 0.
+                    ' lSignatureTimeMsec holds the milliseconds, lSignatureTimeSec.low the
+                    ' seconds. The time in ms is the seconds followed by the milliseconds padded to
+                    ' three digits, so 1700000000 s and 42 ms give 1700000000042. A negative
+                    ' millisecond value gives text that is no number; then both fields fall back
+                    ' to 0.
                     Try
-380:                    ls_SignInfo.lTimeInSec = lSignatureDate.low
-390:                    ls_SignInfo.lTimeInMSec = CLng(lSignatureDate.low.ToString & lSignatureTime.ToString("000"))
+380:                    ls_SignInfo.lTimeInSec = lSignatureTimeSec.low
+390:                    ls_SignInfo.lTimeInMSec = CLng(lSignatureTimeSec.low.ToString & lSignatureTimeMsec.ToString("000"))
 400:
                     Catch ex As Exception
 410:                    ls_SignInfo.lTimeInSec = 0
 420:                    ls_SignInfo.lTimeInMSec = 0
 430:
                     End Try
-440:                Lieseinstellung.Add(ls_SignInfo)
+440:                lstSignInfo.Add(ls_SignInfo)
 450:
-                Next GetSignatureByte
+                Next iSignatureIdx
 460:
             End If
 470:
@@ -109,11 +111,11 @@ Partial Friend Module DllGXFileAccessFkt
 520:    If lhandle = 0 Then
             ' The close sits outside the Try, so a handle opened here is closed even after an
             ' error.
-            DLLGXFileAccess.DllGXFACloseFile(z)
+            DLLGXFileAccess.DllGXFACloseFile(lFileHandle)
         Else
         End If
 
-530:    Return Lieseinstellung
+530:    Return lstSignInfo
 
     End Function
 
@@ -131,11 +133,11 @@ Partial Friend Module DllGXFileAccessFkt
         Dim lFileHandle As Integer
         Dim lcount As Integer
         Dim sError As System.Text.StringBuilder
-        Dim Lieseinstellung As List(Of cls_ListCC1Data)
+        Dim lstCC1Data As List(Of cls_ListCC1Data)
         Dim chIdx As Integer
         Dim chIdx2 As Integer
         Dim chCount As Integer
-        Dim lSurveyDataNum As Integer
+        Dim lValidFlag As Integer
         Dim lAllCahnnelAnalogNum As Integer
         Dim lcalibFactorCnt As Integer
         Dim lStartMSec As Integer
@@ -144,7 +146,7 @@ Partial Friend Module DllGXFileAccessFkt
         Dim ChannelNo() As Integer
 
 10:
-20:     Lieseinstellung = New List(Of cls_ListCC1Data)
+20:     lstCC1Data = New List(Of cls_ListCC1Data)
 30:
 40:
 50:
@@ -182,11 +184,8 @@ Partial Friend Module DllGXFileAccessFkt
 270:
             End Select
 280:
-            Dim ldatetime As Long = DLLGXFileAccess.scanInterval
 290:
-            Dim llateststarttime As Long = DLLGXFileAccess.startTimeSec.low
 300:
-            Dim lltatestentaimsec As Long = lStartMSec
 
 310:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelNumInfo(lFileHandle, DLLGXFileAccess.measNum, DLLGXFileAccess.mathNum, DLLGXFileAccess.commNum)
 
@@ -198,14 +197,13 @@ Partial Friend Module DllGXFileAccessFkt
             ' A negative communication count counts as 0 in the channel loop bounds.
             Dim CommCount As Integer = IIf(DLLGXFileAccess.commNum >= 0, DLLGXFileAccess.commNum, 0)
 350:
-            Dim signalNum As Integer = DLLGXFileAccess.dataNum
 360:        lAllCahnnelAnalogNum = DLLGXFileAccess.measNum + DLLGXFileAccess.mathNum + DLLGXFileAccess.commNum
 370:
-            ' ChannelNames holds each channel's 0-based index in the file, not its name, and the
+            ' ChannelIndexes holds each channel's 0-based index in the file as text, and the
             ' calibration loop reads it back with Val for the DLL calls. These arrays start with
             ' one slot and index starts at -1, so the first accepted channel lands in slot 0 and
             ' ReDim Preserve only grows them after that.
-            Dim ChannelNames(0) As String
+            Dim ChannelIndexes(0) As String
 380:
             Dim ChannelAccuracy(0) As Integer
 390:
@@ -250,12 +248,12 @@ Partial Friend Module DllGXFileAccessFkt
                     End If
 
 600:                index = index + 1
-610:                ReDim Preserve ChannelNames(index)
+610:                ReDim Preserve ChannelIndexes(index)
 620:                ReDim Preserve ChannelAccuracy(index)
 630:                ReDim Preserve ChannelDataType(index)
 640:                ReDim Preserve ChannelNo(index)
 650:                ChannelNo(index) = lChannelno
-660:                ChannelNames(index) = chIdx2
+660:                ChannelIndexes(index) = chIdx2
 670:                ChannelDataType(index) = DLLGXFileAccess.dataType
 680:                ChannelAccuracy(index) = DLLGXFileAccess.deciPos
 690:                ReDim Preserve ChannelType(index)
@@ -292,12 +290,12 @@ Partial Friend Module DllGXFileAccessFkt
                     End If
 890:                If s_include.Contains(lChannelno.ToString) Then
 900:                    index = index + 1
-910:                    ReDim Preserve ChannelNames(index)
+910:                    ReDim Preserve ChannelIndexes(index)
 920:                    ReDim Preserve ChannelAccuracy(index)
 930:                    ReDim Preserve ChannelDataType(index)
 940:                    ReDim Preserve ChannelNo(index)
 950:                    ChannelNo(index) = lChannelno
-960:                    ChannelNames(index) = chIdx2
+960:                    ChannelIndexes(index) = chIdx2
 970:                    ChannelDataType(index) = DLLGXFileAccess.dataType
 980:                    ChannelAccuracy(index) = DLLGXFileAccess.deciPos
 990:                    ReDim Preserve ChannelType(index)
@@ -334,12 +332,12 @@ Partial Friend Module DllGXFileAccessFkt
                     End If
 1180:               If Not s_exclude.Contains(lChannelno.ToString) Then
 1190:                   index = index + 1
-1200:                   ReDim Preserve ChannelNames(index)
+1200:                   ReDim Preserve ChannelIndexes(index)
 1210:                   ReDim Preserve ChannelAccuracy(index)
 1220:                   ReDim Preserve ChannelDataType(index)
 1230:                   ReDim Preserve ChannelNo(index)
 1240:                   ChannelNo(index) = lChannelno
-1250:                   ChannelNames(index) = chIdx2
+1250:                   ChannelIndexes(index) = chIdx2
 1260:                   ChannelDataType(index) = DLLGXFileAccess.dataType
 1270:                   ChannelAccuracy(index) = DLLGXFileAccess.deciPos
 1280:                   ReDim Preserve ChannelType(index)
@@ -351,7 +349,7 @@ Partial Friend Module DllGXFileAccessFkt
 1320:
             End If
 
-1330:       Lieseinstellung.Clear()
+1330:       lstCC1Data.Clear()
 
             ' index is the last slot filled; with no channel chosen it stays -1 and nothing is read.
 1340:       chCount = index + 1
@@ -359,8 +357,8 @@ Partial Friend Module DllGXFileAccessFkt
 1360:
             'für jeden Wert noch kalibkurve checken
 1370:       For chIdx = 0 To chCount - 1
-1380:           DLLGXFileAccess.chIdxInFile = CInt(Val(ChannelNames(chIdx)))
-1390:           DLLGXFileAccess.DllGXFAGetChannelCalibInfo(lFileHandle, DLLGXFileAccess.chIdxInFile, lSurveyDataNum, lcalibFactorCnt)
+1380:           DLLGXFileAccess.chIdxInFile = CInt(Val(ChannelIndexes(chIdx)))
+1390:           DLLGXFileAccess.DllGXFAGetChannelCalibInfo(lFileHandle, DLLGXFileAccess.chIdxInFile, lValidFlag, lcalibFactorCnt)
 1400:           For lcount = 0 To lcalibFactorCnt - 1
 1410:               cc1_ListRecord = New cls_ListCC1Data()
 1420:               DLLGXFileAccess.DllGXFAGetChannelCalibValue(lFileHandle, DLLGXFileAccess.chIdxInFile, lcount, lTrueValue, lMeasValue)
@@ -368,7 +366,7 @@ Partial Friend Module DllGXFileAccessFkt
 1440:               cc1_ListRecord.SETCount = lcount
 1450:               cc1_ListRecord.MeasuredValue = AddDecimal(lMeasValue, ChannelAccuracy(chIdx))
 1460:               cc1_ListRecord.TrueValue = AddDecimal(lTrueValue, ChannelAccuracy(chIdx))
-1470:               Lieseinstellung.Add(cc1_ListRecord)
+1470:               lstCC1Data.Add(cc1_ListRecord)
 1480:
                 Next
 1490:
@@ -388,7 +386,7 @@ Partial Friend Module DllGXFileAccessFkt
         Else
         End If
 
-1560:   Return Lieseinstellung
+1560:   Return lstCC1Data
     End Function
 
 End Module
