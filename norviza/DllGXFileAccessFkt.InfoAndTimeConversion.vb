@@ -614,11 +614,11 @@ Partial Module DllGXFileAccessFkt
             ' Compute the offset  
 290:        Dim tzi As System.TimeZone = System.TimeZone.CurrentTimeZone
 300:        Dim dy_LOCALDateTime As System.DateTime = tzi.ToLocalTime(System.DateTime.Now)
-310:        Dim ar_UTCDateTime As System.DateTime = tzi.ToUniversalTime(System.DateTime.Now)
+310:        Dim dy_UTCDateTime As System.DateTime = tzi.ToUniversalTime(System.DateTime.Now)
 
-320:        Dim ar_iPCCurrentOffset As Integer = DateDiff("n", dy_LOCALDateTime, ar_UTCDateTime)  ' liefert Minuten
+320:        Dim iPC_CurrentOffset As Integer = DateDiff("n", dy_LOCALDateTime, dy_UTCDateTime)  ' liefert Minuten
 
-330:        sErrorMessage.Append("dy_iPCCurrentOffset: " & ar_iPCCurrentOffset.ToString).AppendLine()
+330:        sErrorMessage.Append("dy_iPCCurrentOffset: " & iPC_CurrentOffset.ToString).AppendLine()
 
             ' PC standard offset in minutes, with the same sign convention as gxTimeZone.
             Dim iPC_TimeZone As Integer
@@ -629,12 +629,12 @@ Partial Module DllGXFileAccessFkt
             ' the offset is already -60.
             If tzi.IsDaylightSavingTime(System.DateTime.Now) Then  ' Sommerzeit
 350:            sErrorMessage.Append(" PC SOMMERZEIT ").AppendLine()
-360:            iPC_TimeZone = ar_iPCCurrentOffset + 60  '!
+360:            iPC_TimeZone = iPC_CurrentOffset + 60  '!
 370:            iPC_DaylightDelta = -60
 380:
             Else                    ' Winterzeit  
 390:            sErrorMessage.Append(" PC WINTERZEIT ").AppendLine()
-400:            iPC_TimeZone = ar_iPCCurrentOffset
+400:            iPC_TimeZone = iPC_CurrentOffset
 410:            iPC_DaylightDelta = 0
 420:
             End If
@@ -706,22 +706,22 @@ Partial Module DllGXFileAccessFkt
 720:        sErrorMessage.Append(" Finale Zeit in die einzelnen Formate: ").AppendLine()
 
             ' Die Berechnungen werden nun erst ausgegeben !
-730:        sDate = Convert.ToDateTime(dFinal_DateTime).ToShortDateString
-740:        sTimeHHMMSS = Convert.ToDateTime(dFinal_DateTime).ToLongTimeString
+730:        sDate = dFinal_DateTime.ToShortDateString
+740:        sTimeHHMMSS = dFinal_DateTime.ToLongTimeString
 
             ' Milliseconds go only into this copy. sDate, sTimeHHMMSS, dFinal_DateTime and the
             ' Unix timestamp stay at whole seconds. The regex turns a long time pattern such as
             ' HH:mm:ss into HH:mm:ss.fff. ":ss" is tried before ":s", so the seconds field is not
             ' split. A culture pattern without a colon before the seconds gets no milliseconds.
-            Dim ar_DFinal_DateTimeMsec As System.DateTime = dFinal_DateTime
-            ar_DFinal_DateTimeMsec = ar_DFinal_DateTimeMsec.AddMilliseconds(iGX_TimeMsec_IN)
+            Dim dFinal_DateTimeMsec As System.DateTime = dFinal_DateTime
+            dFinal_DateTimeMsec = dFinal_DateTimeMsec.AddMilliseconds(iGX_TimeMsec_IN)
 
             ' Format string: after the seconds the milliseconds are added
             ' 12:34:56 becomes 12:34:56.789
 
-750:        Dim ar_msecformat As String = System.Globalization.DateTimeFormatInfo.CurrentInfo.LongTimePattern
-760:        ar_msecformat = System.Text.RegularExpressions.Regex.Replace(ar_msecformat, "(:ss|:s)", "$1.fff")
-770:        sTimeHHMMSSMM = ar_DFinal_DateTimeMsec.ToString(ar_msecformat)
+750:        Dim sMsecFormat As String = System.Globalization.DateTimeFormatInfo.CurrentInfo.LongTimePattern
+760:        sMsecFormat = System.Text.RegularExpressions.Regex.Replace(sMsecFormat, "(:ss|:s)", "$1.fff")
+770:        sTimeHHMMSSMM = dFinal_DateTimeMsec.ToString(sMsecFormat)
 780:        sDateTimeHHMMSS = sDate & " " & sTimeHHMMSS
 790:        sErrorMessage.Append("Finish : sDateTimeHHMMSS: " & sDateTimeHHMMSS).AppendLine()
 
