@@ -30,11 +30,11 @@ Partial Module DllGXFileAccessFkt
             ' A zero handle means this routine opens the file itself and closes it again. A
             ' nonzero handle belongs to the caller and stays open.
             If lhandle = 0 Then
-                dy_iErrStatus = DLLGXFileAccess.DllGXFAOpenFile(sFileName, iFile)
+                dy_iErrStatus = DllGXFileAccess.DllGXFAOpenFile(sFileName, iFile)
             End If
 
             intPos = 80
-            dy_iErrStatus = DLLGXFileAccess.DllGXFAGetAlarmNum(iFile, alarmNum)
+            dy_iErrStatus = DllGXFileAccess.DllGXFAGetAlarmNum(iFile, alarmNum)
 
             intPos = 90
             ' Leaving here keeps all ByRef outputs unchanged, so the caller sees whatever values
@@ -43,10 +43,10 @@ Partial Module DllGXFileAccessFkt
 
             ' dstFlag and gxTimeZone read here feed the time conversion below, so this call must
             ' come before it.
-            dy_iErrStatus = DLLGXFileAccess.DllGXFAGetCommonInfo(iFile, modeCode, fileHeader, dataNum, scanInterval, dstFlag, gxTimeZone, logDigit, crcStatus, trigIdx, trigTimeSec, trigTimeMsec)
+            dy_iErrStatus = DllGXFileAccess.DllGXFAGetCommonInfo(iFile, modeCode, fileHeader, dataNum, scanInterval, dstFlag, gxTimeZone, logDigit, crcStatus, trigIdx, trigTimeSec, trigTimeMsec)
 
             intPos = 100
-            dy_iErrStatus = DLLGXFileAccess.DllGXFAGetAlarmInfo(iFile, _
+            dy_iErrStatus = DllGXFileAccess.DllGXFAGetAlarmInfo(iFile, _
                                                                 alarmNo, alarmSerial, alarmChIdx, alarmStatus, _
                                                                 level, alarmType, dataIndex, _
                                                                 alarmTimeSec, alarmTimeMsec, mltBit)
@@ -175,7 +175,7 @@ Partial Module DllGXFileAccessFkt
 
         intPos = 470
         If lhandle = 0 Then
-            DLLGXFileAccess.DllGXFACloseFile(iFile)
+            DllGXFileAccess.DllGXFACloseFile(iFile)
         End If
 
     End Sub
@@ -235,15 +235,15 @@ Partial Module DllGXFileAccessFkt
             ' A zero handle means the file is opened here and closed after End Try. A nonzero
             ' handle is left open for the caller.
             If lhandle = 0 Then
-                dy_iErrStatus = DLLGXFileAccess.DllGXFAOpenFile(sFileName, iFile)
+                dy_iErrStatus = DllGXFileAccess.DllGXFAOpenFile(sFileName, iFile)
             End If
 
             ' The common info supplies dstFlag and gxTimeZone for every alarm's time conversion in
             ' the loop, so it is read once before the loop.
-            dy_iErrStatus = DLLGXFileAccess.DllGXFAGetCommonInfo(iFile, modeCode, fileHeader, dataNum, scanInterval, dstFlag, gxTimeZone, logDigit, crcStatus, trigIdx, trigTimeSec, trigTimeMsec)
+            dy_iErrStatus = DllGXFileAccess.DllGXFAGetCommonInfo(iFile, modeCode, fileHeader, dataNum, scanInterval, dstFlag, gxTimeZone, logDigit, crcStatus, trigIdx, trigTimeSec, trigTimeMsec)
 
             intPos = 140
-            dy_iErrStatus = DLLGXFileAccess.DllGXFAGetAlarmNum(iFile, alarmNum)
+            dy_iErrStatus = DllGXFileAccess.DllGXFAGetAlarmNum(iFile, alarmNum)
 
             intPos = 150
             intAlarmNum = alarmNum
@@ -258,7 +258,7 @@ Partial Module DllGXFileAccessFkt
                 clsAlarmList = New cls_ListAlarmValues
 
                 intPos = 190
-                dy_iErrStatus = DLLGXFileAccess.DllGXFAGetAlarmInfo(iFile, _
+                dy_iErrStatus = DllGXFileAccess.DllGXFAGetAlarmInfo(iFile, _
                                                                     i, alarmSerial, alarmChIdx, alarmStatus, _
                                                                     level, alarmType, dataIndex, _
                                                                     alarmTimeSec, alarmTimeMsec, mltBit)
@@ -267,7 +267,7 @@ Partial Module DllGXFileAccessFkt
                 clsAlarmList.lAlarmSerial = alarmSerial
 
                 intPos = 210
-                dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(iFile, _
+                dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelInfo(iFile, _
                                                                         alarmChIdx, chType, dataType, deciPos, scaleFmt, _
                                                                         linearMin, linearMax, logMin, logMax, chColor, channelName, tagNo, tagComment, unit, low, high)
                 intPos = 220
@@ -450,7 +450,7 @@ Partial Module DllGXFileAccessFkt
 
         intPos = 720
         If lhandle = 0 Then
-            DLLGXFileAccess.DllGXFACloseFile(iFile)
+            DllGXFileAccess.DllGXFACloseFile(iFile)
         End If
 
         intPos = 730
@@ -485,11 +485,11 @@ Partial Module DllGXFileAccessFkt
             ' A zero handle means the file is opened here and closed after End Try. A nonzero
             ' handle is left open for the caller.
             If lhandle = 0 Then
-                dy_iErrStatus = DLLGXFileAccess.DllGXFAOpenFile(sFileName, iFile)
+                dy_iErrStatus = DllGXFileAccess.DllGXFAOpenFile(sFileName, iFile)
             End If
 
             intPos = 80
-            dy_iErrStatus = DLLGXFileAccess.DllGXFAGetMessageInfo(iFile, EventNo, msgNo, msgSerial, dataIndex, action, msgGroupID, actTimeSec, actTimeMsec, dataTimeSec, dataTimeMsec, messageUser, message, 0)
+            dy_iErrStatus = DllGXFileAccess.DllGXFAGetMessageInfo(iFile, EventNo, msgNo, msgSerial, dataIndex, action, msgGroupID, actTimeSec, actTimeMsec, dataTimeSec, dataTimeMsec, messageUser, message, 0)
 
             intPos = 90
             lEventMsgSerial = msgSerial
@@ -563,7 +563,7 @@ Partial Module DllGXFileAccessFkt
         intPos = 310
 
         If lhandle = 0 Then
-            DLLGXFileAccess.DllGXFACloseFile(iFile)
+            DllGXFileAccess.DllGXFACloseFile(iFile)
         End If
 
     End Sub

@@ -372,7 +372,7 @@ Partial Module DllGXFileAccessFkt
         ' partial list is returned.
         Dim output As List(Of cls_ListLog)
         Dim logSerial As Integer
-        Dim logTime As DLLGXFileAccess.GXFATime64
+        Dim logTime As DllGXFileAccess.GXFATime64
         Dim logTimeMsec As Integer
         Dim logFactor As Integer
         Dim subLogNum As Integer
@@ -381,7 +381,7 @@ Partial Module DllGXFileAccessFkt
         ' with " | ". Example: sub-entries A, B and C give sLogStr "A" and sLogStrSub "A | B | C".
         ' With no sub-entries both are empty.
         Dim buf As String
-        ' Taken from DLLGXFileAccess.messageNum after DllGXFAGetLogNum fills it. When it is 0 the
+        ' Taken from DllGXFileAccess.messageNum after DllGXFAGetLogNum fills it. When it is 0 the
         ' loop does not run and an empty list is returned.
         Dim logNum As Integer
         Dim tmpI As Integer
@@ -411,23 +411,23 @@ Partial Module DllGXFileAccessFkt
 170:        If lhandle = 0 Then
                 ' Opened only when no handle was supplied. The matching close is at the end of the
                 ' method.
-                DLLGXFileAccess.DllGXFAOpenFile(sFileName, tempHandle)
+                DllGXFileAccess.DllGXFAOpenFile(sFileName, tempHandle)
             End If
 
-180:        DLLGXFileAccess.DllGXFAGetLogNum(tempHandle, DLLGXFileAccess.messageNum)
-190:        logNum = DLLGXFileAccess.messageNum
+180:        DllGXFileAccess.DllGXFAGetLogNum(tempHandle, DllGXFileAccess.messageNum)
+190:        logNum = DllGXFileAccess.messageNum
 
-200:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetCommonInfo(tempHandle, DLLGXFileAccess.modeCode, DLLGXFileAccess.fileHeader, _
-                                                  DLLGXFileAccess.dataNum, DLLGXFileAccess.scanInterval, DLLGXFileAccess.dstFlag, _
-                                                  DLLGXFileAccess.gxTimeZone, DLLGXFileAccess.logDigit, DLLGXFileAccess.crcStatus, _
-                                                  DLLGXFileAccess.trigIdx, DLLGXFileAccess.trigTimeSec, DLLGXFileAccess.trigTimeMsec)
+200:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetCommonInfo(tempHandle, DllGXFileAccess.modeCode, DllGXFileAccess.fileHeader, _
+                                                  DllGXFileAccess.dataNum, DllGXFileAccess.scanInterval, DllGXFileAccess.dstFlag, _
+                                                  DllGXFileAccess.gxTimeZone, DllGXFileAccess.logDigit, DllGXFileAccess.crcStatus, _
+                                                  DllGXFileAccess.trigIdx, DllGXFileAccess.trigTimeSec, DllGXFileAccess.trigTimeMsec)
 
 210:        output.Clear()
 220:        For tmpI = 0 To logNum - 1
 230:            logInfo = New cls_ListLog
-240:            DLLGXFileAccess.DllGXFAGetLogInfo(tempHandle, tmpI, logSerial, _
+240:            DllGXFileAccess.DllGXFAGetLogInfo(tempHandle, tmpI, logSerial, _
                                                   logTime, logTimeMsec, logFactor, _
-                                                  DLLGXFileAccess.action, _
+                                                  DllGXFileAccess.action, _
                                                   logUser, subLogNum, _
                                                   0)
 250:            buf = ""
@@ -435,7 +435,7 @@ Partial Module DllGXFileAccessFkt
 260:            logInfo.sLogStrSub = ""
 270:            If subLogNum > 0 Then
 280:                For j = 0 To subLogNum - 1
-290:                    DLLGXFileAccess.DllGXFAGetSubLogInfo(tempHandle, tmpI, j, strSub)
+290:                    DllGXFileAccess.DllGXFAGetSubLogInfo(tempHandle, tmpI, j, strSub)
 300:                    If j = 0 Then
 310:                        logInfo.sLogStrSub = fkt_StrFilter(strSub, " " & ControlChars.CrLf & ControlChars.Tab, False)
 320:                        buf = logInfo.sLogStrSub
@@ -476,9 +476,9 @@ Partial Module DllGXFileAccessFkt
 
 520:            logInfo.sLogStr = buf
 530:            logInfo.sLogUser = logUser
-540:            logInfo.lLogAction = DLLGXFileAccess.action
-550:            Select Case DLLGXFileAccess.action
-                    ' DLLGXFileAccess.action is a shared field written by DllGXFAGetLogInfo for
+540:            logInfo.lLogAction = DllGXFileAccess.action
+550:            Select Case DllGXFileAccess.action
+                    ' DllGXFileAccess.action is a shared field written by DllGXFAGetLogInfo for
                     ' the current entry. Codes 0 to 66 map to text. With no Case Else, any other
                     ' code leaves sLogAction as cls_ListLog set it, and the raw code remains in
                     ' lLogAction.
@@ -643,7 +643,7 @@ Partial Module DllGXFileAccessFkt
 1360:   If lhandle = 0 Then
             ' Closes only a handle this method opened. It sits after End Try, so it also runs
             ' after a logged error.
-            DLLGXFileAccess.DllGXFACloseFile(tempHandle)
+            DllGXFileAccess.DllGXFACloseFile(tempHandle)
         End If
 1370:   Return output
     End Function

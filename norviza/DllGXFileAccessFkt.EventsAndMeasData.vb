@@ -160,11 +160,11 @@ Partial Module DllGXFileAccessFkt
                 xStep = 500
                 ' Data time of the event. Only the low part of the seconds is used. mDate is
                 ' scratch and is reused by the next call.
-                Call DLLGXFileAccessFkt.ConvertSmartDacRecorderTimeInSecToDateTime(dataTimeSec.low, dataTimeMsec, mDate, dstFlag, gxTimeZone,
+                Call DllGXFileAccessFkt.ConvertSmartDacRecorderTimeInSecToDateTime(dataTimeSec.low, dataTimeMsec, mDate, dstFlag, gxTimeZone,
                               oEvent.sEventDate, oEvent.sEventTimeWithMsec, oEvent.sEventTime, "", "", oEvent.lTimeInMSec)
                 xStep = 510
                 ' Action time of the event, converted the same way as the data time above.
-                Call DLLGXFileAccessFkt.ConvertSmartDacRecorderTimeInSecToDateTime(actTimeSec.low, actTimeMsec, mDate, dstFlag, gxTimeZone,
+                Call DllGXFileAccessFkt.ConvertSmartDacRecorderTimeInSecToDateTime(actTimeSec.low, actTimeMsec, mDate, dstFlag, gxTimeZone,
                               oEvent.sEventActDate, oEvent.sEventActTimeWithMsec, oEvent.sEventActTime, "", "", oEvent.lActTimeInMSec)
                 xStep = 520
                 lstEventInfo.Add(oEvent)

@@ -462,11 +462,11 @@ Partial Module DllGXFileAccessFkt
 110:
          For i = 1 To gl_lMathChannelCount + gl_lMeasChannelCount + gl_lExtChannelCount
 120:
-            ' The channel info lands in shared DLLGXFileAccess fields that each pass overwrites.
+            ' The channel info lands in shared DllGXFileAccess fields that each pass overwrites.
             ' Only the decimal position is kept per channel.
-            dy_iErrStatus = DllGXFAGetChannelInfo(iFileID, i - 1, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+            dy_iErrStatus = DllGXFAGetChannelInfo(iFileID, i - 1, DllGXFileAccess.chType, DllGXFileAccess.dataType, DllGXFileAccess.deciPos, DllGXFileAccess.scaleFmt, DllGXFileAccess.linearMin, DllGXFileAccess.linearMax, DllGXFileAccess.logMin, DllGXFileAccess.logMax, DllGXFileAccess.chColor, DllGXFileAccess.channelName, DllGXFileAccess.tagNo, DllGXFileAccess.tagComment, DllGXFileAccess.unit, DllGXFileAccess.low, DllGXFileAccess.high)
 130:
-            iChannelDeci(i) = DLLGXFileAccess.deciPos
+            iChannelDeci(i) = DllGXFileAccess.deciPos
 140:
          Next i
 150:

@@ -14,7 +14,7 @@ Partial Friend Module DllGXFileAccessFkt
         Dim SignatureUser As String
         Dim SignatureKommentar As String
         Dim SignatureGroup As String
-        Dim lSignatureTimeSec As DLLGXFileAccess.GXFATime64
+        Dim lSignatureTimeSec As DllGXFileAccess.GXFATime64
         Dim lSignatureTimeMsec As Integer
         Dim dSignatureDateTime As Date
 
@@ -44,18 +44,18 @@ Partial Friend Module DllGXFileAccessFkt
 160:        If lhandle = 0 Then
                 ' lFileHandle now holds the handle opened here, and the close after the Try uses
                 ' it.
-                DLLGXFileAccess.DllGXFAOpenFile(sFileName, lFileHandle)
+                DllGXFileAccess.DllGXFAOpenFile(sFileName, lFileHandle)
             Else
             End If
 
             ' Fills the shared dstFlag and gxTimeZone fields that the time conversion in the loop
             ' reads, so it has to run before the loop.
-            dy_iErrStatus = DLLGXFileAccess.DllGXFAGetCommonInfo(lFileHandle, DLLGXFileAccess.modeCode, DLLGXFileAccess.fileHeader, DLLGXFileAccess.dataNum, DLLGXFileAccess.scanInterval, DLLGXFileAccess.dstFlag, DLLGXFileAccess.gxTimeZone, DLLGXFileAccess.logDigit, DLLGXFileAccess.crcStatus, DLLGXFileAccess.trigIdx, DLLGXFileAccess.trigTimeSec, DLLGXFileAccess.trigTimeMsec)
-170:        DLLGXFileAccess.DllGXFAGetSignatureNum(lFileHandle, lSignatureNum)
+            dy_iErrStatus = DllGXFileAccess.DllGXFAGetCommonInfo(lFileHandle, DllGXFileAccess.modeCode, DllGXFileAccess.fileHeader, DllGXFileAccess.dataNum, DllGXFileAccess.scanInterval, DllGXFileAccess.dstFlag, DllGXFileAccess.gxTimeZone, DllGXFileAccess.logDigit, DllGXFileAccess.crcStatus, DllGXFileAccess.trigIdx, DllGXFileAccess.trigTimeSec, DllGXFileAccess.trigTimeMsec)
+170:        DllGXFileAccess.DllGXFAGetSignatureNum(lFileHandle, lSignatureNum)
 180:        lstSignInfo.Clear()
 190:        If lSignatureNum > 0 Then
 200:            For iSignatureIdx = 0 To lSignatureNum - 1
-210:                Call DLLGXFileAccess.DllGXFAGetSignatureInfo(lFileHandle, iSignatureIdx, lSignatureStatus, SignatureUser, SignatureGroup, SignatureKommentar, lSignatureTimeSec, lSignatureTimeMsec)
+210:                Call DllGXFileAccess.DllGXFAGetSignatureInfo(lFileHandle, iSignatureIdx, lSignatureStatus, SignatureUser, SignatureGroup, SignatureKommentar, lSignatureTimeSec, lSignatureTimeMsec)
 220:                ls_SignInfo = New cls_ListSign()
 230:                ls_SignInfo.SignNo = iSignatureIdx + 1
 240:                ls_SignInfo.lSignStatus = lSignatureStatus
@@ -78,7 +78,7 @@ Partial Friend Module DllGXFileAccessFkt
 300:                ls_SignInfo.sSignComment = SignatureKommentar
 310:                ls_SignInfo.sSignUser = SignatureUser
 320:
-330:                Call ConvertSmartDacRecorderTimeInSecToDateTime(lSignatureTimeSec.low, lSignatureTimeMsec, dSignatureDateTime, DLLGXFileAccess.dstFlag, DLLGXFileAccess.gxTimeZone, ls_SignInfo.sSignDate, ls_SignInfo.sSignTimeWithMsec, ls_SignInfo.sSignTime, "", "", 0)
+330:                Call ConvertSmartDacRecorderTimeInSecToDateTime(lSignatureTimeSec.low, lSignatureTimeMsec, dSignatureDateTime, DllGXFileAccess.dstFlag, DllGXFileAccess.gxTimeZone, ls_SignInfo.sSignDate, ls_SignInfo.sSignTimeWithMsec, ls_SignInfo.sSignTime, "", "", 0)
 
 370:
                     ' lSignatureTimeMsec holds the milliseconds, lSignatureTimeSec.low the
@@ -111,7 +111,7 @@ Partial Friend Module DllGXFileAccessFkt
 520:    If lhandle = 0 Then
             ' The close sits outside the Try, so a handle opened here is closed even after an
             ' error.
-            DLLGXFileAccess.DllGXFACloseFile(lFileHandle)
+            DllGXFileAccess.DllGXFACloseFile(lFileHandle)
         Else
         End If
 
@@ -163,7 +163,7 @@ Partial Friend Module DllGXFileAccessFkt
 150:        If lhandle = 0 Then
                 ' lFileHandle now holds the handle opened here, and the close after the Try uses
                 ' it.
-                dy_iErrStatus = DLLGXFileAccess.DllGXFAOpenFile(sFileName, lFileHandle)
+                dy_iErrStatus = DllGXFileAccess.DllGXFAOpenFile(sFileName, lFileHandle)
             Else
             End If
 
@@ -174,10 +174,10 @@ Partial Friend Module DllGXFileAccessFkt
 200:
 210:
 220:
-230:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetConnectInfo(lFileHandle, DLLGXFileAccess.fileSerial, DLLGXFileAccess.fileType, DLLGXFileAccess.guid(0), DLLGXFileAccess.fileguid(0), DLLGXFileAccess.hardwareID, DLLGXFileAccess.timeChangeFlag, DLLGXFileAccess.startSerial, DLLGXFileAccess.endSerial, DLLGXFileAccess.startTimeSec, lStartMSec, DLLGXFileAccess.endTimeSec, DLLGXFileAccess.endTimeMsec, DLLGXFileAccess.startFactor, DLLGXFileAccess.endFactor)
-240:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetCommonInfo(lFileHandle, DLLGXFileAccess.modeCode, DLLGXFileAccess.fileHeader, DLLGXFileAccess.dataNum, DLLGXFileAccess.scanInterval, DLLGXFileAccess.dstFlag, DLLGXFileAccess.gxTimeZone, DLLGXFileAccess.logDigit, DLLGXFileAccess.crcStatus, DLLGXFileAccess.trigIdx, DLLGXFileAccess.trigTimeSec, DLLGXFileAccess.trigTimeMsec)
+230:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetConnectInfo(lFileHandle, DllGXFileAccess.fileSerial, DllGXFileAccess.fileType, DllGXFileAccess.guid(0), DllGXFileAccess.fileguid(0), DllGXFileAccess.hardwareID, DllGXFileAccess.timeChangeFlag, DllGXFileAccess.startSerial, DllGXFileAccess.endSerial, DllGXFileAccess.startTimeSec, lStartMSec, DllGXFileAccess.endTimeSec, DllGXFileAccess.endTimeMsec, DllGXFileAccess.startFactor, DllGXFileAccess.endFactor)
+240:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetCommonInfo(lFileHandle, DllGXFileAccess.modeCode, DllGXFileAccess.fileHeader, DllGXFileAccess.dataNum, DllGXFileAccess.scanInterval, DllGXFileAccess.dstFlag, DllGXFileAccess.gxTimeZone, DllGXFileAccess.logDigit, DllGXFileAccess.crcStatus, DllGXFileAccess.trigIdx, DllGXFileAccess.trigTimeSec, DllGXFileAccess.trigTimeMsec)
 
-250:        Select Case DLLGXFileAccess.fileType
+250:        Select Case DllGXFileAccess.fileType
                 Case 1
 260:
                 Case 2
@@ -187,17 +187,17 @@ Partial Friend Module DllGXFileAccessFkt
 290:
 300:
 
-310:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelNumInfo(lFileHandle, DLLGXFileAccess.measNum, DLLGXFileAccess.mathNum, DLLGXFileAccess.commNum)
+310:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelNumInfo(lFileHandle, DllGXFileAccess.measNum, DllGXFileAccess.mathNum, DllGXFileAccess.commNum)
 
 320:
-            Dim MeasCount As Integer = DLLGXFileAccess.measNum
+            Dim MeasCount As Integer = DllGXFileAccess.measNum
 330:
-            Dim MathCount As Integer = DLLGXFileAccess.mathNum
+            Dim MathCount As Integer = DllGXFileAccess.mathNum
 340:
             ' A negative communication count counts as 0 in the channel loop bounds.
-            Dim CommCount As Integer = IIf(DLLGXFileAccess.commNum >= 0, DLLGXFileAccess.commNum, 0)
+            Dim CommCount As Integer = IIf(DllGXFileAccess.commNum >= 0, DllGXFileAccess.commNum, 0)
 350:
-360:        lAllCahnnelAnalogNum = DLLGXFileAccess.measNum + DLLGXFileAccess.mathNum + DLLGXFileAccess.commNum
+360:        lAllCahnnelAnalogNum = DllGXFileAccess.measNum + DllGXFileAccess.mathNum + DllGXFileAccess.commNum
 370:
             ' ChannelIndexes holds each channel's 0-based index in the file as text, and the
             ' calibration loop reads it back with Val for the DLL calls. These arrays start with
@@ -227,14 +227,14 @@ Partial Friend Module DllGXFileAccessFkt
 480:        If IsNothing(sIncludeChannel) And IsNothing(sExcludeChannel) Then
 490:            For chIdx = 0 To MeasCount - 1
 500:                chIdx2 = chIdx
-510:                dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(lFileHandle, chIdx2, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+510:                dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelInfo(lFileHandle, chIdx2, DllGXFileAccess.chType, DllGXFileAccess.dataType, DllGXFileAccess.deciPos, DllGXFileAccess.scaleFmt, DllGXFileAccess.linearMin, DllGXFileAccess.linearMax, DllGXFileAccess.logMin, DllGXFileAccess.logMax, DllGXFileAccess.chColor, DllGXFileAccess.channelName, DllGXFileAccess.tagNo, DllGXFileAccess.tagComment, DllGXFileAccess.unit, DllGXFileAccess.low, DllGXFileAccess.high)
 520:
                     ' The channel number comes from the filtered name. A "CHA" prefix adds 1000 to
                     ' its digits and a "CHC" prefix adds 2000, so "CHA005" gives 1005 and "CHC12"
                     ' gives 2012; any other name uses its digits alone. Val of no digits is 0, so
                     ' a name without digits maps to 0, 1000 or 2000.
                     Dim s_help As String
-                    s_help = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+                    s_help = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
                     Dim lChannelno As Integer
 530:                If s_help.StartsWith("CHA") Then
 540:                    lChannelno = 1000 + Val(DllDXFileAccess.fkt_StrFilter(s_help, "0123456789", True))
@@ -254,10 +254,10 @@ Partial Friend Module DllGXFileAccessFkt
 640:                ReDim Preserve ChannelNo(index)
 650:                ChannelNo(index) = lChannelno
 660:                ChannelIndexes(index) = chIdx2
-670:                ChannelDataType(index) = DLLGXFileAccess.dataType
-680:                ChannelAccuracy(index) = DLLGXFileAccess.deciPos
+670:                ChannelDataType(index) = DllGXFileAccess.dataType
+680:                ChannelAccuracy(index) = DllGXFileAccess.deciPos
 690:                ReDim Preserve ChannelType(index)
-700:                ChannelType(index) = DLLGXFileAccess.chType
+700:                ChannelType(index) = DllGXFileAccess.chType
 710:                ReDim Preserve ChannelValue(index)
 720:                ReDim Preserve ChannelTrueValue(index)
 730:
@@ -273,10 +273,10 @@ Partial Friend Module DllGXFileAccessFkt
                 Dim s_include As List(Of String) = clsConvert.ConvArray2ListObject(sIncludeChannel)
 780:            For chIdx = 1 To MathCount + MeasCount + CommCount
 790:                chIdx2 = chIdx - 1
-800:                dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(lFileHandle, chIdx2, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+800:                dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelInfo(lFileHandle, chIdx2, DllGXFileAccess.chType, DllGXFileAccess.dataType, DllGXFileAccess.deciPos, DllGXFileAccess.scaleFmt, DllGXFileAccess.linearMin, DllGXFileAccess.linearMax, DllGXFileAccess.logMin, DllGXFileAccess.logMax, DllGXFileAccess.chColor, DllGXFileAccess.channelName, DllGXFileAccess.tagNo, DllGXFileAccess.tagComment, DllGXFileAccess.unit, DllGXFileAccess.low, DllGXFileAccess.high)
 810:
                     Dim s_help As String
-                    s_help = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+                    s_help = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
                     Dim lChannelno As Integer
 820:                If s_help.StartsWith("CHA") Then
 830:                    lChannelno = 1000 + Val(DllDXFileAccess.fkt_StrFilter(s_help, "0123456789", True))
@@ -296,10 +296,10 @@ Partial Friend Module DllGXFileAccessFkt
 940:                    ReDim Preserve ChannelNo(index)
 950:                    ChannelNo(index) = lChannelno
 960:                    ChannelIndexes(index) = chIdx2
-970:                    ChannelDataType(index) = DLLGXFileAccess.dataType
-980:                    ChannelAccuracy(index) = DLLGXFileAccess.deciPos
+970:                    ChannelDataType(index) = DllGXFileAccess.dataType
+980:                    ChannelAccuracy(index) = DllGXFileAccess.deciPos
 990:                    ReDim Preserve ChannelType(index)
-1000:                   ChannelType(index) = DLLGXFileAccess.chType
+1000:                   ChannelType(index) = DllGXFileAccess.chType
 1010:
                     End If
 1020:
@@ -315,10 +315,10 @@ Partial Friend Module DllGXFileAccessFkt
                 Dim s_exclude As List(Of String) = clsConvert.ConvArray2ListObject(sExcludeChannel)
 1070:           For chIdx = 1 To MathCount + MeasCount + CommCount
 1080:               chIdx2 = chIdx - 1
-1090:               dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(lFileHandle, chIdx2, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+1090:               dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelInfo(lFileHandle, chIdx2, DllGXFileAccess.chType, DllGXFileAccess.dataType, DllGXFileAccess.deciPos, DllGXFileAccess.scaleFmt, DllGXFileAccess.linearMin, DllGXFileAccess.linearMax, DllGXFileAccess.logMin, DllGXFileAccess.logMax, DllGXFileAccess.chColor, DllGXFileAccess.channelName, DllGXFileAccess.tagNo, DllGXFileAccess.tagComment, DllGXFileAccess.unit, DllGXFileAccess.low, DllGXFileAccess.high)
 1100:
                     Dim s_help As String
-                    s_help = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+                    s_help = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
                     Dim lChannelno As Integer
 1110:               If s_help.StartsWith("CHA") Then
 1120:                   lChannelno = 1000 + Val(DllDXFileAccess.fkt_StrFilter(s_help, "0123456789", True))
@@ -338,10 +338,10 @@ Partial Friend Module DllGXFileAccessFkt
 1230:                   ReDim Preserve ChannelNo(index)
 1240:                   ChannelNo(index) = lChannelno
 1250:                   ChannelIndexes(index) = chIdx2
-1260:                   ChannelDataType(index) = DLLGXFileAccess.dataType
-1270:                   ChannelAccuracy(index) = DLLGXFileAccess.deciPos
+1260:                   ChannelDataType(index) = DllGXFileAccess.dataType
+1270:                   ChannelAccuracy(index) = DllGXFileAccess.deciPos
 1280:                   ReDim Preserve ChannelType(index)
-1290:                   ChannelType(index) = DLLGXFileAccess.chType
+1290:                   ChannelType(index) = DllGXFileAccess.chType
 1300:
                     End If
 1310:
@@ -357,11 +357,11 @@ Partial Friend Module DllGXFileAccessFkt
 1360:
             'für jeden Wert noch kalibkurve checken
 1370:       For chIdx = 0 To chCount - 1
-1380:           DLLGXFileAccess.chIdxInFile = CInt(Val(ChannelIndexes(chIdx)))
-1390:           DLLGXFileAccess.DllGXFAGetChannelCalibInfo(lFileHandle, DLLGXFileAccess.chIdxInFile, lValidFlag, lcalibFactorCnt)
+1380:           DllGXFileAccess.chIdxInFile = CInt(Val(ChannelIndexes(chIdx)))
+1390:           DllGXFileAccess.DllGXFAGetChannelCalibInfo(lFileHandle, DllGXFileAccess.chIdxInFile, lValidFlag, lcalibFactorCnt)
 1400:           For lcount = 0 To lcalibFactorCnt - 1
 1410:               cc1_ListRecord = New cls_ListCC1Data()
-1420:               DLLGXFileAccess.DllGXFAGetChannelCalibValue(lFileHandle, DLLGXFileAccess.chIdxInFile, lcount, lTrueValue, lMeasValue)
+1420:               DllGXFileAccess.DllGXFAGetChannelCalibValue(lFileHandle, DllGXFileAccess.chIdxInFile, lcount, lTrueValue, lMeasValue)
 1430:               cc1_ListRecord.ChannelNo = ChannelNo(chIdx)
 1440:               cc1_ListRecord.SETCount = lcount
 1450:               cc1_ListRecord.MeasuredValue = AddDecimal(lMeasValue, ChannelAccuracy(chIdx))
@@ -382,7 +382,7 @@ Partial Friend Module DllGXFileAccessFkt
 1550:   If lhandle = 0 Then
             ' The close sits outside the Try, so a handle opened here is closed even after an
             ' error.
-            DLLGXFileAccess.DllGXFACloseFile(lFileHandle)
+            DllGXFileAccess.DllGXFACloseFile(lFileHandle)
         Else
         End If
 

@@ -42,21 +42,21 @@ Partial Module DllGXFileAccessFkt
 110:
             ' With a zero handle the file is opened here and the opened handle is written to
             ' lHandleLocal.
-            If lhandle = 0 Then dy_iErrStatus = DLLGXFileAccess.DllGXFAOpenFile(sFileName, lHandleLocal)
+            If lhandle = 0 Then dy_iErrStatus = DllGXFileAccess.DllGXFAOpenFile(sFileName, lHandleLocal)
 
 120:
 
 130:
 
 140:
-            dy_iErrStatus = DLLGXFileAccess.DllGXFAGetGroupNum(lHandleLocal, DLLGXFileAccess.groupNum)
+            dy_iErrStatus = DllGXFileAccess.DllGXFAGetGroupNum(lHandleLocal, DllGXFileAccess.groupNum)
 
 150:
-            For liGroupNo = 0 To DLLGXFileAccess.groupNum - 1
+            For liGroupNo = 0 To DllGXFileAccess.groupNum - 1
 160:
                 Dim lGE As New cls_ListGroups
 170:
-                dy_iErrStatus = DLLGXFileAccess.DllGXFAGetGroupInfo(lHandleLocal, liGroupNo, DLLGXFileAccess.grpValidFlag, DLLGXFileAccess.grpNo, DLLGXFileAccess.chNumInGrp, DLLGXFileAccess.groupName)
+                dy_iErrStatus = DllGXFileAccess.DllGXFAGetGroupInfo(lHandleLocal, liGroupNo, DllGXFileAccess.grpValidFlag, DllGXFileAccess.grpNo, DllGXFileAccess.chNumInGrp, DllGXFileAccess.groupName)
 
 190:
                 ' The arrays grow for every group, valid or not, since the channel list below is
@@ -67,46 +67,46 @@ Partial Module DllGXFileAccessFkt
 210:
                 ReDim Preserve arGroupChannel(liGroupNo)
 180:
-                If Not DLLGXFileAccess.grpValidFlag = 0 Then
+                If Not DllGXFileAccess.grpValidFlag = 0 Then
 220:
 
-                    arGroupName(liGroupNo) = fkt_StrFilter(DLLGXFileAccess.groupName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+                    arGroupName(liGroupNo) = fkt_StrFilter(DllGXFileAccess.groupName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 
 230:
-                    arGroupChannelCount(liGroupNo) = DLLGXFileAccess.chNumInGrp
+                    arGroupChannelCount(liGroupNo) = DllGXFileAccess.chNumInGrp
 
 240:
                     lGE.lGroupNo = liGroupNo + 1
 250:
                     lGE.sGroupName = arGroupName(liGroupNo)
 260:
-                    lGE.lGroupChannelCount = DLLGXFileAccess.chNumInGrp
+                    lGE.lGroupChannelCount = DllGXFileAccess.chNumInGrp
 270:
                 End If
 
                 Dim j As Integer
 
 280:
-                For j = 0 To DLLGXFileAccess.chNumInGrp - 1
+                For j = 0 To DllGXFileAccess.chNumInGrp - 1
 290:
 300:
-                    dy_iErrStatus = DLLGXFileAccess.DllGXFAGetGroupChInfo(lHandleLocal, liGroupNo, j, DLLGXFileAccess.chIdxInFile, DLLGXFileAccess.chShow, DLLGXFileAccess.chMin, DLLGXFileAccess.chMax, DLLGXFileAccess.zoneMin, DLLGXFileAccess.zoneMax, DLLGXFileAccess.tripShow01, DLLGXFileAccess.tripColor01, DLLGXFileAccess.tripValue01, DLLGXFileAccess.tripShow02, DLLGXFileAccess.tripColor02, DLLGXFileAccess.tripValue02, DLLGXFileAccess.tripShow03, DLLGXFileAccess.tripColor03, DLLGXFileAccess.tripValue03, DLLGXFileAccess.tripShow04, DLLGXFileAccess.tripColor04, DLLGXFileAccess.tripValue04, DLLGXFileAccess.chColor, DLLGXFileAccess.yAxisShow, DLLGXFileAccess.yAxisType)
+                    dy_iErrStatus = DllGXFileAccess.DllGXFAGetGroupChInfo(lHandleLocal, liGroupNo, j, DllGXFileAccess.chIdxInFile, DllGXFileAccess.chShow, DllGXFileAccess.chMin, DllGXFileAccess.chMax, DllGXFileAccess.zoneMin, DllGXFileAccess.zoneMax, DllGXFileAccess.tripShow01, DllGXFileAccess.tripColor01, DllGXFileAccess.tripValue01, DllGXFileAccess.tripShow02, DllGXFileAccess.tripColor02, DllGXFileAccess.tripValue02, DllGXFileAccess.tripShow03, DllGXFileAccess.tripColor03, DllGXFileAccess.tripValue03, DllGXFileAccess.tripShow04, DllGXFileAccess.tripColor04, DllGXFileAccess.tripValue04, DllGXFileAccess.chColor, DllGXFileAccess.yAxisShow, DllGXFileAccess.yAxisType)
 
 310:
                     ' Slots with a negative file index are skipped without reading channel info.
-                    If DLLGXFileAccess.chIdxInFile >= 0 Then
+                    If DllGXFileAccess.chIdxInFile >= 0 Then
 320:
 
 330:
 
-                        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(lHandleLocal, DLLGXFileAccess.chIdxInFile, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+                        dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelInfo(lHandleLocal, DllGXFileAccess.chIdxInFile, DllGXFileAccess.chType, DllGXFileAccess.dataType, DllGXFileAccess.deciPos, DllGXFileAccess.scaleFmt, DllGXFileAccess.linearMin, DllGXFileAccess.linearMax, DllGXFileAccess.logMin, DllGXFileAccess.logMax, DllGXFileAccess.chColor, DllGXFileAccess.channelName, DllGXFileAccess.tagNo, DllGXFileAccess.tagComment, DllGXFileAccess.unit, DllGXFileAccess.low, DllGXFileAccess.high)
 
 340:
-                        fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+                        fkt_StrFilter(DllGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 
                         Dim iChannelNo As Int16
 350:
-                        iChannelNo = Val(fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789", True))
+                        iChannelNo = Val(fkt_StrFilter(DllGXFileAccess.channelName, "0123456789", True))
 
 360:
                         ' Appends to whatever the entry already holds, so arrays passed in with
@@ -137,7 +137,7 @@ Partial Module DllGXFileAccessFkt
         End Try
 420:
         ' Placed after the Try so the file opened here is closed even after a logged exception.
-        If lhandle = 0 Then DLLGXFileAccess.DllGXFACloseFile(lHandleLocal)
+        If lhandle = 0 Then DllGXFileAccess.DllGXFACloseFile(lHandleLocal)
 
         Return arLGE
     End Function
@@ -174,7 +174,7 @@ Partial Module DllGXFileAccessFkt
 110:
             ' A zero handle means the file is opened here and closed again below; a caller's
             ' handle is used as given and left open.
-            If lhandle = 0 Then dy_iErrStatus = DLLGXFileAccess.DllGXFAOpenFile(sFileName, lHandleLocal)
+            If lhandle = 0 Then dy_iErrStatus = DllGXFileAccess.DllGXFAOpenFile(sFileName, lHandleLocal)
 
 120:
             Dim sGroupChannels As String = ""
@@ -186,22 +186,22 @@ Partial Module DllGXFileAccessFkt
 130:
 
 140:
-            dy_iErrStatus = DLLGXFileAccess.DllGXFAGetGroupNum(lHandleLocal, DLLGXFileAccess.groupNum)
+            dy_iErrStatus = DllGXFileAccess.DllGXFAGetGroupNum(lHandleLocal, DllGXFileAccess.groupNum)
 
 150:
-            For liGroupNo = 0 To DLLGXFileAccess.groupNum - 1
+            For liGroupNo = 0 To DllGXFileAccess.groupNum - 1
                 ' The library fields are shared module state, so they are reset to start each
                 ' group from zero and blank rather than from the previous group's values. The
                 ' name buffer keeps its size, because the library writes only up to its length.
-                DLLGXFileAccess.chNumInGrp = 0
-                DLLGXFileAccess.groupName = Space(32)
-                DLLGXFileAccess.grpNo = 0
+                DllGXFileAccess.chNumInGrp = 0
+                DllGXFileAccess.groupName = Space(32)
+                DllGXFileAccess.grpNo = 0
 
 170:
-                dy_iErrStatus = DLLGXFileAccess.DllGXFAGetGroupInfo(lHandleLocal, liGroupNo, DLLGXFileAccess.grpValidFlag, DLLGXFileAccess.grpNo, DLLGXFileAccess.chNumInGrp, DLLGXFileAccess.groupName)
+                dy_iErrStatus = DllGXFileAccess.DllGXFAGetGroupInfo(lHandleLocal, liGroupNo, DllGXFileAccess.grpValidFlag, DllGXFileAccess.grpNo, DllGXFileAccess.chNumInGrp, DllGXFileAccess.groupName)
 
 180:
-                If DLLGXFileAccess.grpValidFlag > 0 Then
+                If DllGXFileAccess.grpValidFlag > 0 Then
                     ' Gruppennamen gültig ( egal ob Kanäle existieren)
 160:
                     Dim lGE As New cls_ListGroups
@@ -209,35 +209,35 @@ Partial Module DllGXFileAccessFkt
                     sGroupChannels = ""
 
 240:
-                    lGE.lGroupNo = DLLGXFileAccess.grpNo
+                    lGE.lGroupNo = DllGXFileAccess.grpNo
 250:
-                    lGE.sGroupName = fkt_StrFilter(DLLGXFileAccess.groupName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+                    lGE.sGroupName = fkt_StrFilter(DllGXFileAccess.groupName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
                     lGE.lGroupChannelCount = 0
 280:
-                    For liChannelsInGroup = 0 To DLLGXFileAccess.chNumInGrp - 1
+                    For liChannelsInGroup = 0 To DllGXFileAccess.chNumInGrp - 1
 
                         sChannelName = ""
 290:
 300:
-                        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetGroupChInfo(lHandleLocal, liGroupNo, liChannelsInGroup, DLLGXFileAccess.chIdxInFile, DLLGXFileAccess.chShow, DLLGXFileAccess.chMin, DLLGXFileAccess.chMax, DLLGXFileAccess.zoneMin, DLLGXFileAccess.zoneMax, DLLGXFileAccess.tripShow01, DLLGXFileAccess.tripColor01, DLLGXFileAccess.tripValue01, DLLGXFileAccess.tripShow02, DLLGXFileAccess.tripColor02, DLLGXFileAccess.tripValue02, DLLGXFileAccess.tripShow03, DLLGXFileAccess.tripColor03, DLLGXFileAccess.tripValue03, DLLGXFileAccess.tripShow04, DLLGXFileAccess.tripColor04, DLLGXFileAccess.tripValue04, DLLGXFileAccess.chColor, DLLGXFileAccess.yAxisShow, DLLGXFileAccess.yAxisType)
+                        dy_iErrStatus = DllGXFileAccess.DllGXFAGetGroupChInfo(lHandleLocal, liGroupNo, liChannelsInGroup, DllGXFileAccess.chIdxInFile, DllGXFileAccess.chShow, DllGXFileAccess.chMin, DllGXFileAccess.chMax, DllGXFileAccess.zoneMin, DllGXFileAccess.zoneMax, DllGXFileAccess.tripShow01, DllGXFileAccess.tripColor01, DllGXFileAccess.tripValue01, DllGXFileAccess.tripShow02, DllGXFileAccess.tripColor02, DllGXFileAccess.tripValue02, DllGXFileAccess.tripShow03, DllGXFileAccess.tripColor03, DllGXFileAccess.tripValue03, DllGXFileAccess.tripShow04, DllGXFileAccess.tripColor04, DllGXFileAccess.tripValue04, DllGXFileAccess.chColor, DllGXFileAccess.yAxisShow, DllGXFileAccess.yAxisType)
 
 310:
-                        If DLLGXFileAccess.chIdxInFile >= 0 Then
+                        If DllGXFileAccess.chIdxInFile >= 0 Then
 320:
 
 330:
 
-                            dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(lHandleLocal, DLLGXFileAccess.chIdxInFile, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+                            dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelInfo(lHandleLocal, DllGXFileAccess.chIdxInFile, DllGXFileAccess.chType, DllGXFileAccess.dataType, DllGXFileAccess.deciPos, DllGXFileAccess.scaleFmt, DllGXFileAccess.linearMin, DllGXFileAccess.linearMax, DllGXFileAccess.logMin, DllGXFileAccess.logMax, DllGXFileAccess.chColor, DllGXFileAccess.channelName, DllGXFileAccess.tagNo, DllGXFileAccess.tagComment, DllGXFileAccess.unit, DllGXFileAccess.low, DllGXFileAccess.high)
 
 340:
-                            sChannelName = fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+                            sChannelName = fkt_StrFilter(DllGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 
                             Dim iChannelNo As Int16
 350:
                             ' Val returns a Double, and the conversion to Int16 throws when the
                             ' number exceeds 32767; the exception is logged and the groups
                             ' collected so far are returned.
-                            iChannelNo = Val(fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789", True))
+                            iChannelNo = Val(fkt_StrFilter(DllGXFileAccess.channelName, "0123456789", True))
                             ' Val yields 0 when the filtered name has no leading number, so such
                             ' channels are left out of both lists.
                             If iChannelNo > 0 Then
@@ -281,12 +281,12 @@ Partial Module DllGXFileAccessFkt
 410:
             Next
 420:
-            If lhandle = 0 Then DLLGXFileAccess.DllGXFACloseFile(lHandleLocal)
+            If lhandle = 0 Then DllGXFileAccess.DllGXFACloseFile(lHandleLocal)
 430:
         Catch ex As Exception
             ' Closes on the failure path too, because the close at the end of the Try is skipped
             ' once an exception is thrown.
-            If lhandle = 0 Then DLLGXFileAccess.DllGXFACloseFile(lHandleLocal)
+            If lhandle = 0 Then DllGXFileAccess.DllGXFACloseFile(lHandleLocal)
 440:
             sbLogErg.Append("Error line: " & Err.Erl).AppendLine()
 450:
