@@ -543,7 +543,7 @@ Partial Module DllGXFileAccessFkt
 
       Try
 50:
-         Dim iFileID, lLoginUserNum, ilevel, lUserID, lUseridLen As Integer
+         Dim iFileID, lLoginUserNum, ilevel, lUserID As Integer
          Dim sUserShortname As String
          Dim lPwd, lPwdLen As Integer
 60:
@@ -554,7 +554,6 @@ Partial Module DllGXFileAccessFkt
 100:
 110:
 120:
-         lUseridLen = 0
 130:
 140:
 160:
