@@ -1,4 +1,4 @@
-Partial Friend Module DLLGXFileAccessFkt
+Partial Friend Module DllGXFileAccessFkt
 
     ''' <summary>
     ''' Returns one entry per electronic signature, numbered from 1 while the DLL index starts at 0.
@@ -8,24 +8,24 @@ Partial Friend Module DLLGXFileAccessFkt
     ''' </summary>
     Friend Function GXGetSignEx(ByVal lhandle As Integer, ByVal sFileName As String, Optional ByRef bDemoVersion As Boolean = True) As List(Of cls_ListSign)
 
-        Dim GetSignatureByte As Integer
+        Dim iSignatureIdx As Integer
         Dim lSignatureNum As Integer
         Dim lSignatureStatus As Integer
         Dim SignatureUser As String
         Dim SignatureKommentar As String
         Dim SignatureGroup As String
-        Dim lSignatureDate As DLLGXFileAccess.GXFATime64
-        Dim lSignatureTime As Integer
+        Dim lSignatureTimeSec As DllGXFileAccess.GXFATime64
+        Dim lSignatureTimeMsec As Integer
         Dim dSignatureDateTime As Date
 
         Dim ls_SignInfo As cls_ListSign
 
-        Dim Lieseinstellung As List(Of cls_ListSign)
+        Dim lstSignInfo As List(Of cls_ListSign)
         Dim sError As System.Text.StringBuilder
-        Dim z As Integer
+        Dim lFileHandle As Integer
 
 10:
-20:     Lieseinstellung = New List(Of cls_ListSign)
+20:     lstSignInfo = New List(Of cls_ListSign)
 30:
 40:     SignatureUser = ""
 50:     SignatureKommentar = ""
@@ -40,23 +40,24 @@ Partial Friend Module DLLGXFileAccessFkt
 140:
         ' An exception ends the loop, and the signatures read before it stay in the result.
         Try
-150:        z = lhandle
+150:        lFileHandle = lhandle
 160:        If lhandle = 0 Then
-                ' z now holds the handle opened here, and the close after the Try uses it.
-                DLLGXFileAccess.DllGXFAOpenFile(sFileName, z)
+                ' lFileHandle now holds the handle opened here, and the close after the Try uses
+                ' it.
+                DllGXFileAccess.DllGXFAOpenFile(sFileName, lFileHandle)
             Else
             End If
 
             ' Fills the shared dstFlag and gxTimeZone fields that the time conversion in the loop
             ' reads, so it has to run before the loop.
-            dy_iErrStatus = DLLGXFileAccess.DllGXFAGetCommonInfo(z, DLLGXFileAccess.modeCode, DLLGXFileAccess.fileHeader, DLLGXFileAccess.dataNum, DLLGXFileAccess.scanInterval, DLLGXFileAccess.dstFlag, DLLGXFileAccess.gxTimeZone, DLLGXFileAccess.logDigit, DLLGXFileAccess.crcStatus, DLLGXFileAccess.trigIdx, DLLGXFileAccess.trigTimeSec, DLLGXFileAccess.trigTimeMsec)
-170:        DLLGXFileAccess.DllGXFAGetSignatureNum(z, lSignatureNum)
-180:        Lieseinstellung.Clear()
+            dy_iErrStatus = DllGXFileAccess.DllGXFAGetCommonInfo(lFileHandle, DllGXFileAccess.modeCode, DllGXFileAccess.fileHeader, DllGXFileAccess.dataNum, DllGXFileAccess.scanInterval, DllGXFileAccess.dstFlag, DllGXFileAccess.gxTimeZone, DllGXFileAccess.logDigit, DllGXFileAccess.crcStatus, DllGXFileAccess.trigIdx, DllGXFileAccess.trigTimeSec, DllGXFileAccess.trigTimeMsec)
+170:        DllGXFileAccess.DllGXFAGetSignatureNum(lFileHandle, lSignatureNum)
+180:        lstSignInfo.Clear()
 190:        If lSignatureNum > 0 Then
-200:            For GetSignatureByte = 0 To lSignatureNum - 1
-210:                Call DLLGXFileAccess.DllGXFAGetSignatureInfo(z, GetSignatureByte, lSignatureStatus, SignatureUser, SignatureGroup, SignatureKommentar, lSignatureDate, lSignatureTime)
+200:            For iSignatureIdx = 0 To lSignatureNum - 1
+210:                Call DllGXFileAccess.DllGXFAGetSignatureInfo(lFileHandle, iSignatureIdx, lSignatureStatus, SignatureUser, SignatureGroup, SignatureKommentar, lSignatureTimeSec, lSignatureTimeMsec)
 220:                ls_SignInfo = New cls_ListSign()
-230:                ls_SignInfo.SignNo = GetSignatureByte + 1
+230:                ls_SignInfo.SignNo = iSignatureIdx + 1
 240:                ls_SignInfo.lSignStatus = lSignatureStatus
 250:                Select Case lSignatureStatus
                         ' Status codes are -1 unsigned, 1 pass and 2 fail. Any other value, 0
@@ -77,25 +78,26 @@ Partial Friend Module DLLGXFileAccessFkt
 300:                ls_SignInfo.sSignComment = SignatureKommentar
 310:                ls_SignInfo.sSignUser = SignatureUser
 320:
-330:                Call ConvertSmartDacRecorderTimeInSecToDateTime(lSignatureDate.low, lSignatureTime, dSignatureDateTime, DLLGXFileAccess.dstFlag, DLLGXFileAccess.gxTimeZone, ls_SignInfo.sSignDate, ls_SignInfo.sSignTimeWithMsec, ls_SignInfo.sSignTime, "", "", 0)
+330:                Call ConvertSmartDacRecorderTimeInSecToDateTime(lSignatureTimeSec.low, lSignatureTimeMsec, dSignatureDateTime, DllGXFileAccess.dstFlag, DllGXFileAccess.gxTimeZone, ls_SignInfo.sSignDate, ls_SignInfo.sSignTimeWithMsec, ls_SignInfo.sSignTime, "", "", 0)
 
 370:
-                    ' lSignatureTime holds the milliseconds, lSignatureDate.low the seconds. The
-                    ' time in ms is the seconds followed by the milliseconds padded to three digits,
-                    ' so 1700000000 s and 42 ms give 1700000000042. A negative millisecond value
-                    ' gives text that is no number; then both fields fall back to 0.
+                    ' lSignatureTimeMsec holds the milliseconds, lSignatureTimeSec.low the
+                    ' seconds. The time in ms is the seconds followed by the milliseconds padded to
+                    ' three digits, so 1700000000 s and 42 ms give 1700000000042. A negative
+                    ' millisecond value gives text that is no number; then both fields fall back
+                    ' to 0.
                     Try
-380:                    ls_SignInfo.lTimeInSec = lSignatureDate.low
-390:                    ls_SignInfo.lTimeInMSec = CLng(lSignatureDate.low.ToString & lSignatureTime.ToString("000"))
+380:                    ls_SignInfo.lTimeInSec = lSignatureTimeSec.low
+390:                    ls_SignInfo.lTimeInMSec = CLng(lSignatureTimeSec.low.ToString & lSignatureTimeMsec.ToString("000"))
 400:
                     Catch ex As Exception
 410:                    ls_SignInfo.lTimeInSec = 0
 420:                    ls_SignInfo.lTimeInMSec = 0
 430:
                     End Try
-440:                Lieseinstellung.Add(ls_SignInfo)
+440:                lstSignInfo.Add(ls_SignInfo)
 450:
-                Next GetSignatureByte
+                Next iSignatureIdx
 460:
             End If
 470:
@@ -109,11 +111,11 @@ Partial Friend Module DLLGXFileAccessFkt
 520:    If lhandle = 0 Then
             ' The close sits outside the Try, so a handle opened here is closed even after an
             ' error.
-            DLLGXFileAccess.DllGXFACloseFile(z)
+            DllGXFileAccess.DllGXFACloseFile(lFileHandle)
         Else
         End If
 
-530:    Return Lieseinstellung
+530:    Return lstSignInfo
 
     End Function
 
@@ -131,11 +133,11 @@ Partial Friend Module DLLGXFileAccessFkt
         Dim lFileHandle As Integer
         Dim lcount As Integer
         Dim sError As System.Text.StringBuilder
-        Dim Lieseinstellung As List(Of cls_ListCC1Data)
+        Dim lstCC1Data As List(Of cls_ListCC1Data)
         Dim chIdx As Integer
         Dim chIdx2 As Integer
         Dim chCount As Integer
-        Dim lSurveyDataNum As Integer
+        Dim lValidFlag As Integer
         Dim lAllCahnnelAnalogNum As Integer
         Dim lcalibFactorCnt As Integer
         Dim lStartMSec As Integer
@@ -144,7 +146,7 @@ Partial Friend Module DLLGXFileAccessFkt
         Dim ChannelNo() As Integer
 
 10:
-20:     Lieseinstellung = New List(Of cls_ListCC1Data)
+20:     lstCC1Data = New List(Of cls_ListCC1Data)
 30:
 40:
 50:
@@ -161,7 +163,7 @@ Partial Friend Module DLLGXFileAccessFkt
 150:        If lhandle = 0 Then
                 ' lFileHandle now holds the handle opened here, and the close after the Try uses
                 ' it.
-                dy_iErrStatus = DLLGXFileAccess.DllGXFAOpenFile(sFileName, lFileHandle)
+                dy_iErrStatus = DllGXFileAccess.DllGXFAOpenFile(sFileName, lFileHandle)
             Else
             End If
 
@@ -172,40 +174,36 @@ Partial Friend Module DLLGXFileAccessFkt
 200:
 210:
 220:
-230:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetConnectInfo(lFileHandle, DLLGXFileAccess.fileSerial, DLLGXFileAccess.fileType, DLLGXFileAccess.guid(0), DLLGXFileAccess.fileguid(0), DLLGXFileAccess.hardwareID, DLLGXFileAccess.timeChangeFlag, DLLGXFileAccess.startSerial, DLLGXFileAccess.endSerial, DLLGXFileAccess.startTimeSec, lStartMSec, DLLGXFileAccess.endTimeSec, DLLGXFileAccess.endTimeMsec, DLLGXFileAccess.startFactor, DLLGXFileAccess.endFactor)
-240:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetCommonInfo(lFileHandle, DLLGXFileAccess.modeCode, DLLGXFileAccess.fileHeader, DLLGXFileAccess.dataNum, DLLGXFileAccess.scanInterval, DLLGXFileAccess.dstFlag, DLLGXFileAccess.gxTimeZone, DLLGXFileAccess.logDigit, DLLGXFileAccess.crcStatus, DLLGXFileAccess.trigIdx, DLLGXFileAccess.trigTimeSec, DLLGXFileAccess.trigTimeMsec)
+230:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetConnectInfo(lFileHandle, DllGXFileAccess.fileSerial, DllGXFileAccess.fileType, DllGXFileAccess.guid(0), DllGXFileAccess.fileguid(0), DllGXFileAccess.hardwareID, DllGXFileAccess.timeChangeFlag, DllGXFileAccess.startSerial, DllGXFileAccess.endSerial, DllGXFileAccess.startTimeSec, lStartMSec, DllGXFileAccess.endTimeSec, DllGXFileAccess.endTimeMsec, DllGXFileAccess.startFactor, DllGXFileAccess.endFactor)
+240:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetCommonInfo(lFileHandle, DllGXFileAccess.modeCode, DllGXFileAccess.fileHeader, DllGXFileAccess.dataNum, DllGXFileAccess.scanInterval, DllGXFileAccess.dstFlag, DllGXFileAccess.gxTimeZone, DllGXFileAccess.logDigit, DllGXFileAccess.crcStatus, DllGXFileAccess.trigIdx, DllGXFileAccess.trigTimeSec, DllGXFileAccess.trigTimeMsec)
 
-250:        Select Case DLLGXFileAccess.fileType
+250:        Select Case DllGXFileAccess.fileType
                 Case 1
 260:
                 Case 2
 270:
             End Select
 280:
-            Dim ldatetime As Long = DLLGXFileAccess.scanInterval
 290:
-            Dim llateststarttime As Long = DLLGXFileAccess.startTimeSec.low
 300:
-            Dim lltatestentaimsec As Long = lStartMSec
 
-310:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelNumInfo(lFileHandle, DLLGXFileAccess.measNum, DLLGXFileAccess.mathNum, DLLGXFileAccess.commNum)
+310:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelNumInfo(lFileHandle, DllGXFileAccess.measNum, DllGXFileAccess.mathNum, DllGXFileAccess.commNum)
 
 320:
-            Dim MeasCount As Integer = DLLGXFileAccess.measNum
+            Dim MeasCount As Integer = DllGXFileAccess.measNum
 330:
-            Dim MathCount As Integer = DLLGXFileAccess.mathNum
+            Dim MathCount As Integer = DllGXFileAccess.mathNum
 340:
             ' A negative communication count counts as 0 in the channel loop bounds.
-            Dim CommCount As Integer = IIf(DLLGXFileAccess.commNum >= 0, DLLGXFileAccess.commNum, 0)
+            Dim CommCount As Integer = IIf(DllGXFileAccess.commNum >= 0, DllGXFileAccess.commNum, 0)
 350:
-            Dim signalNum As Integer = DLLGXFileAccess.dataNum
-360:        lAllCahnnelAnalogNum = DLLGXFileAccess.measNum + DLLGXFileAccess.mathNum + DLLGXFileAccess.commNum
+360:        lAllCahnnelAnalogNum = DllGXFileAccess.measNum + DllGXFileAccess.mathNum + DllGXFileAccess.commNum
 370:
-            ' ChannelNames holds each channel's 0-based index in the file, not its name, and the
+            ' ChannelIndexes holds each channel's 0-based index in the file as text, and the
             ' calibration loop reads it back with Val for the DLL calls. These arrays start with
             ' one slot and index starts at -1, so the first accepted channel lands in slot 0 and
             ' ReDim Preserve only grows them after that.
-            Dim ChannelNames(0) As String
+            Dim ChannelIndexes(0) As String
 380:
             Dim ChannelAccuracy(0) As Integer
 390:
@@ -229,14 +227,14 @@ Partial Friend Module DLLGXFileAccessFkt
 480:        If IsNothing(sIncludeChannel) And IsNothing(sExcludeChannel) Then
 490:            For chIdx = 0 To MeasCount - 1
 500:                chIdx2 = chIdx
-510:                dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(lFileHandle, chIdx2, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+510:                dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelInfo(lFileHandle, chIdx2, DllGXFileAccess.chType, DllGXFileAccess.dataType, DllGXFileAccess.deciPos, DllGXFileAccess.scaleFmt, DllGXFileAccess.linearMin, DllGXFileAccess.linearMax, DllGXFileAccess.logMin, DllGXFileAccess.logMax, DllGXFileAccess.chColor, DllGXFileAccess.channelName, DllGXFileAccess.tagNo, DllGXFileAccess.tagComment, DllGXFileAccess.unit, DllGXFileAccess.low, DllGXFileAccess.high)
 520:
                     ' The channel number comes from the filtered name. A "CHA" prefix adds 1000 to
                     ' its digits and a "CHC" prefix adds 2000, so "CHA005" gives 1005 and "CHC12"
                     ' gives 2012; any other name uses its digits alone. Val of no digits is 0, so
                     ' a name without digits maps to 0, 1000 or 2000.
                     Dim s_help As String
-                    s_help = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+                    s_help = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
                     Dim lChannelno As Integer
 530:                If s_help.StartsWith("CHA") Then
 540:                    lChannelno = 1000 + Val(DllDXFileAccess.fkt_StrFilter(s_help, "0123456789", True))
@@ -250,16 +248,16 @@ Partial Friend Module DLLGXFileAccessFkt
                     End If
 
 600:                index = index + 1
-610:                ReDim Preserve ChannelNames(index)
+610:                ReDim Preserve ChannelIndexes(index)
 620:                ReDim Preserve ChannelAccuracy(index)
 630:                ReDim Preserve ChannelDataType(index)
 640:                ReDim Preserve ChannelNo(index)
 650:                ChannelNo(index) = lChannelno
-660:                ChannelNames(index) = chIdx2
-670:                ChannelDataType(index) = DLLGXFileAccess.dataType
-680:                ChannelAccuracy(index) = DLLGXFileAccess.deciPos
+660:                ChannelIndexes(index) = chIdx2
+670:                ChannelDataType(index) = DllGXFileAccess.dataType
+680:                ChannelAccuracy(index) = DllGXFileAccess.deciPos
 690:                ReDim Preserve ChannelType(index)
-700:                ChannelType(index) = DLLGXFileAccess.chType
+700:                ChannelType(index) = DllGXFileAccess.chType
 710:                ReDim Preserve ChannelValue(index)
 720:                ReDim Preserve ChannelTrueValue(index)
 730:
@@ -275,10 +273,10 @@ Partial Friend Module DLLGXFileAccessFkt
                 Dim s_include As List(Of String) = clsConvert.ConvArray2ListObject(sIncludeChannel)
 780:            For chIdx = 1 To MathCount + MeasCount + CommCount
 790:                chIdx2 = chIdx - 1
-800:                dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(lFileHandle, chIdx2, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+800:                dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelInfo(lFileHandle, chIdx2, DllGXFileAccess.chType, DllGXFileAccess.dataType, DllGXFileAccess.deciPos, DllGXFileAccess.scaleFmt, DllGXFileAccess.linearMin, DllGXFileAccess.linearMax, DllGXFileAccess.logMin, DllGXFileAccess.logMax, DllGXFileAccess.chColor, DllGXFileAccess.channelName, DllGXFileAccess.tagNo, DllGXFileAccess.tagComment, DllGXFileAccess.unit, DllGXFileAccess.low, DllGXFileAccess.high)
 810:
                     Dim s_help As String
-                    s_help = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+                    s_help = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
                     Dim lChannelno As Integer
 820:                If s_help.StartsWith("CHA") Then
 830:                    lChannelno = 1000 + Val(DllDXFileAccess.fkt_StrFilter(s_help, "0123456789", True))
@@ -292,16 +290,16 @@ Partial Friend Module DLLGXFileAccessFkt
                     End If
 890:                If s_include.Contains(lChannelno.ToString) Then
 900:                    index = index + 1
-910:                    ReDim Preserve ChannelNames(index)
+910:                    ReDim Preserve ChannelIndexes(index)
 920:                    ReDim Preserve ChannelAccuracy(index)
 930:                    ReDim Preserve ChannelDataType(index)
 940:                    ReDim Preserve ChannelNo(index)
 950:                    ChannelNo(index) = lChannelno
-960:                    ChannelNames(index) = chIdx2
-970:                    ChannelDataType(index) = DLLGXFileAccess.dataType
-980:                    ChannelAccuracy(index) = DLLGXFileAccess.deciPos
+960:                    ChannelIndexes(index) = chIdx2
+970:                    ChannelDataType(index) = DllGXFileAccess.dataType
+980:                    ChannelAccuracy(index) = DllGXFileAccess.deciPos
 990:                    ReDim Preserve ChannelType(index)
-1000:                   ChannelType(index) = DLLGXFileAccess.chType
+1000:                   ChannelType(index) = DllGXFileAccess.chType
 1010:
                     End If
 1020:
@@ -317,10 +315,10 @@ Partial Friend Module DLLGXFileAccessFkt
                 Dim s_exclude As List(Of String) = clsConvert.ConvArray2ListObject(sExcludeChannel)
 1070:           For chIdx = 1 To MathCount + MeasCount + CommCount
 1080:               chIdx2 = chIdx - 1
-1090:               dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(lFileHandle, chIdx2, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+1090:               dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelInfo(lFileHandle, chIdx2, DllGXFileAccess.chType, DllGXFileAccess.dataType, DllGXFileAccess.deciPos, DllGXFileAccess.scaleFmt, DllGXFileAccess.linearMin, DllGXFileAccess.linearMax, DllGXFileAccess.logMin, DllGXFileAccess.logMax, DllGXFileAccess.chColor, DllGXFileAccess.channelName, DllGXFileAccess.tagNo, DllGXFileAccess.tagComment, DllGXFileAccess.unit, DllGXFileAccess.low, DllGXFileAccess.high)
 1100:
                     Dim s_help As String
-                    s_help = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+                    s_help = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
                     Dim lChannelno As Integer
 1110:               If s_help.StartsWith("CHA") Then
 1120:                   lChannelno = 1000 + Val(DllDXFileAccess.fkt_StrFilter(s_help, "0123456789", True))
@@ -334,16 +332,16 @@ Partial Friend Module DLLGXFileAccessFkt
                     End If
 1180:               If Not s_exclude.Contains(lChannelno.ToString) Then
 1190:                   index = index + 1
-1200:                   ReDim Preserve ChannelNames(index)
+1200:                   ReDim Preserve ChannelIndexes(index)
 1210:                   ReDim Preserve ChannelAccuracy(index)
 1220:                   ReDim Preserve ChannelDataType(index)
 1230:                   ReDim Preserve ChannelNo(index)
 1240:                   ChannelNo(index) = lChannelno
-1250:                   ChannelNames(index) = chIdx2
-1260:                   ChannelDataType(index) = DLLGXFileAccess.dataType
-1270:                   ChannelAccuracy(index) = DLLGXFileAccess.deciPos
+1250:                   ChannelIndexes(index) = chIdx2
+1260:                   ChannelDataType(index) = DllGXFileAccess.dataType
+1270:                   ChannelAccuracy(index) = DllGXFileAccess.deciPos
 1280:                   ReDim Preserve ChannelType(index)
-1290:                   ChannelType(index) = DLLGXFileAccess.chType
+1290:                   ChannelType(index) = DllGXFileAccess.chType
 1300:
                     End If
 1310:
@@ -351,7 +349,7 @@ Partial Friend Module DLLGXFileAccessFkt
 1320:
             End If
 
-1330:       Lieseinstellung.Clear()
+1330:       lstCC1Data.Clear()
 
             ' index is the last slot filled; with no channel chosen it stays -1 and nothing is read.
 1340:       chCount = index + 1
@@ -359,16 +357,16 @@ Partial Friend Module DLLGXFileAccessFkt
 1360:
             'für jeden Wert noch kalibkurve checken
 1370:       For chIdx = 0 To chCount - 1
-1380:           DLLGXFileAccess.chIdxInFile = CInt(Val(ChannelNames(chIdx)))
-1390:           DLLGXFileAccess.DllGXFAGetChannelCalibInfo(lFileHandle, DLLGXFileAccess.chIdxInFile, lSurveyDataNum, lcalibFactorCnt)
+1380:           DllGXFileAccess.chIdxInFile = CInt(Val(ChannelIndexes(chIdx)))
+1390:           DllGXFileAccess.DllGXFAGetChannelCalibInfo(lFileHandle, DllGXFileAccess.chIdxInFile, lValidFlag, lcalibFactorCnt)
 1400:           For lcount = 0 To lcalibFactorCnt - 1
 1410:               cc1_ListRecord = New cls_ListCC1Data()
-1420:               DLLGXFileAccess.DllGXFAGetChannelCalibValue(lFileHandle, DLLGXFileAccess.chIdxInFile, lcount, lTrueValue, lMeasValue)
+1420:               DllGXFileAccess.DllGXFAGetChannelCalibValue(lFileHandle, DllGXFileAccess.chIdxInFile, lcount, lTrueValue, lMeasValue)
 1430:               cc1_ListRecord.ChannelNo = ChannelNo(chIdx)
 1440:               cc1_ListRecord.SETCount = lcount
 1450:               cc1_ListRecord.MeasuredValue = AddDecimal(lMeasValue, ChannelAccuracy(chIdx))
 1460:               cc1_ListRecord.TrueValue = AddDecimal(lTrueValue, ChannelAccuracy(chIdx))
-1470:               Lieseinstellung.Add(cc1_ListRecord)
+1470:               lstCC1Data.Add(cc1_ListRecord)
 1480:
                 Next
 1490:
@@ -384,11 +382,11 @@ Partial Friend Module DLLGXFileAccessFkt
 1550:   If lhandle = 0 Then
             ' The close sits outside the Try, so a handle opened here is closed even after an
             ' error.
-            DLLGXFileAccess.DllGXFACloseFile(lFileHandle)
+            DllGXFileAccess.DllGXFACloseFile(lFileHandle)
         Else
         End If
 
-1560:   Return Lieseinstellung
+1560:   Return lstCC1Data
     End Function
 
 End Module
