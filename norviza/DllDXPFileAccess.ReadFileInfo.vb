@@ -128,7 +128,7 @@ Partial Module DllDXPFileAccess
 410:            Call DisplayTimeDXP(timeComment, timeComment125ms, sBatchCommentTime)
             End If
 
-            Dim arProgressValues(,) As String
+            Dim arInfoValues(,) As String
             Dim objListItems As ListBox.ObjectCollection
 420:        objListItems = obj_lstview.Items
 430:        objListItems.Clear()
@@ -180,7 +180,7 @@ Partial Module DllDXPFileAccess
 850:        Next iLog
 860:        objListItems = Nothing
 
-870:        arProgressValues = {
+870:        arInfoValues = {
                 {"sFileType", sFileType},
                 {"sDeviceType", Trim(ti_R)},
                 {"sSerialNo", ti_S},
@@ -218,7 +218,7 @@ Partial Module DllDXPFileAccess
                 {"sBatchComment3", ti_C3},
                 {"lOpeLogNum", opeLogNum.ToString}}
 
-880:        Return arProgressValues
+880:        Return arInfoValues
         Catch ex As Exception
             If iHandle <> 0 Then
                 Call DllDXPcloseReadFile(iHandle)
