@@ -2328,7 +2328,7 @@ Module DllDXFileAccess
             Dim tHardName As New FixedLengthString(DllDX_FILE_HARDNAME_BUF_NUM)
             intLocalErrLine = 380
 
-            Call DllDXgetInfoFile(iHandle, measChNum, mathChNum, validNum, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, tHardName.Value, DLLGXFileAccess.crcStatus, DLLGXFileAccess.alarmNum, extChNum)
+            Call DllDXgetInfoFile(iHandle, measChNum, mathChNum, validNum, blockNum, rate, rate125ms, triggerNo, triggerTime, trigTime125ms, alarmON, alarmLevels, eventNum, tHardName.Value, DllGXFileAccess.crcStatus, DllGXFileAccess.alarmNum, extChNum)
 
             intLocalErrLine = 390
             Dim iMeasChannels As Integer = measChNum

@@ -81,19 +81,19 @@ Partial Module DllGXFileAccessFkt
 
             ' Must run before the comment loop, because dstFlag and gxTimeZone filled here are
             ' used to turn comment times into date and time.
-            dy_iErrStatus = DllGXFileAccess.DllGXFAGetCommonInfo(hFile, DLLGXFileAccess.modeCode, DLLGXFileAccess.fileHeader, DLLGXFileAccess.dataNum, DLLGXFileAccess.scanInterval, DLLGXFileAccess.dstFlag, DLLGXFileAccess.gxTimeZone, DLLGXFileAccess.logDigit, DLLGXFileAccess.crcStatus, DLLGXFileAccess.trigIdx, DLLGXFileAccess.trigTimeSec, DLLGXFileAccess.trigTimeMsec)
+            dy_iErrStatus = DllGXFileAccess.DllGXFAGetCommonInfo(hFile, DllGXFileAccess.modeCode, DllGXFileAccess.fileHeader, DllGXFileAccess.dataNum, DllGXFileAccess.scanInterval, DllGXFileAccess.dstFlag, DllGXFileAccess.gxTimeZone, DllGXFileAccess.logDigit, DllGXFileAccess.crcStatus, DllGXFileAccess.trigIdx, DllGXFileAccess.trigTimeSec, DllGXFileAccess.trigTimeMsec)
             ' A file that could not be opened gives an error here; the shared fields then still
             ' hold the previous file, so nothing is read and the Catch logs the status.
             If dy_iErrStatus <> 0 Then Throw New IO.IOException("DllGXFAGetCommonInfo returned " & CStr(dy_iErrStatus))
 
             'Log-Batch-aktion
-120:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetUserActionInfo(hFile, DLLGXFileAccess.startAction, DLLGXFileAccess.stopAction, DLLGXFileAccess.startUser, DLLGXFileAccess.stopUser)
+120:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetUserActionInfo(hFile, DllGXFileAccess.startAction, DllGXFileAccess.stopAction, DllGXFileAccess.startUser, DllGXFileAccess.stopUser)
 
             'Zeichen filtern
-130:        sBatchStartUser = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.startUser, _
+130:        sBatchStartUser = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.startUser, _
                                                         "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 
-140:        Select Case DLLGXFileAccess.startAction
+140:        Select Case DllGXFileAccess.startAction
                 ' Start action codes 0 to 5 map to fixed labels. Any other code stays visible,
                 ' e.g. 7 gives "[UNKNOWN-7]".
                 Case 0
@@ -115,14 +115,14 @@ Partial Module DllGXFileAccessFkt
                     sBatchstartAction = "[SYSTEM IN]"
 200:
                 Case Else
-                    sBatchstartAction = "[UNKNOWN-" & DLLGXFileAccess.startAction & "]"
+                    sBatchstartAction = "[UNKNOWN-" & DllGXFileAccess.startAction & "]"
 210:
             End Select
 
             'Zeichen filtern
-220:        sBatchStopUser = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.stopUser, _
+220:        sBatchStopUser = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.stopUser, _
                                                         "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
-230:        Select Case DLLGXFileAccess.stopAction
+230:        Select Case DllGXFileAccess.stopAction
                 ' Code 0 means "[AUTO]" for the stop action but "[USER]" for the start action;
                 ' codes 1 to 5 share their labels.
                 Case 0
@@ -144,34 +144,34 @@ Partial Module DllGXFileAccessFkt
                     sBatchstopAction = "[SYSTEM IN]"
 290:
                 Case Else
-                    sBatchstopAction = "[UNKNOWN-" & DLLGXFileAccess.stopAction & "]"
+                    sBatchstopAction = "[UNKNOWN-" & DllGXFileAccess.stopAction & "]"
 300:
             End Select
 
-310:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetBatchInfo(hFile, DLLGXFileAccess.batchUsedFlag, DLLGXFileAccess.batchName, iLotNo, iLotNoDigit)
+310:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetBatchInfo(hFile, DllGXFileAccess.batchUsedFlag, DllGXFileAccess.batchName, iLotNo, iLotNoDigit)
 
-320:        lBatchFlag = DLLGXFileAccess.batchUsedFlag
-330:        sBatchName = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.batchName, _
+320:        lBatchFlag = DllGXFileAccess.batchUsedFlag
+330:        sBatchName = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchName, _
                                                         "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 340:        lBatchNo = iLotNo
 350:
 360:
             '*** Batch text info
-370:        If DLLGXFileAccess.batchUsedFlag Then
+370:        If DllGXFileAccess.batchUsedFlag Then
 
                 'Comment
-380:            dy_iErrStatus = DllGXFileAccess.DllGXFAGetBatchCommentNum(hFile, DLLGXFileAccess.batchCommentNum)
+380:            dy_iErrStatus = DllGXFileAccess.DllGXFAGetBatchCommentNum(hFile, DllGXFileAccess.batchCommentNum)
 
-390:            For i = 0 To DLLGXFileAccess.batchCommentNum - 1
+390:            For i = 0 To DllGXFileAccess.batchCommentNum - 1
 
 400:                clsListBatchData = New cls_ListBatchData
-410:                dy_iErrStatus = DllGXFileAccess.DllGXFAGetBatchComment(hFile, i, DLLGXFileAccess.batchTimeSec, DLLGXFileAccess.batchTimeMsec, DLLGXFileAccess.batchUser, DLLGXFileAccess.batchComment)
+410:                dy_iErrStatus = DllGXFileAccess.DllGXFAGetBatchComment(hFile, i, DllGXFileAccess.batchTimeSec, DllGXFileAccess.batchTimeMsec, DllGXFileAccess.batchUser, DllGXFileAccess.batchComment)
 
-420:                ConvertSmartDacRecorderTimeInSecToDateTime(DLLGXFileAccess.batchTimeSec.low, _
-                                                               DLLGXFileAccess.batchTimeMsec, _
+420:                ConvertSmartDacRecorderTimeInSecToDateTime(DllGXFileAccess.batchTimeSec.low, _
+                                                               DllGXFileAccess.batchTimeMsec, _
                                                                dateTime, _
-                                                               DLLGXFileAccess.dstFlag, _
-                                                               DLLGXFileAccess.gxTimeZone, _
+                                                               DllGXFileAccess.dstFlag, _
+                                                               DllGXFileAccess.gxTimeZone, _
                                                                clsListBatchData.sBatchCommentDate, _
                                                                "", _
                                                                clsListBatchData.sBatchCommentTime, _
@@ -186,12 +186,12 @@ Partial Module DllGXFileAccessFkt
 470:                clsListBatchData.sBatchName = sBatchName
 480:                clsListBatchData.lBatchCommentNo = i + 1
                     'Zeichen filtern
-490:                clsListBatchData.sbatchCoomentUser = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.batchUser, _
+490:                clsListBatchData.sbatchCoomentUser = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchUser, _
                                                                    "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
-500:                clsListBatchData.lBatchCommentTimeInSec = DLLGXFileAccess.batchTimeSec.low
-510:                clsListBatchData.lBatchCommentTimeInMSec = DLLGXFileAccess.batchTimeMsec
+500:                clsListBatchData.lBatchCommentTimeInSec = DllGXFileAccess.batchTimeSec.low
+510:                clsListBatchData.lBatchCommentTimeInMSec = DllGXFileAccess.batchTimeMsec
                     'Zeichen filtern
-520:                clsListBatchData.sBatchComment = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.batchComment, _
+520:                clsListBatchData.sBatchComment = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchComment, _
                                                                    "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 
 530:                clsListBatchData.lBatchTextNo = 0
@@ -206,23 +206,23 @@ Partial Module DllGXFileAccessFkt
                         ' appear only in the returned list. Their time text comes from
                         ' dateTime.ToString, so it follows the current culture's format.
                         Case 0
-580:                        sBatchComment1 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.batchComment, _
+580:                        sBatchComment1 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchComment, _
                                                                    "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
-590:                        sBatchCMMTusername1 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.batchUser, _
+590:                        sBatchCMMTusername1 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchUser, _
                                                                    "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 600:                        sBatchCMMTTime1 = dateTime.ToString
 610:
                         Case 1
-620:                        sBatchComment2 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.batchComment, _
+620:                        sBatchComment2 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchComment, _
                                                                    "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
-630:                        sBatchCMMTusername2 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.batchUser, _
+630:                        sBatchCMMTusername2 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchUser, _
                                                                    "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 640:                        sBatchCMMTTime2 = dateTime.ToString
 650:
                         Case 2
-660:                        sBatchComment3 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.batchComment, _
+660:                        sBatchComment3 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchComment, _
                                                                    "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
-670:                        sBatchCMMTusername3 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.batchUser, _
+670:                        sBatchCMMTusername3 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchUser, _
                                                                    "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 680:                        sBatchCMMTTime3 = dateTime.ToString
 690:
@@ -232,12 +232,12 @@ Partial Module DllGXFileAccessFkt
                 Next i
 
                 'Texte max. 8
-710:            dy_iErrStatus = DllGXFileAccess.DllGXFAGetBatchTextNum(hFile, DLLGXFileAccess.batchTextNum)
+710:            dy_iErrStatus = DllGXFileAccess.DllGXFAGetBatchTextNum(hFile, DllGXFileAccess.batchTextNum)
 
-720:            For i = 0 To DLLGXFileAccess.batchTextNum - 1
+720:            For i = 0 To DllGXFileAccess.batchTextNum - 1
 
 730:                clsListBatchData = New cls_ListBatchData
-740:                dy_iErrStatus = DllGXFileAccess.DllGXFAGetBatchText(hFile, i, DLLGXFileAccess.batchTitle, DLLGXFileAccess.batchText)
+740:                dy_iErrStatus = DllGXFileAccess.DllGXFAGetBatchText(hFile, i, DllGXFileAccess.batchTitle, DllGXFileAccess.batchText)
 
                     'BAtch-Lot-nummer hinzufügen
 750:                clsListBatchData.lBatchLotNo = lBatchNo
@@ -254,10 +254,10 @@ Partial Module DllGXFileAccessFkt
 
 850:                clsListBatchData.lBatchTextNo = i + 1
                     'Zeichen filtern
-860:                clsListBatchData.sbatchText = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.batchText, _
+860:                clsListBatchData.sbatchText = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchText, _
                                                                                                    "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
                     'Zeichen filtern
-870:                clsListBatchData.sBatchTextTitel = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.batchTitle, _
+870:                clsListBatchData.sBatchTextTitel = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchTitle, _
                                                                      "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 
 880:                GXGetBatchInfo.Add(clsListBatchData)
@@ -267,42 +267,42 @@ Partial Module DllGXFileAccessFkt
                         ' only in the returned list.
                         Case 0
                             'Zeichen filtern
-                            sBatchText1 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.batchText, _
+                            sBatchText1 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchText, _
                                                         "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 900:
                         Case 1
                             'Zeichen filtern
-                            sBatchText2 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.batchText, _
+                            sBatchText2 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchText, _
                                                         "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 910:
                         Case 2
                             'Zeichen filtern
-                            sBatchText3 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.batchText, _
+                            sBatchText3 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchText, _
                                                         "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 920:
                         Case 3
                             'Zeichen filtern
-                            sBatchText4 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.batchText, _
+                            sBatchText4 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchText, _
                                                         "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 930:
                         Case 4
                             'Zeichen filtern
-                            sBatchText5 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.batchText, _
+                            sBatchText5 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchText, _
                                                         "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 940:
                         Case 5
                             'Zeichen filtern
-                            sBatchText6 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.batchText, _
+                            sBatchText6 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchText, _
                                                         "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 950:
                         Case 6
                             'Zeichen filtern
-                            sBatchText7 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.batchText, _
+                            sBatchText7 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchText, _
                                                         "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 960:
                         Case 7
                             'Zeichen filtern
-                            sBatchText8 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.batchText, _
+                            sBatchText8 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchText, _
                                                         "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 970:
                     End Select
@@ -321,14 +321,14 @@ Partial Module DllGXFileAccessFkt
 
             ' After a failure the shared fileHeader field holds the same text that was written to
             ' the event log.
-            DLLGXFileAccess.fileHeader = text.ToString
+            DllGXFileAccess.fileHeader = text.ToString
 1050:
         End Try
 
 1000:   If (lhandle = 0) Then
             ' Placed after the Try block, so a handle opened here is closed whether reading
             ' succeeded or not. A handle passed in by the caller is never closed here.
-            DLLGXFileAccess.DllGXFACloseFile(hFile)
+            DllGXFileAccess.DllGXFACloseFile(hFile)
         End If
 
 
@@ -383,21 +383,21 @@ Partial Module DllGXFileAccessFkt
 
             End If
 
-80:         DLLGXFileAccess.tagNo = ""
-90:         DLLGXFileAccess.tagComment = ""
-100:        DLLGXFileAccess.unit = ""
+80:         DllGXFileAccess.tagNo = ""
+90:         DllGXFileAccess.tagComment = ""
+100:        DllGXFileAccess.unit = ""
 
-110:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelInfo(hFile, chIndex, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+110:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelInfo(hFile, chIndex, DllGXFileAccess.chType, DllGXFileAccess.dataType, DllGXFileAccess.deciPos, DllGXFileAccess.scaleFmt, DllGXFileAccess.linearMin, DllGXFileAccess.linearMax, DllGXFileAccess.logMin, DllGXFileAccess.logMax, DllGXFileAccess.chColor, DllGXFileAccess.channelName, DllGXFileAccess.tagNo, DllGXFileAccess.tagComment, DllGXFileAccess.unit, DllGXFileAccess.low, DllGXFileAccess.high)
 
 
-120:        lChannelType = DLLGXFileAccess.chType
-130:        lChannelDataType = DLLGXFileAccess.dataType
-140:        lChannelDecPoint = DLLGXFileAccess.deciPos
-150:        dChannelMin = DLLGXFileAccess.linearMin
-160:        dChannelMax = DLLGXFileAccess.linearMax
-170:        lChannelColor = DLLGXFileAccess.chColor
+120:        lChannelType = DllGXFileAccess.chType
+130:        lChannelDataType = DllGXFileAccess.dataType
+140:        lChannelDecPoint = DllGXFileAccess.deciPos
+150:        dChannelMin = DllGXFileAccess.linearMin
+160:        dChannelMax = DllGXFileAccess.linearMax
+170:        lChannelColor = DllGXFileAccess.chColor
 
-180:        sChannelName = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.channelName, _
+180:        sChannelName = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.channelName, _
                                          "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 
             'Das System des SmartDAc unterscheidet sich vom logischen Kanal Index insofern ,
@@ -414,30 +414,30 @@ Partial Module DllGXFileAccessFkt
 250:
             End If
 
-260:        sChannelTag = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.tagNo, _
+260:        sChannelTag = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.tagNo, _
                                         "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
             'Zeichen filtern
-270:        sChannelTagComment = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.tagComment, _
+270:        sChannelTagComment = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.tagComment, _
                                                        "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 
-280:        sChannelUnit = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.unit, _
+280:        sChannelUnit = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.unit, _
                                         "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 
-290:        lChannellogMin = DLLGXFileAccess.logMin
-300:        lChannellogMax = DLLGXFileAccess.logMax
-310:        lChannellinScl = DLLGXFileAccess.scaleFmt
-320:        lChannelyAxis = DLLGXFileAccess.scaleFmt
+290:        lChannellogMin = DllGXFileAccess.logMin
+300:        lChannellogMax = DllGXFileAccess.logMax
+310:        lChannellinScl = DllGXFileAccess.scaleFmt
+320:        lChannelyAxis = DllGXFileAccess.scaleFmt
 
 330:        If (lhandle = 0) Then
                 ' A handle opened here is closed inside the Try on success and in the Catch on
                 ' failure, so it is released on both paths.
-                DLLGXFileAccess.DllGXFACloseFile(hFile)
+                DllGXFileAccess.DllGXFACloseFile(hFile)
             End If
 
 340:
         Catch ex As Exception
             If (lhandle = 0) Then
-                DLLGXFileAccess.DllGXFACloseFile(hFile)
+                DllGXFileAccess.DllGXFACloseFile(hFile)
             End If
 
 350:        text.Append("Error line: " & Err.Erl).AppendLine()
@@ -485,38 +485,38 @@ Partial Module DllGXFileAccessFkt
 
             End If
 
-110:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelNumInfo(hFile, DLLGXFileAccess.measNum, DLLGXFileAccess.mathNum, DLLGXFileAccess.commNum)
+110:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelNumInfo(hFile, DllGXFileAccess.measNum, DllGXFileAccess.mathNum, DllGXFileAccess.commNum)
 
 120:
 130:
-140:        For i = 0 To DLLGXFileAccess.measNum + DLLGXFileAccess.mathNum + DLLGXFileAccess.commNum - 1
+140:        For i = 0 To DllGXFileAccess.measNum + DllGXFileAccess.mathNum + DllGXFileAccess.commNum - 1
 
 150:            clsListChannelData = New cls_ListChannelInfo
 
 160:            j = i
 
-170:            DLLGXFileAccess.tagNo = ""
-180:            DLLGXFileAccess.tagComment = ""
-190:            DLLGXFileAccess.unit = ""
+170:            DllGXFileAccess.tagNo = ""
+180:            DllGXFileAccess.tagComment = ""
+190:            DllGXFileAccess.unit = ""
 
 
-200:            dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelInfo(hFile, j, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+200:            dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelInfo(hFile, j, DllGXFileAccess.chType, DllGXFileAccess.dataType, DllGXFileAccess.deciPos, DllGXFileAccess.scaleFmt, DllGXFileAccess.linearMin, DllGXFileAccess.linearMax, DllGXFileAccess.logMin, DllGXFileAccess.logMax, DllGXFileAccess.chColor, DllGXFileAccess.channelName, DllGXFileAccess.tagNo, DllGXFileAccess.tagComment, DllGXFileAccess.unit, DllGXFileAccess.low, DllGXFileAccess.high)
 
 
-210:            clsListChannelData.iChannelType = DLLGXFileAccess.chType
+210:            clsListChannelData.iChannelType = DllGXFileAccess.chType
 
-220:            clsListChannelData.iChannelDataType = DLLGXFileAccess.dataType
+220:            clsListChannelData.iChannelDataType = DllGXFileAccess.dataType
 
-230:            clsListChannelData.iChannelDecPoint = DLLGXFileAccess.deciPos
+230:            clsListChannelData.iChannelDecPoint = DllGXFileAccess.deciPos
 
-240:            clsListChannelData.dChannelMin = DLLGXFileAccess.linearMin
+240:            clsListChannelData.dChannelMin = DllGXFileAccess.linearMin
 
-250:            clsListChannelData.dChannelMax = DLLGXFileAccess.linearMax
+250:            clsListChannelData.dChannelMax = DllGXFileAccess.linearMax
 
-260:            clsListChannelData.iChannelColor = DLLGXFileAccess.chColor
+260:            clsListChannelData.iChannelColor = DllGXFileAccess.chColor
 
                 'Zeichen filtern
-270:            clsListChannelData.sChannelName = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.channelName, _
+270:            clsListChannelData.sChannelName = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.channelName, _
                                                                 "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 
 
@@ -534,7 +534,7 @@ Partial Module DllGXFileAccessFkt
 340:
                 End If
 
-350:            clsListChannelData.sChannelTag = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.tagNo, _
+350:            clsListChannelData.sChannelTag = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.tagNo, _
                                                                "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 360:            If clsListChannelData.sChannelTag.Length = 0 Then
                     ' An empty tag falls back to the channel name. This has to run before the
@@ -542,7 +542,7 @@ Partial Module DllGXFileAccessFkt
                     clsListChannelData.sChannelTag = clsListChannelData.sChannelName
                 End If
 
-370:            clsListChannelData.sChannelTagComment = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.tagComment, _
+370:            clsListChannelData.sChannelTagComment = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.tagComment, _
                                                                "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 
 380:            If clsListChannelData.sChannelTagComment.Length = 0 Then
@@ -551,16 +551,16 @@ Partial Module DllGXFileAccessFkt
                     clsListChannelData.sChannelTagComment = clsListChannelData.sChannelTag
                 End If
 
-390:            clsListChannelData.sChannelUnit = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.unit, _
+390:            clsListChannelData.sChannelUnit = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.unit, _
                                                                "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 
-400:            clsListChannelData.iChannellogMin = DLLGXFileAccess.logMin
+400:            clsListChannelData.iChannellogMin = DllGXFileAccess.logMin
 
-410:            clsListChannelData.iChannellogMax = DLLGXFileAccess.logMax
+410:            clsListChannelData.iChannellogMax = DllGXFileAccess.logMax
 
-420:            clsListChannelData.iChannellinScl = DLLGXFileAccess.scaleFmt
+420:            clsListChannelData.iChannellinScl = DllGXFileAccess.scaleFmt
 
-430:            clsListChannelData.iChannelyAxis = DLLGXFileAccess.scaleFmt
+430:            clsListChannelData.iChannelyAxis = DllGXFileAccess.scaleFmt
 
 440:            GXGetChDataInfoEx.Add(clsListChannelData)
 
@@ -578,7 +578,7 @@ Partial Module DllGXFileAccessFkt
 510:    If (lhandle = 0) Then
             ' Placed after the Try block, so the handle is closed on both the normal and the error
             ' path, but only when this function opened it.
-            DLLGXFileAccess.DllGXFACloseFile(hFile)
+            DllGXFileAccess.DllGXFACloseFile(hFile)
         End If
 
 520:

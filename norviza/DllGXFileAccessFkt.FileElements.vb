@@ -72,21 +72,21 @@ Partial Module DllGXFileAccessFkt
                 ' A file is opened only when no handle was passed in. The Close calls on both the
                 ' normal and the error path use the same test, so only a handle opened here is
                 ' closed here.
-                dy_iErrStatus = DLLGXFileAccess.DllGXFAOpenFile(sFileName, myhandle)
+                dy_iErrStatus = DllGXFileAccess.DllGXFAOpenFile(sFileName, myhandle)
             End If
 130:
             ''Connet Info
-140:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetConnectInfo(myhandle, DLLGXFileAccess.fileSerial, DLLGXFileAccess.fileType, DLLGXFileAccess.guid(0), DLLGXFileAccess.fileguid(0), DLLGXFileAccess.hardwareID, DLLGXFileAccess.timeChangeFlag, DLLGXFileAccess.startSerial, DLLGXFileAccess.endSerial, DLLGXFileAccess.startTimeSec, DLLGXFileAccess.startTimeMsec, DLLGXFileAccess.endTimeSec, DLLGXFileAccess.endTimeMsec, DLLGXFileAccess.startFactor, DLLGXFileAccess.endFactor)
+140:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetConnectInfo(myhandle, DllGXFileAccess.fileSerial, DllGXFileAccess.fileType, DllGXFileAccess.guid(0), DllGXFileAccess.fileguid(0), DllGXFileAccess.hardwareID, DllGXFileAccess.timeChangeFlag, DllGXFileAccess.startSerial, DllGXFileAccess.endSerial, DllGXFileAccess.startTimeSec, DllGXFileAccess.startTimeMsec, DllGXFileAccess.endTimeSec, DllGXFileAccess.endTimeMsec, DllGXFileAccess.startFactor, DllGXFileAccess.endFactor)
 
             ''COMMON INFOS
-150:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetCommonInfo(myhandle, DLLGXFileAccess.modeCode, DLLGXFileAccess.fileHeader, DLLGXFileAccess.dataNum, DLLGXFileAccess.scanInterval, DLLGXFileAccess.dstFlag, DLLGXFileAccess.gxTimeZone, DLLGXFileAccess.logDigit, DLLGXFileAccess.crcStatus, DLLGXFileAccess.trigIdx, DLLGXFileAccess.trigTimeSec, DLLGXFileAccess.trigTimeMsec)
-160:        ti_F = Trim(DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.fileHeader, textstring, True))
-170:        ti_R = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.modeCode, remarkstring, True)
+150:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetCommonInfo(myhandle, DllGXFileAccess.modeCode, DllGXFileAccess.fileHeader, DllGXFileAccess.dataNum, DllGXFileAccess.scanInterval, DllGXFileAccess.dstFlag, DllGXFileAccess.gxTimeZone, DllGXFileAccess.logDigit, DllGXFileAccess.crcStatus, DllGXFileAccess.trigIdx, DllGXFileAccess.trigTimeSec, DllGXFileAccess.trigTimeMsec)
+160:        ti_F = Trim(DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.fileHeader, textstring, True))
+170:        ti_R = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.modeCode, remarkstring, True)
 180:
             ' Only the low part of the start time is converted. The year is reduced to two digits
             ' and then widened again with a pivot at 70. For example, 2023 gives ti_YY "23" and
             ' ti_YYYY "2023", while 1995 gives "95" and "1995".
-            DllDXADVFileAccess.DllDXADVtoDateTime(DLLGXFileAccess.startTimeSec.low, myYear, myMonth, myDay, myHour, myMinute, mySecond)
+            DllDXADVFileAccess.DllDXADVtoDateTime(DllGXFileAccess.startTimeSec.low, myYear, myMonth, myDay, myHour, myMinute, mySecond)
 190:        ti_DD = myDay.ToString("00")
 200:        ti_MM = myMonth.ToString("00")
 210:        ti_YY = Right(myYear.ToString("00"), 2)
@@ -94,129 +94,129 @@ Partial Module DllGXFileAccessFkt
 230:        ti__mm = myMinute.ToString("00")
 240:        ti_SS = mySecond.ToString("00")
 250:        ti_YYYY = IIf(Val(ti_YY) >= 70, "19" & ti_YY, "20" & ti_YY)
-260:        ti_C = Trim(DLLGXFileAccess.fileSerial.ToString)
-270:        ti_S = Trim(DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.hardwareID, textstring, True))
+260:        ti_C = Trim(DllGXFileAccess.fileSerial.ToString)
+270:        ti_S = Trim(DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.hardwareID, textstring, True))
 
             ''Group INFO
-280:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetGroupNum(myhandle, DLLGXFileAccess.groupNum)
+280:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetGroupNum(myhandle, DllGXFileAccess.groupNum)
             ' Group index iCnt is stored in tag ti_(iCnt+1), so index 0 goes to ti_1 and index 35
             ' goes to ti_36. A group whose valid flag is not set leaves its tag unchanged. Groups
             ' above index 36 match no Case and are skipped.
             Dim iCnt As Integer
-290:        For iCnt = 0 To DLLGXFileAccess.groupNum - 1
-300:            dy_iErrStatus = DLLGXFileAccess.DllGXFAGetGroupInfo(myhandle, iCnt, DLLGXFileAccess.grpValidFlag, DLLGXFileAccess.grpNo, DLLGXFileAccess.chNumInGrp, DLLGXFileAccess.groupName)
-310:            If DLLGXFileAccess.grpValidFlag Then
+290:        For iCnt = 0 To DllGXFileAccess.groupNum - 1
+300:            dy_iErrStatus = DllGXFileAccess.DllGXFAGetGroupInfo(myhandle, iCnt, DllGXFileAccess.grpValidFlag, DllGXFileAccess.grpNo, DllGXFileAccess.chNumInGrp, DllGXFileAccess.groupName)
+310:            If DllGXFileAccess.grpValidFlag Then
 320:                Select Case iCnt
                         Case 0
-                            ti_1 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_1 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 330:
                         Case 1
-                            ti_2 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_2 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 340:
                         Case 2
-                            ti_3 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_3 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 350:
                         Case 3
-                            ti_4 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_4 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 360:
                         Case 4
-                            ti_5 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_5 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 370:
                         Case 5
-                            ti_6 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_6 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 380:
                         Case 6
-                            ti_7 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_7 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 390:
                         Case 7
-                            ti_8 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_8 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 400:
                         Case 8
-                            ti_9 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_9 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 410:
                         Case 9
-                            ti_10 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_10 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 420:
                         Case 10
-                            ti_11 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_11 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 430:
                         Case 11
-                            ti_12 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_12 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 440:
                         Case 12
-                            ti_13 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_13 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 450:
                         Case 13
-                            ti_14 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_14 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 460:
                         Case 14
-                            ti_15 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_15 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 470:
                         Case 15
-                            ti_16 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_16 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 480:
                         Case 16
-                            ti_17 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_17 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 490:
                         Case 17
-                            ti_18 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_18 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 500:
                         Case 18
-                            ti_19 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_19 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 510:
                         Case 19
-                            ti_20 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_20 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 520:
                         Case 20
-                            ti_21 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_21 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 530:
                         Case 21
-                            ti_22 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_22 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 540:
                         Case 22
-                            ti_23 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_23 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 550:
                         Case 23
-                            ti_24 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_24 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 560:
                         Case 24
-                            ti_25 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_25 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 570:
                         Case 25
-                            ti_26 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_26 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 580:
                         Case 26
-                            ti_27 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_27 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 590:
                         Case 27
-                            ti_28 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_28 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 600:
                         Case 28
-                            ti_29 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_29 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 610:
                         Case 29
-                            ti_30 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_30 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 620:
                         Case 30
-                            ti_31 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_31 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 630:
                         Case 31
-                            ti_32 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_32 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 640:
                         Case 32
-                            ti_33 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_33 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 650:
                         Case 33
-                            ti_34 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_34 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 660:
                         Case 34
-                            ti_35 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_35 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 670:
                         Case 35
-                            ti_36 = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+                            ti_36 = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 680:
                         Case 36
-690:                        DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.groupName, textstring, True)
+690:                        DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.groupName, textstring, True)
 700:
                     End Select
 710:
@@ -311,7 +311,7 @@ Partial Module DllGXFileAccessFkt
 960:        If (lhandle = 0) Then
                 ' The file is closed only when this function opened it (lhandle = 0). A handle
                 ' supplied by the caller stays open.
-                DLLGXFileAccess.DllGXFACloseFile(myhandle)
+                DllGXFileAccess.DllGXFACloseFile(myhandle)
             End If
 970:        GXGetFileElements = MesswerteDaten
 
@@ -329,7 +329,7 @@ Partial Module DllGXFileAccessFkt
 1030:       If lhandle = 0 Then
                 ' The same ownership rule as on the normal path applies here: the file is closed
                 ' only if this function opened it.
-                DLLGXFileAccess.DllGXFACloseFile(myhandle)
+                DllGXFileAccess.DllGXFACloseFile(myhandle)
             End If
 1040:       GXGetFileElements = Messwertefehler
         End Try

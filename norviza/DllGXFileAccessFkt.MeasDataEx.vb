@@ -51,7 +51,7 @@ Partial Module DllGXFileAccessFkt
 160:        If lhandle = 0 Then
                 ' The handle is opened only in this case. The close at the end uses the same test,
                 ' so a handle passed in by the caller is never closed here.
-                dy_iErrStatus = DLLGXFileAccess.DllGXFAOpenFile(sFileName, iFileHandle)
+                dy_iErrStatus = DllGXFileAccess.DllGXFAOpenFile(sFileName, iFileHandle)
             End If
 
             ' Receive variables
@@ -66,9 +66,9 @@ Partial Module DllGXFileAccessFkt
 
             'Common
             'GetConnectInfo
-240:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetConnectInfo(iFileHandle, DLLGXFileAccess.fileSerial, DLLGXFileAccess.fileType, DLLGXFileAccess.guid(0), DLLGXFileAccess.fileguid(0), DLLGXFileAccess.hardwareID, DLLGXFileAccess.timeChangeFlag, DLLGXFileAccess.startSerial, DLLGXFileAccess.endSerial, DLLGXFileAccess.startTimeSec, iStartTimeMsec, DLLGXFileAccess.endTimeSec, DLLGXFileAccess.endTimeMsec, DLLGXFileAccess.startFactor, DLLGXFileAccess.endFactor)
+240:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetConnectInfo(iFileHandle, DllGXFileAccess.fileSerial, DllGXFileAccess.fileType, DllGXFileAccess.guid(0), DllGXFileAccess.fileguid(0), DllGXFileAccess.hardwareID, DllGXFileAccess.timeChangeFlag, DllGXFileAccess.startSerial, DllGXFileAccess.endSerial, DllGXFileAccess.startTimeSec, iStartTimeMsec, DllGXFileAccess.endTimeSec, DllGXFileAccess.endTimeMsec, DllGXFileAccess.startFactor, DllGXFileAccess.endFactor)
             'GetCommonInfo
-250:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetCommonInfo(iFileHandle, DLLGXFileAccess.modeCode, DLLGXFileAccess.fileHeader, DLLGXFileAccess.dataNum, DLLGXFileAccess.scanInterval, DLLGXFileAccess.dstFlag, DLLGXFileAccess.gxTimeZone, DLLGXFileAccess.logDigit, DLLGXFileAccess.crcStatus, DLLGXFileAccess.trigIdx, DLLGXFileAccess.trigTimeSec, DLLGXFileAccess.trigTimeMsec)
+250:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetCommonInfo(iFileHandle, DllGXFileAccess.modeCode, DllGXFileAccess.fileHeader, DllGXFileAccess.dataNum, DllGXFileAccess.scanInterval, DllGXFileAccess.dstFlag, DllGXFileAccess.gxTimeZone, DllGXFileAccess.logDigit, DllGXFileAccess.crcStatus, DllGXFileAccess.trigIdx, DllGXFileAccess.trigTimeSec, DllGXFileAccess.trigTimeMsec)
 
             ' Each sample takes the first event whose lEventStartIndex equals startSerial.low + j.
             ' List.Find stops at the first match, so further events on the same serial are not
@@ -92,7 +92,7 @@ Partial Module DllGXFileAccessFkt
             Dim glData As Array
 
             'Wenn Smart DAC Recoder dann Abfragen
-260:        Select Case DLLGXFileAccess.fileType
+260:        Select Case DllGXFileAccess.fileType
 
                 ' With fileType 1 the reading loops run to dataNum - 1. Boolean channels and
                 ' non-linear channels (ilinScale other than 1) are then read as pairs: min at
@@ -111,26 +111,26 @@ Partial Module DllGXFileAccessFkt
 280:
             End Select
 
-290:        scaninterval = DLLGXFileAccess.scanInterval
+290:        scaninterval = DllGXFileAccess.scanInterval
 
-300:        startTimeISec = DLLGXFileAccess.startTimeSec.low
+300:        startTimeISec = DllGXFileAccess.startTimeSec.low
 
 310:        startTimeIMsec = iStartTimeMsec
 
             'GetChannelNumInfo
-320:        dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelNumInfo(iFileHandle, DLLGXFileAccess.measNum, DLLGXFileAccess.mathNum, DLLGXFileAccess.commNum)
+320:        dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelNumInfo(iFileHandle, DllGXFileAccess.measNum, DllGXFileAccess.mathNum, DllGXFileAccess.commNum)
 
-330:        Dim measNum As Integer = DLLGXFileAccess.measNum
+330:        Dim measNum As Integer = DllGXFileAccess.measNum
 
-340:        Dim mathNum As Integer = DLLGXFileAccess.mathNum
+340:        Dim mathNum As Integer = DllGXFileAccess.mathNum
 
-350:        Dim commNum As Integer = IIf(DLLGXFileAccess.commNum >= 0, DLLGXFileAccess.commNum, 0)
+350:        Dim commNum As Integer = IIf(DllGXFileAccess.commNum >= 0, DllGXFileAccess.commNum, 0)
 
-360:        Dim dataNum As Integer = DLLGXFileAccess.dataNum
+360:        Dim dataNum As Integer = DllGXFileAccess.dataNum
 
-370:        Dim gxChNumI As Integer = DLLGXFileAccess.measNum + _
-                                        DLLGXFileAccess.mathNum + _
-                                        DLLGXFileAccess.commNum
+370:        Dim gxChNumI As Integer = DllGXFileAccess.measNum + _
+                                        DllGXFileAccess.mathNum + _
+                                        DllGXFileAccess.commNum
 
 380:
 390:
@@ -156,9 +156,9 @@ Partial Module DllGXFileAccessFkt
 430:            For i = 0 To (mathNum + measNum + commNum) - 1  'Die Arraystruktur in VB beginnt mit ‚0‘
 440:                channelindex = i
 
-450:                dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(iFileHandle, channelindex, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+450:                dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelInfo(iFileHandle, channelindex, DllGXFileAccess.chType, DllGXFileAccess.dataType, DllGXFileAccess.deciPos, DllGXFileAccess.scaleFmt, DllGXFileAccess.linearMin, DllGXFileAccess.linearMax, DllGXFileAccess.logMin, DllGXFileAccess.logMax, DllGXFileAccess.chColor, DllGXFileAccess.channelName, DllGXFileAccess.tagNo, DllGXFileAccess.tagComment, DllGXFileAccess.unit, DllGXFileAccess.low, DllGXFileAccess.high)
 
-460:                chnlName = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+460:                chnlName = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 
 470:                If chnlName.StartsWith("CHA") Then
 480:                    chnli = 1000 + Val(DllDXFileAccess.fkt_StrFilter(chnlName, "0123456789", True))
@@ -174,19 +174,19 @@ Partial Module DllGXFileAccessFkt
 540:                gxMeasInfo = New cls_ListMeasurementChannelInfo()
 550:                gxMeasInfo.iChannelIndex = channelindex
 560:                gxMeasInfo.iChannelNo = chnli
-570:                gxMeasInfo.iChannelTyp = DLLGXFileAccess.dataType
-580:                gxMeasInfo.iDecPointCount = DLLGXFileAccess.deciPos
-590:                gxMeasInfo.dDecPoint = 10 ^ DLLGXFileAccess.deciPos
-600:                gxMeasInfo.ilinScale = DLLGXFileAccess.scaleFmt
-610:                gxMeasInfo.iScaleMin = DLLGXFileAccess.linearMin
-620:                gxMeasInfo.iScaleMax = DLLGXFileAccess.linearMax
-630:                gxMeasInfo.iLogMin = DLLGXFileAccess.logMin
-640:                gxMeasInfo.iLogMax = DLLGXFileAccess.logMax
+570:                gxMeasInfo.iChannelTyp = DllGXFileAccess.dataType
+580:                gxMeasInfo.iDecPointCount = DllGXFileAccess.deciPos
+590:                gxMeasInfo.dDecPoint = 10 ^ DllGXFileAccess.deciPos
+600:                gxMeasInfo.ilinScale = DllGXFileAccess.scaleFmt
+610:                gxMeasInfo.iScaleMin = DllGXFileAccess.linearMin
+620:                gxMeasInfo.iScaleMax = DllGXFileAccess.linearMax
+630:                gxMeasInfo.iLogMin = DllGXFileAccess.logMin
+640:                gxMeasInfo.iLogMax = DllGXFileAccess.logMax
 
 650:                gxMeasInfo.sChannelName = chnlName
-660:                gxMeasInfo.sChannelTAG = DLLGXFileAccess.tagNo
-670:                gxMeasInfo.sChannelTAGComment = DLLGXFileAccess.tagComment
-680:                gxMeasInfo.sChannelUnit = DLLGXFileAccess.unit
+660:                gxMeasInfo.sChannelTAG = DllGXFileAccess.tagNo
+670:                gxMeasInfo.sChannelTAGComment = DllGXFileAccess.tagComment
+680:                gxMeasInfo.sChannelUnit = DllGXFileAccess.unit
 
 690:                gxMeasInfos.Add(gxMeasInfo)
 
@@ -202,9 +202,9 @@ Partial Module DllGXFileAccessFkt
 
 750:            For i = 1 To (mathNum + measNum + commNum)
 760:                channelindex = i - 1
-770:                dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(iFileHandle, channelindex, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+770:                dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelInfo(iFileHandle, channelindex, DllGXFileAccess.chType, DllGXFileAccess.dataType, DllGXFileAccess.deciPos, DllGXFileAccess.scaleFmt, DllGXFileAccess.linearMin, DllGXFileAccess.linearMax, DllGXFileAccess.logMin, DllGXFileAccess.logMax, DllGXFileAccess.chColor, DllGXFileAccess.channelName, DllGXFileAccess.tagNo, DllGXFileAccess.tagComment, DllGXFileAccess.unit, DllGXFileAccess.low, DllGXFileAccess.high)
 
-780:                chnlName = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+780:                chnlName = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 790:                If chnlName.StartsWith("CHA") Then
 800:                    chnli = 1000 + Val(DllDXFileAccess.fkt_StrFilter(chnlName, "0123456789", True))
 810:
@@ -222,19 +222,19 @@ Partial Module DllGXFileAccessFkt
 870:                    gxMeasInfo = New cls_ListMeasurementChannelInfo()
 880:                    gxMeasInfo.iChannelIndex = channelindex
 890:                    gxMeasInfo.iChannelNo = chnli
-900:                    gxMeasInfo.iChannelTyp = DLLGXFileAccess.dataType
-910:                    gxMeasInfo.iDecPointCount = DLLGXFileAccess.deciPos
-920:                    gxMeasInfo.dDecPoint = 10 ^ DLLGXFileAccess.deciPos
-930:                    gxMeasInfo.ilinScale = DLLGXFileAccess.scaleFmt
-940:                    gxMeasInfo.iScaleMin = DLLGXFileAccess.linearMin
-950:                    gxMeasInfo.iScaleMax = DLLGXFileAccess.linearMax
-960:                    gxMeasInfo.iLogMin = DLLGXFileAccess.logMin
-970:                    gxMeasInfo.iLogMax = DLLGXFileAccess.logMax
+900:                    gxMeasInfo.iChannelTyp = DllGXFileAccess.dataType
+910:                    gxMeasInfo.iDecPointCount = DllGXFileAccess.deciPos
+920:                    gxMeasInfo.dDecPoint = 10 ^ DllGXFileAccess.deciPos
+930:                    gxMeasInfo.ilinScale = DllGXFileAccess.scaleFmt
+940:                    gxMeasInfo.iScaleMin = DllGXFileAccess.linearMin
+950:                    gxMeasInfo.iScaleMax = DllGXFileAccess.linearMax
+960:                    gxMeasInfo.iLogMin = DllGXFileAccess.logMin
+970:                    gxMeasInfo.iLogMax = DllGXFileAccess.logMax
 
 980:                    gxMeasInfo.sChannelName = chnlName
-990:                    gxMeasInfo.sChannelTAG = DLLGXFileAccess.tagNo
-1000:                   gxMeasInfo.sChannelTAGComment = DLLGXFileAccess.tagComment
-1010:                   gxMeasInfo.sChannelUnit = DLLGXFileAccess.unit
+990:                    gxMeasInfo.sChannelTAG = DllGXFileAccess.tagNo
+1000:                   gxMeasInfo.sChannelTAGComment = DllGXFileAccess.tagComment
+1010:                   gxMeasInfo.sChannelUnit = DllGXFileAccess.unit
 
 1020:                   gxMeasInfos.Add(gxMeasInfo)
 
@@ -253,9 +253,9 @@ Partial Module DllGXFileAccessFkt
 
 1090:           For i = 1 To (mathNum + measNum + commNum)
 1100:               channelindex = i - 1
-1110:               dy_iErrStatus = DLLGXFileAccess.DllGXFAGetChannelInfo(iFileHandle, channelindex, DLLGXFileAccess.chType, DLLGXFileAccess.dataType, DLLGXFileAccess.deciPos, DLLGXFileAccess.scaleFmt, DLLGXFileAccess.linearMin, DLLGXFileAccess.linearMax, DLLGXFileAccess.logMin, DLLGXFileAccess.logMax, DLLGXFileAccess.chColor, DLLGXFileAccess.channelName, DLLGXFileAccess.tagNo, DLLGXFileAccess.tagComment, DLLGXFileAccess.unit, DLLGXFileAccess.low, DLLGXFileAccess.high)
+1110:               dy_iErrStatus = DllGXFileAccess.DllGXFAGetChannelInfo(iFileHandle, channelindex, DllGXFileAccess.chType, DllGXFileAccess.dataType, DllGXFileAccess.deciPos, DllGXFileAccess.scaleFmt, DllGXFileAccess.linearMin, DllGXFileAccess.linearMax, DllGXFileAccess.logMin, DllGXFileAccess.logMax, DllGXFileAccess.chColor, DllGXFileAccess.channelName, DllGXFileAccess.tagNo, DllGXFileAccess.tagComment, DllGXFileAccess.unit, DllGXFileAccess.low, DllGXFileAccess.high)
 
-1120:               chnlName = DllDXFileAccess.fkt_StrFilter(DLLGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+1120:               chnlName = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.channelName, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 1130:               If chnlName.StartsWith("CHA") Then
 1140:                   chnli = 1000 + Val(DllDXFileAccess.fkt_StrFilter(chnlName, "0123456789", True))
 1150:
@@ -273,19 +273,19 @@ Partial Module DllGXFileAccessFkt
 1210:                   gxMeasInfo = New cls_ListMeasurementChannelInfo()
 1220:                   gxMeasInfo.iChannelIndex = channelindex
 1230:                   gxMeasInfo.iChannelNo = chnli
-1240:                   gxMeasInfo.iChannelTyp = DLLGXFileAccess.dataType
-1250:                   gxMeasInfo.iDecPointCount = DLLGXFileAccess.deciPos
-1260:                   gxMeasInfo.dDecPoint = 10 ^ DLLGXFileAccess.deciPos
-1270:                   gxMeasInfo.ilinScale = DLLGXFileAccess.scaleFmt
-1280:                   gxMeasInfo.iScaleMin = DLLGXFileAccess.linearMin
-1290:                   gxMeasInfo.iScaleMax = DLLGXFileAccess.linearMax
-1300:                   gxMeasInfo.iLogMin = DLLGXFileAccess.logMin
-1310:                   gxMeasInfo.iLogMax = DLLGXFileAccess.logMax
+1240:                   gxMeasInfo.iChannelTyp = DllGXFileAccess.dataType
+1250:                   gxMeasInfo.iDecPointCount = DllGXFileAccess.deciPos
+1260:                   gxMeasInfo.dDecPoint = 10 ^ DllGXFileAccess.deciPos
+1270:                   gxMeasInfo.ilinScale = DllGXFileAccess.scaleFmt
+1280:                   gxMeasInfo.iScaleMin = DllGXFileAccess.linearMin
+1290:                   gxMeasInfo.iScaleMax = DllGXFileAccess.linearMax
+1300:                   gxMeasInfo.iLogMin = DllGXFileAccess.logMin
+1310:                   gxMeasInfo.iLogMax = DllGXFileAccess.logMax
 
 1320:                   gxMeasInfo.sChannelName = chnlName
-1330:                   gxMeasInfo.sChannelTAG = DLLGXFileAccess.tagNo
-1340:                   gxMeasInfo.sChannelTAGComment = DLLGXFileAccess.tagComment
-1350:                   gxMeasInfo.sChannelUnit = DLLGXFileAccess.unit
+1330:                   gxMeasInfo.sChannelTAG = DllGXFileAccess.tagNo
+1340:                   gxMeasInfo.sChannelTAGComment = DllGXFileAccess.tagComment
+1350:                   gxMeasInfo.sChannelUnit = DllGXFileAccess.unit
 
 1360:                   gxMeasInfos.Add(gxMeasInfo)
 
@@ -335,8 +335,8 @@ Partial Module DllGXFileAccessFkt
 1640:       Dim timesec As Long = startTimeISec
 1650:       Dim timemsec As Long = startTimeIMsec
 1660:       ConvertSmartDacRecorderTimeInSecToDateTime(timesec, timemsec, DataDateTime, _
-                                                       DLLGXFileAccess.dstFlag, _
-                                                       DLLGXFileAccess.gxTimeZone, _
+                                                       DllGXFileAccess.dstFlag, _
+                                                       DllGXFileAccess.gxTimeZone, _
                                                        sDate(0), sTime(0), sTimeEasy(0), sDateTime(0), sTimeMsec(0), lTimeStampSec(0))
 
 1670:       For i = 1 To dataNum - 1
@@ -348,8 +348,8 @@ Partial Module DllGXFileAccessFkt
 1700:           timemsec = Right(lTimeStampAbsoluteMSecond(i).ToString, 3)
 
 1710:           ConvertSmartDacRecorderTimeInSecToDateTime(timesec, timemsec, DataDateTime, _
-                                                           DLLGXFileAccess.dstFlag, _
-                                                           DLLGXFileAccess.gxTimeZone, _
+                                                           DllGXFileAccess.dstFlag, _
+                                                           DllGXFileAccess.gxTimeZone, _
                                                            sDate(i), sTime(i), sTimeEasy(i), sDateTime(i), sTimeMsec(i), lTimeStampSec(i))
 1720:           lTimeStampMSec(i) = timemsec
 
@@ -376,15 +376,15 @@ Partial Module DllGXFileAccessFkt
             'nun das lesen der gfn files
 1840:       For i = 0 To gxChNumI - 1
 
-1850:           DLLGXFileAccess.chIdxInFile = gxMeasInfos(i).iChannelIndex
+1850:           DllGXFileAccess.chIdxInFile = gxMeasInfos(i).iChannelIndex
 
-1860:           gxMeasInfo = gxMeasInfos.FindLast(Function(value) value.iChannelIndex = DLLGXFileAccess.chIdxInFile)
+1860:           gxMeasInfo = gxMeasInfos.FindLast(Function(value) value.iChannelIndex = DllGXFileAccess.chIdxInFile)
 1870:           If bEventFile Then
 
 1880:               If gxMeasInfo.iChannelTyp = 1 Then
-1890:                   getcollected = DllGXFAGetBoolDataEx(iFileHandle, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, bEventFile)
+1890:                   getcollected = DllGXFAGetBoolDataEx(iFileHandle, DllGXFileAccess.chIdxInFile, 0, tmpi, DllGXFileAccess.realNum, bEventFile)
                         '---
-1900:                   For j = 0 To DLLGXFileAccess.realNum - 1
+1900:                   For j = 0 To DllGXFileAccess.realNum - 1
 1910:                       rMeasDatasMin(j) = Convert.ToInt32(getcollected.GetValue(j))
 1920:                       rMeasDatasMax(j) = rMeasDatasMin(j)
 1930:                       sMeasDatasMin(j) = rMeasDatasMin(j).ToString
@@ -394,7 +394,7 @@ Partial Module DllGXFileAccessFkt
 1960:
                     ElseIf gxMeasInfo.iChannelTyp = 2 Then
 
-1970:                   gliData = DllGXFAGetShortDataEx(iFileHandle, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, bEventFile)
+1970:                   gliData = DllGXFAGetShortDataEx(iFileHandle, DllGXFileAccess.chIdxInFile, 0, tmpi, DllGXFileAccess.realNum, bEventFile)
 
 1980:                   If gxMeasInfo.ilinScale = 1 Then
 1990:                       For j = 0 To dataNum - 1
@@ -407,7 +407,7 @@ Partial Module DllGXFileAccessFkt
 2050:
                         Else
                             ' nichtlinear
-2060:                       For j = 0 To DLLGXFileAccess.realNum - 1
+2060:                       For j = 0 To DllGXFileAccess.realNum - 1
 2070:                           rMeasDatasMin(j) = Convert.ToInt32(gliData.GetValue(j)) / gxMeasInfo.dDecPoint
 2080:                           rMeasDatasMax(j) = rMeasDatasMin(j)
 2090:                           sMeasDatasMin(j) = rMeasDatasMin(j).ToString
@@ -419,7 +419,7 @@ Partial Module DllGXFileAccessFkt
 2130:
                     Else
 
-2140:                   glData = DllGXFAGetLongDataEx(iFileHandle, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, bEventFile)
+2140:                   glData = DllGXFAGetLongDataEx(iFileHandle, DllGXFileAccess.chIdxInFile, 0, tmpi, DllGXFileAccess.realNum, bEventFile)
 
 2150:                   If gxMeasInfo.ilinScale = 1 Then
 2160:                       For j = 0 To dataNum - 1
@@ -432,7 +432,7 @@ Partial Module DllGXFileAccessFkt
 2220:
                         Else
                             ' nichtlinear
-2230:                       For j = 0 To DLLGXFileAccess.realNum - 1
+2230:                       For j = 0 To DllGXFileAccess.realNum - 1
 2240:                           rMeasDatasMin(j) = Convert.ToInt32(glData.GetValue(j)) / gxMeasInfo.dDecPoint
 2250:                           rMeasDatasMax(j) = rMeasDatasMin(j)
 2260:                           sMeasDatasMin(j) = rMeasDatasMin(j).ToString
@@ -448,7 +448,7 @@ Partial Module DllGXFileAccessFkt
 2320:               k = 0
 
 2330:               If gxMeasInfo.iChannelTyp = 1 Then
-2340:                   getcollected = DllGXFAGetBoolDataEx(iFileHandle, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, bEventFile)
+2340:                   getcollected = DllGXFAGetBoolDataEx(iFileHandle, DllGXFileAccess.chIdxInFile, 0, tmpi, DllGXFileAccess.realNum, bEventFile)
                         '---
 2350:                   For j = 0 To dataNum - 1
 2360:                       k = j * 2
@@ -460,7 +460,7 @@ Partial Module DllGXFileAccessFkt
                         Next
 2420:
                     ElseIf gxMeasInfo.iChannelTyp = 2 Then
-2430:                   gliData = DllGXFAGetShortDataEx(iFileHandle, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, bEventFile)
+2430:                   gliData = DllGXFAGetShortDataEx(iFileHandle, DllGXFileAccess.chIdxInFile, 0, tmpi, DllGXFileAccess.realNum, bEventFile)
 2440:                   If gxMeasInfo.ilinScale = 1 Then
 2450:                       For j = 0 To dataNum - 1
 2460:                           rMeasDatasMin(j) = Convert.ToInt32(gliData.GetValue(j * 2)) / gxMeasInfo.dDecPoint
@@ -483,7 +483,7 @@ Partial Module DllGXFileAccessFkt
                         End If
 2600:
                     Else
-2610:                   glData = DllGXFAGetLongDataEx(iFileHandle, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, bEventFile)
+2610:                   glData = DllGXFAGetLongDataEx(iFileHandle, DllGXFileAccess.chIdxInFile, 0, tmpi, DllGXFileAccess.realNum, bEventFile)
 
 2620:                   If gxMeasInfo.ilinScale = 1 Then
 2630:                       For j = 0 To dataNum - 1
@@ -514,7 +514,7 @@ Partial Module DllGXFileAccessFkt
 2800:
 
                 'Alarm Daten abholen
-2810:           getcollected = DllGXFAGetAlarmDataEx(iFileHandle, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, bEventFile)
+2810:           getcollected = DllGXFAGetAlarmDataEx(iFileHandle, DllGXFileAccess.chIdxInFile, 0, tmpi, DllGXFileAccess.realNum, bEventFile)
 
 2820:           For j = 0 To dataNum - 1
 2830:               iAlarmStatus(j) = Convert.ToString(getcollected.GetValue(j))
@@ -522,7 +522,7 @@ Partial Module DllGXFileAccessFkt
                 Next
 2850:
 
-2860:           getcollected = DllGXFAGetStatusEx(iFileHandle, DLLGXFileAccess.chIdxInFile, 0, tmpi, DLLGXFileAccess.realNum, bEventFile)
+2860:           getcollected = DllGXFAGetStatusEx(iFileHandle, DllGXFileAccess.chIdxInFile, 0, tmpi, DllGXFileAccess.realNum, bEventFile)
 2870:           For j = 0 To dataNum - 1
 2880:               iAlarmStatusTEMP(j) = Convert.ToInt32(getcollected.GetValue(j))
 2890:
@@ -532,8 +532,8 @@ Partial Module DllGXFileAccessFkt
 2900:           For j = 0 To dataNum - 1
 2910:               gxMeasData = New cls_ListMeasurementValues
 
-2920:               gxMeasData.lSerial = DLLGXFileAccess.startSerial.low + j
-2930:               tmpEventList = tmpEventLists.Find(Function(value) value.lEventStartIndex = DLLGXFileAccess.startSerial.low + j)
+2920:               gxMeasData.lSerial = DllGXFileAccess.startSerial.low + j
+2930:               tmpEventList = tmpEventLists.Find(Function(value) value.lEventStartIndex = DllGXFileAccess.startSerial.low + j)
 2940:               If IsNothing(tmpEventList) Then
 2950:                   gxMeasData.lEventMessageNo = 0
 2960:                   gxMeasData.lEventUserInfo = 0
@@ -576,7 +576,7 @@ Partial Module DllGXFileAccessFkt
 
 3250:               gxMeasData.AlarmStatus = iAlarmStatus(j)
 3260:               gxMeasData.Channel = gxMeasInfo.iChannelNo
-3270:               gxMeasData.ChannelIndex = DLLGXFileAccess.chIdxInFile
+3270:               gxMeasData.ChannelIndex = DllGXFileAccess.chIdxInFile
 3280:               gxMeasData.ValueMin = rMeasDatasMin(j)
 3290:               gxMeasData.ValueMax = rMeasDatasMax(j)
 3300:               gxMeasData.ValueMinObj = sMeasDatasMin(j)
@@ -624,8 +624,8 @@ Partial Module DllGXFileAccessFkt
 
         Catch en As Exception
 3580:       slog.Append("Error line: " & Err.Erl).AppendLine()
-3590:       slog.Append("chIdxInFile: " & DLLGXFileAccess.chIdxInFile.ToString).AppendLine()
-3600:       slog.Append("realNum= " & DLLGXFileAccess.realNum.ToString).AppendLine()
+3590:       slog.Append("chIdxInFile: " & DllGXFileAccess.chIdxInFile.ToString).AppendLine()
+3600:       slog.Append("realNum= " & DllGXFileAccess.realNum.ToString).AppendLine()
 3610:       slog.Append("i= " & i.ToString).AppendLine()
 3620:       slog.Append("j= " & j.ToString).AppendLine()
 3630:       slog.Append("k= " & k.ToString).AppendLine()
@@ -639,7 +639,7 @@ Partial Module DllGXFileAccessFkt
 3680:   If lhandle = 0 Then
             ' This runs after the Try block, so a handle opened here is also closed when reading
             ' failed part way.
-            DLLGXFileAccess.DllGXFACloseFile(iFileHandle)
+            DllGXFileAccess.DllGXFACloseFile(iFileHandle)
         End If
 
 3690:   Return gxMeasDatas

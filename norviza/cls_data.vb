@@ -66,7 +66,7 @@ Public Class cls_data
     End Function
 
     Public Function cfkt_ReadGXFileInfo(ByVal sFileName As String, ByVal obj_lstview As ListBox) As Array
-        Return DLLGXFileAccessFkt.fkt_ReadGXFileInfo(sFileName, obj_lstview)
+        Return DllGXFileAccessFkt.fkt_ReadGXFileInfo(sFileName, obj_lstview)
     End Function
 #End Region
 
@@ -88,7 +88,7 @@ Public Class cls_data
     End Function
 
     Public Function cGXGetMeasDataEx(ByVal lhandle As Long, ByVal sFileName As String, ByRef sDate() As String, ByRef sTime() As String, ByRef sTimeEasy() As String, ByRef sTimeMsec() As String) As List(Of cls_ListMeasurementValues)
-        Return DLLGXFileAccessFkt.GXGetMeasDataEx(CInt(lhandle), sFileName, sDate, sTime, sTimeEasy, sTimeMsec)
+        Return DllGXFileAccessFkt.GXGetMeasDataEx(CInt(lhandle), sFileName, sDate, sTime, sTimeEasy, sTimeMsec)
     End Function
 #End Region
 
