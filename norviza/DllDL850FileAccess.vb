@@ -30,11 +30,11 @@ Module DllDL850FileAccess
     Friend Declare Function DllDL850getInfoFile Lib "DllDL850FileAccess" Alias "DllDL850getInfoFile" (ByVal handle As Integer, ByVal hardName As String, ByVal serialNo As String, ByRef chNum As Integer, ByRef validNum As Integer, ByRef sampleRate As Double, ByRef startTime As Integer, ByRef startMsec As Integer, ByRef endTime As Integer, ByRef endMsec As Integer) As Integer
 
     ''' <summary>
-    ''' Reads the header of sFileName, lists it as tab-separated lines in obj_lstview and
+    ''' Reads the header of sFileName, lists it as tab-separated lines in obj_lstbox and
     ''' returns the same values as a {name, value} array. A file that cannot be opened (missing,
     ''' or no DL850 file) and any other error list the log text line by line and return Nothing.
     ''' </summary>
-    Friend Function fkt_ReadDL850FileInfo(ByRef sFileName As String, ByRef obj_lstview As ListBox) As System.Array
+    Friend Function fkt_ReadDL850FileInfo(ByRef sFileName As String, ByRef obj_lstbox As ListBox) As System.Array
 
         Dim sbErrorInfo As New StringBuilder
         Dim iHandle As Integer
@@ -66,7 +66,7 @@ Module DllDL850FileAccess
 110:        Dim sSerialNo As String = Trim(fkt_StrFilter(ch_16.Value, cNumbers & cLetters & cSigns, True))
 120:        Dim sSampleRate As String = CStr(dSampleRate) & " S/s"
 
-130:        Dim objListItems As ListBox.ObjectCollection = obj_lstview.Items
+130:        Dim objListItems As ListBox.ObjectCollection = obj_lstbox.Items
 140:        objListItems.Clear()
 150:        objListItems.Add("File Type: " & vbTab & "WDF")
 160:        objListItems.Add("Device Type: " & vbTab & sDeviceType)
@@ -92,7 +92,7 @@ Module DllDL850FileAccess
 260:        sbErrorInfo.Append(ex.ToString).AppendLine()
 270:        clsLog.Eventlog(sbErrorInfo, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
 280:        For Each sline As String In Split(sbErrorInfo.ToString(), vbLf)
-290:            obj_lstview.Items.Add(sline)
+290:            obj_lstbox.Items.Add(sline)
             Next
 300:        Return Nothing
         End Try

@@ -16,11 +16,11 @@ Partial Module DllDXADVFileAccess
     ''' Read File information into list box
     ''' </summary>
     ''' <param name="sFileName"></param>
-    ''' <param name="obj_lstview"></param>
+    ''' <param name="obj_lstbox"></param>
     ''' <returns>array with file information</returns>
     ''' <remarks></remarks>
     ''' -----------------------------------------------------------------------------
-    Friend Function fkt_ReadDXADVFileInfo(ByRef sFileName As String, ByRef obj_lstview As ListBox) As System.Array
+    Friend Function fkt_ReadDXADVFileInfo(ByRef sFileName As String, ByRef obj_lstbox As ListBox) As System.Array
         Dim sbError As System.Text.StringBuilder
         ' A value of 0 or below means no file is open. The close call runs only for values above
         ' 0, on both the success and the error path.
@@ -231,7 +231,7 @@ Partial Module DllDXADVFileAccess
                 DllDXADVCloseFile(lHandle)
             End If
 
-790:        oitems = obj_lstview.Items
+790:        oitems = obj_lstbox.Items
 
 800:        oitems.Clear()
 
@@ -388,7 +388,7 @@ Partial Module DllDXADVFileAccess
 1490:       Dim objItems As ListBox.ObjectCollection
             ' Each line of the error text becomes its own list item. The text ends with a line
             ' break, so the last item is empty.
-            objItems = obj_lstview.Items
+            objItems = obj_lstbox.Items
 1500:       Dim tmp() As String = Split(sbError.ToString, Chr(10))
 1510:       For Each sTmp As String In tmp
 1520:           objItems.Add(sTmp.ToString)

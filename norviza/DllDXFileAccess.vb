@@ -2720,11 +2720,11 @@ Module DllDXFileAccess
     End Sub
 
     ''' <summary>
-    ''' Reads the header of sFileName, lists it as tab-separated lines in obj_lstview and
+    ''' Reads the header of sFileName, lists it as tab-separated lines in obj_lstbox and
     ''' returns the same values as a {name, value} array. On error it lists the log text line by
     ''' line in the list box and returns Nothing.
     ''' </summary>
-    Friend Function fkt_ReadDXFileInfo(ByRef sFileName As String, ByRef obj_lstview As ListBox) As Array
+    Friend Function fkt_ReadDXFileInfo(ByRef sFileName As String, ByRef obj_lstbox As ListBox) As Array
 
         Dim sbErrorInfo As StringBuilder
         Dim iHandle As Integer
@@ -2878,7 +2878,7 @@ Module DllDXFileAccess
 
             Dim arInfoValues(,) As String
             Dim objListItems As ListBox.ObjectCollection
-            objListItems = obj_lstview.Items
+            objListItems = obj_lstbox.Items
 
             intLocalErrLine = 550
             objListItems.Clear()
@@ -3040,7 +3040,7 @@ Module DllDXFileAccess
 
             intLocalErrLine = 1060
             Dim objListItems As ListBox.ObjectCollection
-            objListItems = obj_lstview.Items
+            objListItems = obj_lstbox.Items
             intLocalErrLine = 1070
             Dim arErrormsg() As String
             ' AppendLine ends each line with CR LF, so splitting on vbLf leaves a trailing

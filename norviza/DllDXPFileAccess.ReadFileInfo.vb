@@ -4,13 +4,13 @@ Partial Module DllDXPFileAccess
 
     ''' <summary>
     ''' Reads the header of the DXP file sFileName (DBD/DBE), lists it as tab-separated lines in
-    ''' obj_lstview and returns the same values as a {name, value} array, as fkt_ReadDXFileInfo
+    ''' obj_lstbox and returns the same values as a {name, value} array, as fkt_ReadDXFileInfo
     ''' does for DX files. The values come from DXPGetFileElements (which fills the module fields
     ''' from the basic, connection, group and batch info), the group names, the first batch
     ''' comment and the operator log. On error (a file that cannot be opened among them) it lists
     ''' the log text line by line in the list box and returns Nothing.
     ''' </summary>
-    Friend Function fkt_ReadDXPFileInfo(ByRef sFileName As String, ByRef obj_lstview As ListBox) As System.Array
+    Friend Function fkt_ReadDXPFileInfo(ByRef sFileName As String, ByRef obj_lstbox As ListBox) As System.Array
 
         Dim sbErrorInfo As StringBuilder
         Dim iHandle As Integer
@@ -130,7 +130,7 @@ Partial Module DllDXPFileAccess
 
             Dim arInfoValues(,) As String
             Dim objListItems As ListBox.ObjectCollection
-420:        objListItems = obj_lstview.Items
+420:        objListItems = obj_lstbox.Items
 430:        objListItems.Clear()
 440:        If crcStatus > 0 Then
 450:            objListItems.Add("" & vbTab & "File damaged!")
@@ -228,7 +228,7 @@ Partial Module DllDXPFileAccess
             clsLog.Eventlog(sbErrorInfo, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
 
             Dim objListItems As ListBox.ObjectCollection
-            objListItems = obj_lstview.Items
+            objListItems = obj_lstbox.Items
             For Each sline As String In Split(sbErrorInfo.ToString(), vbLf)
                 objListItems.Add(sline)
             Next

@@ -23,12 +23,12 @@ Partial Module DllGXFileAccessFkt
    End Function
 
    ''' <summary>
-   ''' Opens the file, reads its header and batch details, closes it, then lists them in obj_lstview
+   ''' Opens the file, reads its header and batch details, closes it, then lists them in obj_lstbox
    ''' and returns them as a name/value table. It also leaves the channel counts, sample count,
    ''' start date/time and sample rate in globals, and fkt_getMeasurementDataGX sizes and seeds its
    ''' arrays from those globals.
    ''' </summary>
-   Friend Function fkt_ReadGXFileInfo(ByRef sFileName As String, ByRef obj_lstview As ListBox) As System.Array
+   Friend Function fkt_ReadGXFileInfo(ByRef sFileName As String, ByRef obj_lstbox As ListBox) As System.Array
 
 10:
       Dim dy_logtext As New System.Text.StringBuilder
@@ -209,7 +209,7 @@ Partial Module DllGXFileAccessFkt
             DllGXFACloseFile(iFileID)
          End If
 840:
-         oitems = obj_lstview.Items
+         oitems = obj_lstbox.Items
 850:
          ' Cleared so the box only ever shows the file from this call.
          oitems.Clear()
@@ -406,7 +406,7 @@ Partial Module DllGXFileAccessFkt
          Dim sArrayList2 As String(,) = {{"sFileType", dy_logtext.ToString}, {"sDeviceType", Nothing}}
          sArrayList2(1, 1) = Err.Erl.ToString
 1640:
-         With obj_lstview.Items
+         With obj_lstbox.Items
 1650:
             ' AppendLine writes CR LF, so after splitting on LF each listed line still ends in CR.
             Dim sLines() As String = Split(dy_logtext.ToString, vbLf)

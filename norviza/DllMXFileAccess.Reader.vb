@@ -44,11 +44,11 @@ Partial Module DllMXFileAccess
     Friend Declare Function DllMXgetMeasDataFile Lib "DllMXFileAccess" Alias "DllMXgetMeasDataFile" (ByVal handle As Integer, ByVal chIndx As Integer, ByVal startNo As Integer, ByVal dataNum As Integer, ByRef dataMin As Integer, ByRef dataMax As Integer, ByRef validNum As Integer) As Integer
 
     ''' <summary>
-    ''' Reads the header of sFileName, lists it as tab-separated lines in obj_lstview and
+    ''' Reads the header of sFileName, lists it as tab-separated lines in obj_lstbox and
     ''' returns the same values as a {name, value} array. A file that cannot be opened (missing,
     ''' or no MX file) and any other error list the log text line by line and return Nothing.
     ''' </summary>
-    Friend Function fkt_ReadMXFileInfo(ByRef sFileName As String, ByRef obj_lstview As ListBox) As System.Array
+    Friend Function fkt_ReadMXFileInfo(ByRef sFileName As String, ByRef obj_lstbox As ListBox) As System.Array
 
         Dim sbErrorInfo As New StringBuilder
         Dim iHandle As Integer
@@ -85,7 +85,7 @@ Partial Module DllMXFileAccess
 120:        Dim sSerialNo As String = Trim(fkt_StrFilter(ch_16.Value, cNumbers & cLetters & cSigns, True))
 130:        Dim sSampleRate As String = CStr(lScanInterval / 1000) & " sec"
 
-140:        Dim objListItems As ListBox.ObjectCollection = obj_lstview.Items
+140:        Dim objListItems As ListBox.ObjectCollection = obj_lstbox.Items
 150:        objListItems.Clear()
 160:        objListItems.Add("File Type: " & vbTab & sFileType)
 170:        objListItems.Add("Device Type: " & vbTab & sDeviceType)
@@ -115,7 +115,7 @@ Partial Module DllMXFileAccess
 280:        sbErrorInfo.Append(ex.ToString).AppendLine()
 290:        clsLog.Eventlog(sbErrorInfo, cls_LogEvents.EventPriority.Events0Main, EventLogEntryType.Error, True)
 300:        For Each sline As String In Split(sbErrorInfo.ToString(), vbLf)
-310:            obj_lstview.Items.Add(sline)
+310:            obj_lstbox.Items.Add(sline)
             Next
 320:        Return Nothing
         End Try

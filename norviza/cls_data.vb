@@ -38,35 +38,35 @@ Public Class cls_data
     End Function
 
 #Region "Info readers: fill the ListBox with the display rows and return the {name, value} array"
-    Public Function cfkt_ReadDXFileInfo(ByVal sFileName As String, ByVal obj_lstview As ListBox) As Array
-        Return DllDXFileAccess.fkt_ReadDXFileInfo(sFileName, obj_lstview)
+    Public Function cfkt_ReadDXFileInfo(ByVal sFileName As String, ByVal obj_lstbox As ListBox) As Array
+        Return DllDXFileAccess.fkt_ReadDXFileInfo(sFileName, obj_lstbox)
     End Function
 
     ''' <summary>
     ''' CX files (CEV/CDS) are of the DX family: the DX reader serves them.
     ''' </summary>
-    Public Function cfkt_ReadCXFileInfo(ByVal sFileName As String, ByVal obj_lstview As ListBox) As Array
-        Return DllDXFileAccess.fkt_ReadDXFileInfo(sFileName, obj_lstview)
+    Public Function cfkt_ReadCXFileInfo(ByVal sFileName As String, ByVal obj_lstbox As ListBox) As Array
+        Return DllDXFileAccess.fkt_ReadDXFileInfo(sFileName, obj_lstbox)
     End Function
 
-    Public Function cfkt_ReadDXADVFileInfo(ByVal sFileName As String, ByVal obj_lstview As ListBox) As Array
-        Return DllDXADVFileAccess.fkt_ReadDXADVFileInfo(sFileName, obj_lstview)
+    Public Function cfkt_ReadDXADVFileInfo(ByVal sFileName As String, ByVal obj_lstbox As ListBox) As Array
+        Return DllDXADVFileAccess.fkt_ReadDXADVFileInfo(sFileName, obj_lstbox)
     End Function
 
-    Public Function cfkt_ReadDXPFileInfo(ByVal sFileName As String, ByVal obj_lstview As ListBox) As Array
-        Return DllDXPFileAccess.fkt_ReadDXPFileInfo(sFileName, obj_lstview)
+    Public Function cfkt_ReadDXPFileInfo(ByVal sFileName As String, ByVal obj_lstbox As ListBox) As Array
+        Return DllDXPFileAccess.fkt_ReadDXPFileInfo(sFileName, obj_lstbox)
     End Function
 
-    Public Function cfkt_ReadMXFileInfo(ByVal sFileName As String, ByVal obj_lstview As ListBox) As Array
-        Return DllMXFileAccess.fkt_ReadMXFileInfo(sFileName, obj_lstview)
+    Public Function cfkt_ReadMXFileInfo(ByVal sFileName As String, ByVal obj_lstbox As ListBox) As Array
+        Return DllMXFileAccess.fkt_ReadMXFileInfo(sFileName, obj_lstbox)
     End Function
 
-    Public Function cfkt_ReadDL850FileInfo(ByVal sFileName As String, ByVal obj_lstview As ListBox) As Array
-        Return DllDL850FileAccess.fkt_ReadDL850FileInfo(sFileName, obj_lstview)
+    Public Function cfkt_ReadDL850FileInfo(ByVal sFileName As String, ByVal obj_lstbox As ListBox) As Array
+        Return DllDL850FileAccess.fkt_ReadDL850FileInfo(sFileName, obj_lstbox)
     End Function
 
-    Public Function cfkt_ReadGXFileInfo(ByVal sFileName As String, ByVal obj_lstview As ListBox) As Array
-        Return DllGXFileAccessFkt.fkt_ReadGXFileInfo(sFileName, obj_lstview)
+    Public Function cfkt_ReadGXFileInfo(ByVal sFileName As String, ByVal obj_lstbox As ListBox) As Array
+        Return DllGXFileAccessFkt.fkt_ReadGXFileInfo(sFileName, obj_lstbox)
     End Function
 #End Region
 
