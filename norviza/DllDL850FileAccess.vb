@@ -39,8 +39,8 @@ Module DllDL850FileAccess
         Dim sbErrorInfo As New StringBuilder
         Dim iHandle As Integer
         Dim iRet As Integer
-        Dim ch_32 As New FixedLengthString(DllDL850_FILE_HARDNAME_BUF_NUM)
-        Dim ch_16 As New FixedLengthString(DllDL850_FILE_SERIAL_BUF_NUM)
+        Dim tHardName As New FixedLengthString(DllDL850_FILE_HARDNAME_BUF_NUM)
+        Dim tSerialNo As New FixedLengthString(DllDL850_FILE_SERIAL_BUF_NUM)
         Dim lMeasChannelCount As Integer
         Dim lValidDataCount As Integer
         Dim dSampleRate As Double
@@ -56,14 +56,14 @@ Module DllDL850FileAccess
         Try
 30:         iRet = DllDL850openReadFile(sFileName, iHandle)
 40:         If iRet <> DllDL850_FILE_OK Then Throw New IO.IOException("DllDL850openReadFile returned " & CStr(iRet))
-50:         Call DllDL850getInfoFile(iHandle, ch_32.Value, ch_16.Value, lMeasChannelCount, lValidDataCount, dSampleRate, lStartTime, lStartMsec, lEndTime, lEndMsec)
+50:         Call DllDL850getInfoFile(iHandle, tHardName.Value, tSerialNo.Value, lMeasChannelCount, lValidDataCount, dSampleRate, lStartTime, lStartMsec, lEndTime, lEndMsec)
 60:         Call DllDL850closeReadFile(iHandle)
 70:         iHandle = 0
 80:         Call DllMXFileAccess.DisplayTimeMX(lStartTime, lStartMsec, sStartTime)
 90:         Call DllMXFileAccess.DisplayTimeMX(lEndTime, lEndMsec, sEndTime)
 
-100:        Dim sDeviceType As String = Trim(fkt_StrFilter(ch_32.Value, cNumbers & cLetters & cSigns, True))
-110:        Dim sSerialNo As String = Trim(fkt_StrFilter(ch_16.Value, cNumbers & cLetters & cSigns, True))
+100:        Dim sDeviceType As String = Trim(fkt_StrFilter(tHardName.Value, cNumbers & cLetters & cSigns, True))
+110:        Dim sSerialNo As String = Trim(fkt_StrFilter(tSerialNo.Value, cNumbers & cLetters & cSigns, True))
 120:        Dim sSampleRate As String = CStr(dSampleRate) & " S/s"
 
 130:        Dim objListItems As ListBox.ObjectCollection = obj_lstbox.Items

@@ -53,8 +53,8 @@ Partial Module DllMXFileAccess
         Dim sbErrorInfo As New StringBuilder
         Dim iHandle As Integer
         Dim iRet As Integer
-        Dim ch_32 As New FixedLengthString(DllMX_FILE_HARDNAME_BUF_NUM)
-        Dim ch_16 As New FixedLengthString(DllMX_FILE_SERIAL_BUF_NUM)
+        Dim tHardName As New FixedLengthString(DllMX_FILE_HARDNAME_BUF_NUM)
+        Dim tSerialNo As New FixedLengthString(DllMX_FILE_SERIAL_BUF_NUM)
         Dim lMeasChannelCount As Integer
         Dim lMathChannelCount As Integer
         Dim lValidDataCount As Integer
@@ -73,7 +73,7 @@ Partial Module DllMXFileAccess
         Try
 30:         iRet = DllMXopenReadFile(sFileName, iHandle)
 40:         If iRet <> DllMX_FILE_OK Then Throw New IO.IOException("DllMXopenReadFile returned " & CStr(iRet))
-50:         Call DllMXgetInfoFile(iHandle, ch_32.Value, ch_16.Value, lMeasChannelCount, lMathChannelCount, lValidDataCount, lScanInterval, lStartTime, lStartMsec, lEndTime, lEndMsec)
+50:         Call DllMXgetInfoFile(iHandle, tHardName.Value, tSerialNo.Value, lMeasChannelCount, lMathChannelCount, lValidDataCount, lScanInterval, lStartTime, lStartMsec, lEndTime, lEndMsec)
 60:         Call DllMXcloseReadFile(iHandle)
 70:         iHandle = 0
 80:         Call DisplayTimeMX(lStartTime, lStartMsec, sStartTime, "", "", sStartTimeEasy, "")
@@ -81,8 +81,8 @@ Partial Module DllMXFileAccess
 
             ' The file type is the extension: MXD, MXS or MXC.
 100:        Dim sFileType As String = UCase(Mid(IO.Path.GetExtension(sFileName), 2))
-110:        Dim sDeviceType As String = Trim(fkt_StrFilter(ch_32.Value, cNumbers & cLetters & cSigns, True))
-120:        Dim sSerialNo As String = Trim(fkt_StrFilter(ch_16.Value, cNumbers & cLetters & cSigns, True))
+110:        Dim sDeviceType As String = Trim(fkt_StrFilter(tHardName.Value, cNumbers & cLetters & cSigns, True))
+120:        Dim sSerialNo As String = Trim(fkt_StrFilter(tSerialNo.Value, cNumbers & cLetters & cSigns, True))
 130:        Dim sSampleRate As String = CStr(lScanInterval / 1000) & " sec"
 
 140:        Dim objListItems As ListBox.ObjectCollection = obj_lstbox.Items
@@ -149,8 +149,8 @@ Partial Module DllMXFileAccess
         Dim startMsec As Integer
         Dim endTime As Integer
         Dim endMsec As Integer
-        Dim ch_32 As New FixedLengthString(DllMX_FILE_HARDNAME_BUF_NUM)
-        Dim ch_16 As New FixedLengthString(DllMX_FILE_SERIAL_BUF_NUM)
+        Dim tHardName As New FixedLengthString(DllMX_FILE_HARDNAME_BUF_NUM)
+        Dim tSerialNo As New FixedLengthString(DllMX_FILE_SERIAL_BUF_NUM)
         Dim sChId As New FixedLengthString(DllMX_FILE_CHID_BUF_NUM)
         Dim sTag As New FixedLengthString(DllMX_FILE_TAG_BUF_NUM)
         Dim sUnit As New FixedLengthString(DllMX_FILE_UNIT_BUF_NUM)
@@ -182,7 +182,7 @@ Partial Module DllMXFileAccess
 50:             iRet = DllMXopenReadFile(sFileName, handle)
 60:             If iRet <> DllMX_FILE_OK Then Throw New IO.IOException("DllMXopenReadFile returned " & CStr(iRet))
             End If
-70:         Call DllMXgetInfoFile(handle, ch_32.Value, ch_16.Value, measChNum, mathChNum, iValidNum, scanInterval, startTime, startMsec, endTime, endMsec)
+70:         Call DllMXgetInfoFile(handle, tHardName.Value, tSerialNo.Value, measChNum, mathChNum, iValidNum, scanInterval, startTime, startMsec, endTime, endMsec)
 80:         For i = 0 To measChNum + mathChNum - 1
 90:             Call DllMXgetChDataInfoFile(handle, i, iChannelType, sChId.Value, sTag.Value, sUnit.Value, iDecPoint)
 100:            sChannelName = Trim(fkt_StrFilter(sChId.Value, cNumbers & cLetters & cSigns, True))
