@@ -138,7 +138,7 @@ Partial Module DllDXADVFileAccess
 450:                rcUnit.lBatchLotNoDigit = batchLotNoDigit
 460:                rcUnit.sBatchName = sBatchName
 470:                rcUnit.lBatchCommentNo = commentNo + 1
-480:                rcUnit.sbatchCoomentUser = DllDXFileAccess.fkt_StrFilter(userName.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
+480:                rcUnit.sBatchCommentUser = DllDXFileAccess.fkt_StrFilter(userName.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 490:                rcUnit.lBatchCommentTimeInSec = CmtTime
 500:                rcUnit.lBatchCommentTimeInMSec = Cmtmsec
 510:                rcUnit.sBatchComment = DllDXFileAccess.fkt_StrFilter(comment.Value, "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
@@ -176,7 +176,7 @@ Partial Module DllDXADVFileAccess
 760:                rcUnit.lBatchLotNoDigit = batchLotNoDigit
 770:                rcUnit.sBatchName = sBatchName
 780:                rcUnit.lBatchCommentNo = 0
-790:                rcUnit.sbatchCoomentUser = ""
+790:                rcUnit.sBatchCommentUser = ""
 800:                rcUnit.sBatchCommentDate = ""
 810:                rcUnit.sBatchCommentTime = ""
 820:                rcUnit.lBatchCommentTimeInSec = 0

@@ -286,7 +286,7 @@ Partial Module DllDXADVFileAccess
 1150:           retComments = cls_BatchTexts.FindAll(Function(y As cls_ListBatchData) y.lBatchCommentNo > 0)
 
 1160:           For Each cls_BatchText In retComments
-1170:               oitems.Add("Comment user " & cls_BatchText.lBatchCommentNo.ToString & ": " & Chr(9) & cls_BatchText.sbatchCoomentUser)
+1170:               oitems.Add("Comment user " & cls_BatchText.lBatchCommentNo.ToString & ": " & Chr(9) & cls_BatchText.sBatchCommentUser)
 1180:               oitems.Add("Comment time " & cls_BatchText.lBatchCommentNo.ToString & ": " & Chr(9) & cls_BatchText.sBatchCommentDate & " " & cls_BatchText.sBatchCommentTime)
 1190:               oitems.Add("Comment " & cls_BatchText.lBatchCommentNo.ToString & ": " & Chr(9) & cls_BatchText.sBatchComment)
 1200:

@@ -186,7 +186,7 @@ Partial Module DllGXFileAccessFkt
 470:                clsListBatchData.sBatchName = sBatchName
 480:                clsListBatchData.lBatchCommentNo = i + 1
                     'Zeichen filtern
-490:                clsListBatchData.sbatchCoomentUser = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchUser, _
+490:                clsListBatchData.sBatchCommentUser = DllDXFileAccess.fkt_StrFilter(DllGXFileAccess.batchUser, _
                                                                    "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZÄÖÜöäüß° _%()/*-+.@ ", True)
 500:                clsListBatchData.lBatchCommentTimeInSec = DllGXFileAccess.batchTimeSec.low
 510:                clsListBatchData.lBatchCommentTimeInMSec = DllGXFileAccess.batchTimeMsec
@@ -245,7 +245,7 @@ Partial Module DllGXFileAccessFkt
 
 770:                clsListBatchData.sBatchName = sBatchName
 780:                clsListBatchData.lBatchCommentNo = 0
-790:                clsListBatchData.sbatchCoomentUser = ""
+790:                clsListBatchData.sBatchCommentUser = ""
 800:                clsListBatchData.sBatchCommentDate = ""
 810:                clsListBatchData.sBatchCommentTime = ""
 820:                clsListBatchData.lBatchCommentTimeInSec = 0

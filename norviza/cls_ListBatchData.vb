@@ -8,7 +8,7 @@ Public Class cls_ListBatchData
     Public Property lBatchLotNoDigit As Long
     Public Property lBatchCommentNo As Long
     Public Property sBatchComment As String
-    Public Property sbatchCoomentUser As String
+    Public Property sBatchCommentUser As String
     Public Property lBatchCommentTimeInSec As Long
     Public Property lBatchCommentTimeInMSec As Long
     Public Property sBatchCommentDate As String
