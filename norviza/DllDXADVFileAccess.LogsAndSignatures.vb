@@ -635,7 +635,7 @@ Partial Module DllDXADVFileAccess
     ''' current culture's short-date and long-time patterns. All results are returned through the
     ''' ByRef parameters.
     ''' </summary>
-    Friend Function ConvertRecorderTimeInSecToDateTime(ByVal iTimeSec_IN As Integer, ByVal iTimeMsec_IN As Integer, ByRef dDateTime As Date, ByRef lDayLightSettingFlag As Integer, ByRef gxTimeZone As Integer, Optional ByRef sDate As String = "", Optional ByRef sTimeHHMMSSMM As String = "", Optional ByRef sTimeHHMMSS As String = "", Optional ByRef sDateTimeHHMMSS As String = "", Optional ByRef sMsec As String = "", Optional ByRef iDateTimeToUnixTimestamp As Integer = 0) As Integer
+    Friend Function ConvertRecorderTimeInSecToDateTime(ByVal iTimeSec_IN As Integer, ByVal iTimeMsec_IN As Integer, ByRef dDateTime As Date, ByRef lDayLightSettingFlag As Integer, ByRef iTimeChangeCnt As Integer, Optional ByRef sDate As String = "", Optional ByRef sTimeHHMMSSMM As String = "", Optional ByRef sTimeHHMMSS As String = "", Optional ByRef sDateTimeHHMMSS As String = "", Optional ByRef sMsec As String = "", Optional ByRef iDateTimeToUnixTimestamp As Integer = 0) As Integer
         Dim hd_indx As Integer = 10
         Dim sbErrorMsg As New StringBuilder
         Dim iReturn As Integer
